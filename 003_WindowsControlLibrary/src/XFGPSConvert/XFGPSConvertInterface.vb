@@ -1,0 +1,23 @@
+Namespace XFGPSConvert
+
+    ''' <summary>
+    ''' Both enums number from 0 without gaps.
+    ''' </summary>
+    Public Enum EnumXFXMLCommand
+        MsgType = 0
+        MsgSendTime = 1
+        MsgContent = 2
+    End Enum
+
+    Public Enum EnumXFXMLSubCommand
+        SJHM = 0
+        CPH = 1
+        X = 2
+        Y = 3
+        FX = 4
+        SD = 5
+        CLZT = 6
+
+    End Enum
+
+End Namespace
