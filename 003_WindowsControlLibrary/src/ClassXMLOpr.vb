@@ -6,6 +6,12 @@ Imports System.Xml
 Public Enum EnumXMLCommand
     SERIALINFO = 17     '远程系统上开启或关闭串口回显,将收到的命令转到已开启相应串口上
     DOWNLOADSERIAL = 18 '下载命令到指定的串口
+    Vhl = 0
+    Pos
+    Grp
+    Non
+    pAlt
+    Pho
 End Enum
 
 ''' <summary>

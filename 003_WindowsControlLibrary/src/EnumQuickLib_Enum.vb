@@ -1217,11 +1217,3 @@ Public Enum EnumVehicleOpr As Integer
     无
 End Enum
 
-Public Enum EnumXMLCommand As Integer
-    Vhl
-    Pos
-    Grp
-    Non
-    pAlt
-    Pho
-End Enum

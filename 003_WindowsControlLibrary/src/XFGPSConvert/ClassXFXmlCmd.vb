@@ -1,21 +1,5 @@
 Namespace XFGPSConvert
     ''' <summary>
-    ''' 象棋机30命令
-    ''' </summary>
-    ''' <remarks></remarks>
-    Public Enum EnumXFXMLCommand
-        IMGDATA = 23
-    End Enum
-
-    ''' <summary>
-    ''' 象棋机30命令分类
-    ''' </summary>
-    ''' <remarks></remarks>
-    Public Enum EnumXFXMLSubCommand
-        IMGDECODERAW = 0            '按自动解码后的图形数据输出
-    End Enum
-
-    ''' <summary>
     ''' 象棋机30命令类
     ''' </summary>
     ''' <remarks></remarks>

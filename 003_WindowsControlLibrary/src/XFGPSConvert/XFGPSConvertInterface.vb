@@ -7,6 +7,7 @@ Namespace XFGPSConvert
         MsgType = 0
         MsgSendTime = 1
         MsgContent = 2
+        IMGDATA = 23
     End Enum
 
     Public Enum EnumXFXMLSubCommand
@@ -17,6 +18,7 @@ Namespace XFGPSConvert
         FX = 4
         SD = 5
         CLZT = 6
+        IMGDECODERAW = 0            '按自动解码后的图形数据输出
 
     End Enum
 
