@@ -559,10 +559,10 @@ Partial Public Class MainWindow
             Select Case result
                 ' Frames that fail the check, fail to parse or are incomplete are dropped with no
                 ' log entry beyond the one above.
-                Case EnumErrorCode.CheckFail
-                Case EnumErrorCode.Fail
-                Case EnumErrorCode.NotEnough
-                Case EnumErrorCode.Success
+                Case EnumErrorCode.CRC校验错误
+                Case EnumErrorCode.异常错误
+                Case EnumErrorCode.长度不够
+                Case EnumErrorCode.正确
                     ' Codes from the device sit &H80 above their EnumCmd value, so subtracting
                     ' &H80 lets uplink and downlink codes share one enum.
                     Select Case sp.cmd - &H80
@@ -591,7 +591,7 @@ Partial Public Class MainWindow
                             ' A play request is answered with the end command once playback is
                             ' finished, with the first packet when it has not begun, and otherwise
                             ' with the next packet. A missing packet also ends playback.
-                            Dim ret As Boolean = playVoice.IsPlayEnd
+                            Dim ret As Boolean = playVoice.IsPlayingNow AndAlso playVoice.IsPlayEnd
                             If ret Then
                                 SendEndPlay()
                             Else

@@ -1,6 +1,7 @@
 Option Strict On
 Option Explicit On
 
+Namespace My
 
 <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "10.0.0.0"), _
  Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
@@ -25,3 +26,20 @@ Partial Friend NotInheritable Class MySettings
         End Get
     End Property
 End Class
+
+    ''' <summary>
+    ''' My.Settings 交出 MySettings.Default，设置值来自 app.config 的 applicationSettings 节
+    ''' </summary>
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()> _
+    Friend Module MySettingsProperty
+
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
+        Friend ReadOnly Property Settings() As Global.VoiceRecordPlay.My.MySettings
+            Get
+                Return Global.VoiceRecordPlay.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace

@@ -140,7 +140,7 @@ Public Class ClassAppCommServer
 
         tm.UpDateVehicle(tidIMEI, ip, port, _
                          Nothing, pos.IsValideGpsInfo, _
-                         EnumTerminalLoginMode.AppTerminal, _
+                         EnumTerminalLoginMode.udp, _
                          CStr(pos.MyRecLongtitude), pos.MyRecLatitude, 0)
         Return pos
     End Function
@@ -209,25 +209,25 @@ Public Class ClassAppCommServer
 
 
             Select Case cmd
-                Case EnumAppUdpCmd.上传车辆位置信息
+                Case EnumAppUdpCmd.上传定位信息
                     Dim pos As ClassSendMsg = BatchPosition(i, imei, entirePacket, ip, port)
                     RaiseEvent RecPosition(sender, pos, ar, "", EnumDataTransType.无, oprState)
 
-                    SendCommandAckToTer(EnumAppUdpCmd.上传车辆位置信息应答, ip, port, imei, clientType, userType, _
-                                            EnumTaxiCallAckResult.成功, serialNo)
+                    SendCommandAckToTer(EnumAppUdpCmd.上传定位信息应答, ip, port, imei, clientType, userType, _
+                                            EnumTaxiCallAckResult.已应答_成功确认, serialNo)
 
-                Case EnumAppUdpCmd.上传车辆位置信息sendMsg
+                Case EnumAppUdpCmd.上传定位信息到分组
                     Dim pos As ClassSendMsg = BatchPosition(i, imei, entirePacket, ip, port)
 
 
-                    SendCommandAckToTer(EnumAppUdpCmd.上传车辆位置信息sendMsgAck, ip, port, imei, clientType, userType, _
-                                        EnumTaxiCallAckResult.成功, serialNo)
+                    SendCommandAckToTer(EnumAppUdpCmd.上传定位信息到分组应答, ip, port, imei, clientType, userType, _
+                                        EnumTaxiCallAckResult.已应答_成功确认, serialNo)
                     Dim dstLen As Byte = entirePacket(i)
                     i += 1
                     Dim dstGroup As String = GetStringFromByteArray(entirePacket, dstLen, _
                                                                     i)
                     RaiseEvent RecPosition(sender, pos, ar, dstGroup, EnumDataTransType.转发给分组, oprState)
-                Case EnumAppUdpCmd.上传车辆位置信息sendUserMsg
+                Case EnumAppUdpCmd.上传定位信息到用户
                     Dim pos As ClassSendMsg = BatchPosition(i, imei, entirePacket, ip, port)
 
                     Dim dstLen As Byte = entirePacket(i)
@@ -236,10 +236,10 @@ Public Class ClassAppCommServer
                                                                     i)
                     RaiseEvent RecPosition(sender, pos, ar, dstUser, EnumDataTransType.转发给用户, oprState)
 
-                    SendCommandAckToTer(EnumAppUdpCmd.上传车辆位置信息sendUserMsgAck, ip, port, imei, clientType, userType, _
-                                       EnumTaxiCallAckResult.成功, serialNo)
+                    SendCommandAckToTer(EnumAppUdpCmd.上传定位信息到用户应答, ip, port, imei, clientType, userType, _
+                                       EnumTaxiCallAckResult.已应答_成功确认, serialNo)
 
-                Case EnumAppUdpCmd.上传多媒体信息sendGroup
+                Case EnumAppUdpCmd.上传多媒体信息
 
                     Dim pos As ClassSendMsg = BatchPosition(i, imei, entirePacket, ip, port)
                     Dim mediaType As EnumMultiMediaType
@@ -276,7 +276,7 @@ Public Class ClassAppCommServer
                     RaiseEvent RecMultimediaGroup(Me, pos, dstGroup, mediaType, srcObj, ar, imei)
                     SendCommandMultiMediaAckToTer(EnumAppUdpCmd.上传多媒体信息到分组应答, ip, port, imei, CType(serialNo, EnumAccessDeviceType), _
                                                   clientType, CType(userType, EnumTaxiCallAckResult), 1, serialNo)
-                Case EnumAppUdpCmd.上传多媒体消息sendUser
+                Case EnumAppUdpCmd.上传多媒体信息到用户
                     Dim pos As ClassSendMsg = BatchPosition(i, imei, entirePacket, ip, port)
                     Dim mediaType As EnumMultiMediaType
                     mediaType = entirePacket(i)
@@ -296,14 +296,14 @@ Public Class ClassAppCommServer
 
                     RaiseEvent RecMultimediaUser(Me, pos, dstUser, mediaType, srcObj, ar, imei)
 
-                Case EnumAppUdpCmd.登录
-                    SendCommandAckToTer(EnumAppUdpCmd.登录应答, ip, port, imei, clientType, userType, _
-                                    EnumTaxiCallAckResult.成功, serialNo)
+                Case EnumAppUdpCmd.终端登录
+                    SendCommandAckToTer(EnumAppUdpCmd.终端登录应答, ip, port, imei, clientType, userType, _
+                                    EnumTaxiCallAckResult.已应答_成功确认, serialNo)
                     tm.UpDateVehicle(imei, cl.RemoteIp, cl.RemotePort,
                                      Nothing, EnumIsValideGps.无效, _
-                                     EnumTerminalLoginMode.AppTerminal, _
+                                     EnumTerminalLoginMode.udp, _
                                      0, 0, 0)
-                Case EnumAppUdpCmd.强制下线, EnumAppUdpCmd.下发命令信息Ack, EnumAppUdpCmd.司机上班SendMsgAck, _
+                Case EnumAppUdpCmd.强制下线, EnumAppUdpCmd.下发命令信息应答, EnumAppUdpCmd.司机上班SendMsgAck, _
                 EnumAppUdpCmd.司机下班SendMsgAck, EnumAppUdpCmd.下发命令每日签到Ack
                     Dim ackNo As UInt16 = GetShortFromByteArray(entirePacket, i)
                     RaiseEvent RecClientAck(Me, cmd, ackNo, ar)
@@ -312,7 +312,7 @@ Public Class ClassAppCommServer
                     SendCommandCallMsgAckToTer(EnumAppUdpCmd.乘客叫车应答, ip, port, imei, clientType,
                     userType, EnumTaxiCallAckResult.系统服务失败, serialNo, "", 0)
 
-                Case EnumAppUdpCmd.数据转发下发Ack, EnumAppUdpCmd.数据转发上传Ack
+                Case EnumAppUdpCmd.转发数据转发应答, EnumAppUdpCmd.数据转发应答
 
                 Case EnumAppUdpCmd.停运 '0x0d
                     BatchPosition(i, imei, entirePacket, ip, port)
@@ -326,12 +326,12 @@ Public Class ClassAppCommServer
                     Dim taxiPayMode As EnumTaxiPayMode = entirePacket(i)
 
                 Case EnumAppUdpCmd.下发命令每日签到Ack,
-                    EnumAppUdpCmd.上传多媒体信息到分组应答, EnumAppUdpCmd.上传多媒体信息sendGroupAck,
-                    EnumAppUdpCmd.上传多媒体消息sendUserAck, EnumAppUdpCmd.下发命令信息Ack,
-                    EnumAppUdpCmd.数据转发上传Ack, EnumAppUdpCmd.转发数据转发Ack 'byte 无定义
+                    EnumAppUdpCmd.上传多媒体信息到分组应答, EnumAppUdpCmd.上传多媒体信息应答,
+                    EnumAppUdpCmd.上传多媒体信息到用户应答, EnumAppUdpCmd.下发命令信息应答,
+                    EnumAppUdpCmd.数据转发应答, EnumAppUdpCmd.转发数据转发应答 'byte 无定义
                     Dim ackNo As UInt16 = GetShortFromByteArray(entirePacket, i)
                     RaiseEvent RecClientAck(Me, cmd, ackNo, ar)
-                Case EnumAppUdpCmd.临时分组信息
+                Case EnumAppUdpCmd.临时分组变化
                     Dim oprStateII As EnumDatabaseOprState
                     oprStateII = entirePacket(i)
 
@@ -347,7 +347,7 @@ Public Class ClassAppCommServer
                     Dim oprMan As String = GetStringFromByteArray(entirePacket, oprManLen, i)
                     RaiseEvent RecTempGroupChangeEvent(entirePacket, groupId, oprMan, oprStateII, groupName, clientType, userType, imei)
                     SendCommandAckToTer(EnumAppUdpCmd.临时分组变化通知应答, ip, port, imei, clientType, userType, _
-                    EnumTaxiCallAckResult.成功, serialNo)
+                    EnumTaxiCallAckResult.已应答_成功确认, serialNo)
                 Case EnumAppUdpCmd.签到
                     Dim ackNo As UInt16 = GetShortFromByteArray(entirePacket, i)
                     RaiseEvent RecClientAck(Me, cmd, ackNo, ar)
@@ -356,7 +356,7 @@ Public Class ClassAppCommServer
 
                 Case EnumAppUdpCmd.司机下班Ack
 
-                Case EnumAppUdpCmd.透传消息
+                Case EnumAppUdpCmd.数据转发
                     Try
                         Dim tamperEntirePacket(entirePacket.Length - i - 3 - 1) As Byte
                         Array.Copy(entirePacket, i, tamperEntirePacket, 0, tamperEntirePacket.Length)
@@ -378,8 +378,8 @@ Public Class ClassAppCommServer
 
 
                         RaiseEvent RecDataTrans(Me, datatransType, dstObj, tamperData, tamperEntirePacket, clientType, userType)
-                        SendCommandAckToTer(EnumAppUdpCmd.转发透传消息ACK, ip, port, imei, clientType, userType, _
-                                        EnumTaxiCallAckResult.成功, serialNo)
+                        SendCommandAckToTer(EnumAppUdpCmd.数据转发应答, ip, port, imei, clientType, userType, _
+                                        EnumTaxiCallAckResult.已应答_成功确认, serialNo)
                     Catch ex As Exception
                         My.Application.Log.WriteException(ex, TraceEventType.Critical, "数据转发:" + ex.StackTrace)
                     End Try

@@ -6,6 +6,11 @@ Imports System.Net
 ''' </summary>
 Public Class ClassCellIDLoc
     ''' <summary>
+    ''' 接口的地址，可改到别的服务（例如本机的替身）
+    ''' </summary>
+    Public Shared Property BaseUrl As String = "http://api.cellid.cn"
+
+    ''' <summary>
     ''' Pairs compare by value with exact string matching, so ("01","2") and ("1","2") are different
     ''' entries. Nothing is ever removed, so a pair stays skipped for this object's lifetime.
     ''' </summary>
@@ -16,7 +21,7 @@ Public Class ClassCellIDLoc
 
             ' Only misses are cached. A pair that was found is queried again on every call.
             If Not notFoundList.Contains(lacCell) Then
-                Dim url As String = String.Format("http://api.cellid.cn/cellid.php?lac={0}&cell_id={1}&token={2}", lac, cell, token)
+                Dim url As String = String.Format(BaseUrl & "/cellid.php?lac={0}&cell_id={1}&token={2}", lac, cell, token)
                 Dim request As HttpWebRequest = DirectCast(WebRequest.Create(url), HttpWebRequest)
                 With request
                     ' GetLocAsync reads this array by index 0, 1, 2, so the order request, lac,

@@ -61,18 +61,18 @@ Public Class ClassClientToVeltaRen
                 ' Every state except Connected clears isCanSendData. After a drop, new data is
                 ' queued until a fresh login is accepted.
                 Select Case .SocketConnState
-                    Case EnumConnectState.Closed
+                    Case EnumConnectState.已断开
                         sendHeartTimer.Stop()
                         isCanSendData = False
-                    Case EnumConnectState.Closing
+                    Case EnumConnectState.正在断开
                         sendHeartTimer.Stop()
                         isCanSendData = False
-                    Case EnumConnectState.Connected
+                    Case EnumConnectState.已连接
                         LoginRequest(servUserName, servPwd)
-                    Case EnumConnectState.Connecting
+                    Case EnumConnectState.正在连接
                         sendHeartTimer.Stop()
                         isCanSendData = False
-                    Case EnumConnectState.Listening
+                    Case EnumConnectState.无法连接
                         sendHeartTimer.Stop()
                         isCanSendData = False
 

@@ -110,7 +110,7 @@ Public Class ClassDataTransitManager
         Try
             Dim conn = CType(sender, ClassTcpClientAsync)
             Select Case cs.SocketConnState
-                Case EnumConnectState.Connected
+                Case EnumConnectState.已连接
                     Dim remoteIP As String = cs.Itcp.RemoteIp
                     Dim romotePort = cs.Itcp.RemotePort
                     Dim CoupleIpPort As New KeyValuePair(Of String, Integer)(remoteIP, romotePort)
@@ -140,7 +140,7 @@ Public Class ClassDataTransitManager
                     sendTimer.Start()
                 ' The tid mapping is left in place on disconnect. SendData then finds a socket
                 ' that is not Connected and re-queues instead of dropping.
-                Case EnumConnectState.Disconnected
+                Case EnumConnectState.已断开
                     If cs.Itcp IsNot Nothing Then
                         Dim remoteIP As String = cs.Itcp.RemoteIp
                         Dim romotePort = cs.Itcp.RemotePort
@@ -154,7 +154,7 @@ Public Class ClassDataTransitManager
                     End If
 
 
-                Case EnumConnectState.Connecting
+                Case EnumConnectState.正在连接
                     If conn IsNot Nothing Then
                         Dim remoteIP As String = conn.ConnectingIp
                         Dim romotePort = conn.ConnectingPort

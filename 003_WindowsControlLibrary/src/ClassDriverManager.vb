@@ -104,7 +104,7 @@ Public Class ClassDriverManager
                 If Not cd Is Nothing Then
                     tmpList = driverListHash(cd.terminalid)
                     Select Case dv.OprState
-                        Case EnumDatabaseOprState.RowAdd
+                        Case EnumDatabaseOprState.添加
                             If Not tmpList Is Nothing Then
                                 ' Removing any entry with the same DriverID before appending keeps
                                 ' one entry per driver per terminal; the re-added driver moves to
@@ -121,7 +121,7 @@ Public Class ClassDriverManager
                                 driverListHash.Add(cd.terminalid, tmpList)
 
                             End If
-                        Case EnumDatabaseOprState.RowDeleted
+                        Case EnumDatabaseOprState.删除
                             ' When the last driver of a terminal is removed, its key is dropped,
                             ' so the table never keeps an empty list and the add paths create a
                             ' fresh one.
@@ -136,7 +136,7 @@ Public Class ClassDriverManager
                                     driverListHash.Remove(cd.terminalid)
                                 End If
                             End If
-                        Case EnumDatabaseOprState.RowUpdated
+                        Case EnumDatabaseOprState.更新
                             If Not tmpList Is Nothing Then
                                 tmpList.Add(cd)
                                 driverListHash.Item(cd.terminalid) = tmpList

@@ -6,7 +6,7 @@ Imports System.Text
 ''' <summary>
 ''' Each database method comes in two forms. The connection-string form opens and disposes its own
 ''' connection, and the other uses the caller's open connection. The in-memory table holds each
-''' terminal's latest 疲劳驾驶 record.
+''' terminal's latest 登签 record.
 ''' </summary>
 Public Class ClassDriverWorkLogManager
 
@@ -28,7 +28,7 @@ Public Class ClassDriverWorkLogManager
             _dbStr = dbStr
             ' A failed query returns Nothing. For Each then throws, the catch logs it, and the
             ' table stays empty.
-            Dim ls = GetAllLastDriverWorkLogByWorkState(dbStr, EnumDriverWorkState.疲劳驾驶)
+            Dim ls = GetAllLastDriverWorkLogByWorkState(dbStr, EnumDriverWorkState.登签)
             For Each wl As ClassDriverWorkLog In ls
                 ' A terminal can appear twice when its newest rows share a createDate.
                 ' Hashtable.Add throws on a duplicate key, so only the first row is kept.
@@ -41,7 +41,7 @@ Public Class ClassDriverWorkLogManager
     End Sub
 
     ''' <summary>
-    ''' Returns Nothing when the terminal has no cached fatigue record.
+    ''' Returns Nothing when the terminal has no cached 登签 record.
     ''' </summary>
     Public Function GetLastDengQian(ByVal tid As String) As ClassDriverWorkLog
         Return driverWorkLogHash(tid)
@@ -49,15 +49,15 @@ Public Class ClassDriverWorkLogManager
 
     ''' <summary>
     ''' This reads the newest database record up to Now, so call it after the new record is
-    ''' inserted. 疲劳驾驶 replaces the entry and 正常驾驶 removes it. Other states leave the table alone.
-    ''' If the terminal has no record, nothing changes, even for 正常驾驶.
+    ''' inserted. 登签 replaces the entry and 退签 removes it. Other states leave the table alone.
+    ''' If the terminal has no record, nothing changes, even for 退签.
     ''' </summary>
     Public Sub UpdateWorkLogHash(ByVal tid As String, ByVal ws As EnumDriverWorkState, Optional ByVal driverName As String = "")
         Try
             Dim lastWl = GetDriverLastWorkLogByTid(_dbStr, tid, Now)
             If lastWl IsNot Nothing Then
                 Select Case ws
-                    Case EnumDriverWorkState.疲劳驾驶
+                    Case EnumDriverWorkState.登签
                         Dim wl = driverWorkLogHash(tid)
                         If wl Is Nothing Then
                             ' The caller's driverName replaces the stored name. The optional
@@ -72,7 +72,7 @@ Public Class ClassDriverWorkLogManager
                             driverWorkLogHash.Add(tid, lastWl)
                         End If
 
-                    Case EnumDriverWorkState.正常驾驶
+                    Case EnumDriverWorkState.退签
                         driverWorkLogHash.Remove(tid)
                 End Select
 
@@ -99,7 +99,7 @@ Public Class ClassDriverWorkLogManager
             Dim lastWl = GetDriverLastWorkLogByTid(sqlConn, tid, endDate)
             If lastWl IsNot Nothing Then
                 ' Not binds tighter than And here, so this reads (last state is not 无) And (last
-                ' state equals wd). Example: last 疲劳驾驶 and wd 疲劳驾驶 gives 已存在; a last state of 无
+                ' state equals wd). Example: last 登签 and wd 登签 gives 已存在; a last state of 无
                 ' never blocks a new record.
                 If Not lastWl.workState = EnumDriverWorkState.无 And lastWl.workState = wd Then Return EnumDatabaseOprFaultResult.已存在
             End If

@@ -1,9 +1,18 @@
 Public Class ClassGoogleAddrManager
+    ''' <summary>
+    ''' 按经纬度查地名的接口地址，可改到别的服务（例如本机的替身）
+    ''' </summary>
+    Public Shared Property GoogleApisBaseUrl As String = "http://maps.googleapis.com"
+    ''' <summary>
+    ''' 按地名查经纬度的接口地址
+    ''' </summary>
+    Public Shared Property GoogleMapsBaseUrl As String = "http://maps.google.com"
+
     Public Event FindResult_Arrival(sender As Object, result As ClassAddrResult)
 
     Public Sub GetAddr(lng As Single, lat As Single) 'http://maps.google.com/maps/api/geocode/xml?latlng=31.05,121.92&sensor=true
         Try
-            Dim urlStr As String = "http://maps.googleapis.com/maps/api/geocode/xml?latlng=" & _
+            Dim urlStr As String = GoogleApisBaseUrl & "/maps/api/geocode/xml?latlng=" & _
     lat & "," & lng & "&sensor=true&language=zh-Hans"
             Dim hrq As System.Net.HttpWebRequest
             hrq = System.Net.HttpWebRequest.Create(urlStr)
@@ -22,7 +31,7 @@ Public Class ClassGoogleAddrManager
 
     Public Sub GetAddr(addr As String) 'http://maps.google.com/maps/api/geocode/xml?address=上海&sensor=false
         Try
-            Dim urlStr As String = "http://maps.google.com/maps/api/geocode/xml?address=" & _
+            Dim urlStr As String = GoogleMapsBaseUrl & "/maps/api/geocode/xml?address=" & _
     addr & "&sensor=false&language=zh-Hans"
             Dim hrq As System.Net.HttpWebRequest
             hrq = System.Net.HttpWebRequest.Create(urlStr)

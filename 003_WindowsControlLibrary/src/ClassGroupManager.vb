@@ -604,9 +604,9 @@ Public Class ClassGroupManager
             ' Field offset for FromStr: 4 for Client, 3 for Server and for any other value.
             Dim ii As Integer = 3
             Select Case isClient
-                Case WindowsControlLibrary.EnumIsClient.Client
+                Case WindowsControlLibrary.EnumIsClient.客户端
                     ii = 4
-                Case WindowsControlLibrary.EnumIsClient.Server
+                Case WindowsControlLibrary.EnumIsClient.服务器端
                     ii = 3
             End Select
             Dim g As New ClassGroup()

@@ -9,6 +9,10 @@ Imports System.Data.SqlClient
 ''' response starting the next. After the last block, the details are merged, raised and stored.
 ''' </summary>
 Public Class ClassHighWayBlockInfoManager
+    ''' <summary>
+    ''' 路况接口的地址，可改到别的服务（例如本机的替身）
+    ''' </summary>
+    Public Shared Property BaseUrl As String = "http://glcx.moc.gov.cn"
     Private databaseStr As String = ""
     Private Event recHighWayTotalInfo(ByVal o As Object, ByVal hwList As List(Of ClassHighWayBlockInfo), ByVal jsonStr As String)
     Public Event recHighWayTotalDetailInfo(ByVal o As Object, ByVal hwList As List(Of ClassHighWayBlockDetailInfo), ByVal jsonStr As String)
@@ -31,7 +35,7 @@ Public Class ClassHighWayBlockInfoManager
             Me.totalHighwayInfo = ""
             Me.totalHighwayInfoCOunt = 0
             Me.hwList = New List(Of ClassHighWayBlockInfo)
-            Dim request As HttpWebRequest = HttpWebRequest.Create(String.Format("http://glcx.moc.gov.cn/chinahighway/newMsg.do?callback=newBlockHandler"))
+            Dim request As HttpWebRequest = HttpWebRequest.Create(String.Format(BaseUrl & "/chinahighway/newMsg.do?callback=newBlockHandler"))
             With request
                 ' The request travels as a one-element array in AsyncState so the callback can
                 ' read it back.
@@ -157,7 +161,7 @@ Public Class ClassHighWayBlockInfoManager
     Public Sub BatchGetHighWayDetailInfo(ByVal block_id As String)
         Try
             ' Only the first page of up to five entries per block is requested.
-            Dim request As HttpWebRequest = HttpWebRequest.Create(String.Format("http://glcx.moc.gov.cn/chinahighway/idLinker.do?onePageCount=5&currentPage=1&id={0}", block_id))
+            Dim request As HttpWebRequest = HttpWebRequest.Create(String.Format(BaseUrl & "/chinahighway/idLinker.do?onePageCount=5&currentPage=1&id={0}", block_id))
             With request
                 .BeginGetResponse(New AsyncCallback(AddressOf BatchGetHighWayDetailInfo), {request})
             End With

@@ -161,10 +161,10 @@ Implements InterfaceSqlCommon(Of ClassHistoryRoadInfo).Delete
             If Not l Is Nothing Then
                 If l.Count > 0 Then
                     Select Case sortRule
-                        Case EnumRoadInfoSortRule.byDistance
+                        Case EnumRoadInfoSortRule.距离优先
                             l.Sort(Function(a, b) a.distance.CompareTo(b.distance))
                             Return l(0)
-                        Case EnumRoadInfoSortRule.byDuration
+                        Case EnumRoadInfoSortRule.时间优先
                             l.Sort(Function(a, b) a.duration.CompareTo(b.duration))
                             Return l(0)
                     End Select
@@ -195,10 +195,10 @@ Implements InterfaceSqlCommon(Of ClassHistoryRoadInfo).Delete
             If Not l Is Nothing Then
                 If l.Count > 0 Then
                     Select Case sortRule
-                        Case EnumRoadInfoSortRule.byDistance
+                        Case EnumRoadInfoSortRule.距离优先
                             l.Sort(Function(a, b) a.distance.CompareTo(b.distance))
                             Return l(0)
-                        Case EnumRoadInfoSortRule.byDuration
+                        Case EnumRoadInfoSortRule.时间优先
                             l.Sort(Function(a, b) a.duration.CompareTo(b.duration))
                             Return l(0)
                     End Select

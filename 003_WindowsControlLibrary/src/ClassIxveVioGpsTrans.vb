@@ -141,7 +141,7 @@ Public Class ClassIxveVioGpsTrans
             If tid.Length > 11 Then
                 tid = Right(tid, 11)
             Else
-                tid = StrDup(11 - tid.Length, "0") + tid
+                tid = Strings.StrDup(11 - tid.Length, "0") + tid
             End If
             content.Append(tid)
             content.Append(",")
@@ -407,11 +407,11 @@ Public Class ClassIxveVioGpsTrans
                     ' terminal ID, so a length of 20 leaves 12 bytes.
                     Dim content As String = System.Text.Encoding.Default.GetString(data, index, dataPackLen - 1 - 7)
                     Select Case smsCmdPacket
-                        Case EnumKMHGPSSMSCmdPacket.发信息
+                        Case EnumKMHGPSSMSCmdPacket.向车载台发送短信
                             RaiseEvent recSendMsg(entirePacket, tid, content, itcp)
-                        Case EnumKMHGPSSMSCmdPacket.设置信息
+                        Case EnumKMHGPSSMSCmdPacket.设置车载台显示屏预设短信
                             RaiseEvent recSetMsg(entirePacket, tid, content, itcp)
-                        Case EnumKMHGPSSMSCmdPacket.设置电话
+                        Case EnumKMHGPSSMSCmdPacket.设置车载台预设电话列表
                             RaiseEvent recSetPhone(entirePacket, tid, content, itcp)
                         Case Else
                     End Select
@@ -426,10 +426,10 @@ Public Class ClassIxveVioGpsTrans
                         Case EnumKMHGPSCmdCmdPacket.查询位置
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             RaiseEvent recQueryPosition(entirePacket, tid, itcp)
-                        Case EnumKMHGPSCmdCmdPacket.重置终端
+                        Case EnumKMHGPSCmdCmdPacket.车载台复位
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             RaiseEvent recResetTerminal(entirePacket, tid, itcp)
-                        Case EnumKMHGPSCmdCmdPacket.重置终端记忆
+                        Case EnumKMHGPSCmdCmdPacket.车载台缓冲区复位
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             RaiseEvent recResetTerminalMemory(entirePacket, tid, itcp)
                         Case 52
@@ -456,18 +456,19 @@ Public Class ClassIxveVioGpsTrans
                         Case EnumKMHGPSCmdCmdPacket.断油
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             RaiseEvent recBreakOil(entirePacket, tid, itcp)
-                        Case EnumKMHGPSCmdCmdPacket.解除报警
+                        Case EnumKMHGPSCmdCmdPacket.解除抢劫报警
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             RaiseEvent recRelieveAlarm(entirePacket, tid, itcp)
-                        ' VB Select Case does not fall through, so these empty cases and case 16
-                        ' raise no event. Only 停止追踪 itself reaches recStopPosition.
-                        Case EnumKMHGPSCmdCmdPacket.连续追踪On
-                        Case EnumKMHGPSCmdCmdPacket.连续追踪Off
-                        Case EnumKMHGPSCmdCmdPacket.连续追踪开关查询
-                        Case EnumKMHGPSCmdCmdPacket.停止追踪
+                        ' VB Select Case does not fall through, so case 16 raises no event. Only
+                        ' 停止查询 itself reaches recStopPosition.
+                        ' 命令表(EnumKMHGPSCmdCmdPacket)中没有连续追踪命令，以下三项不参与编译:
+                        'Case EnumKMHGPSCmdCmdPacket.连续追踪On
+                        'Case EnumKMHGPSCmdCmdPacket.连续追踪Off
+                        'Case EnumKMHGPSCmdCmdPacket.连续追踪开关查询
+                        Case EnumKMHGPSCmdCmdPacket.停止查询
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             RaiseEvent recStopPosition(entirePacket, tid, itcp)
-                        Case EnumKMHGPSCmdCmdPacket.出油
+                        Case EnumKMHGPSCmdCmdPacket.通油
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             RaiseEvent recGiveOil(entirePacket, tid, itcp)
                     End Select

@@ -273,7 +273,7 @@ Public Class ClassLocInfoManager
         If s.Length >= length Then
             Return s
         End If
-        Return StrDup(length - s.Length, "0") & s
+        Return Strings.StrDup(length - s.Length, "0") & s
     End Function
 
     ''' <summary>

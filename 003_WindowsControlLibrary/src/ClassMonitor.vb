@@ -123,7 +123,7 @@ Public Class ClassMonitor
     ''' </summary>
     Public Function GetVehicleFromStr(ByVal myStr() As String, ByVal vehicleList As Hashtable) As Boolean
         Try
-            Dim vi As ClassVehicleInfo = GetVehicleInfoByTId(myStr(3), vehicleList)
+            Dim vi As ClassVehicleInfo = vehicleList(myStr(3))
             If vi Is Nothing Then
                 Return False
             End If

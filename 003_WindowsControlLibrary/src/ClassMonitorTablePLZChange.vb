@@ -151,7 +151,7 @@ Public Class ClassMonitorTablePLZChange
                         ' A row whose oprState is none of these three values raises no event. It
                         ' is still logged and deleted with the rest.
                         Select Case CType(mml.DbOprState, EnumDatabaseOprState)
-                            Case EnumDatabaseOprState.修改
+                            Case EnumDatabaseOprState.更新
                                 RaiseEvent PointsTableUpdateEvent(sender, e, mml)
                             Case EnumDatabaseOprState.删除
                                 RaiseEvent PointsTableDeleteEvent(sender, e, mml)
@@ -196,7 +196,7 @@ Public Class ClassMonitorTablePLZChange
                     For Each mmlAlertSet As ClassZoneAlertSet In mmlAlertSetList
 
                         Select Case CType(mmlAlertSet.OprState, EnumDatabaseOprState)
-                            Case EnumDatabaseOprState.修改
+                            Case EnumDatabaseOprState.更新
                                 RaiseEvent PointsAlertSetTableUpdateEvent(sender, e, mmlAlertSet)
                             Case EnumDatabaseOprState.删除
                                 RaiseEvent PointsAlertSetTableDeleteEvent(sender, e, mmlAlertSet)
@@ -227,7 +227,7 @@ Public Class ClassMonitorTablePLZChange
                 If roadList.Count > 0 Then
                     For Each road As Mapx.MMLine In roadList
                         Select Case CType(road.DbOprState, EnumDatabaseOprState)
-                            Case EnumDatabaseOprState.修改
+                            Case EnumDatabaseOprState.更新
                                 RaiseEvent roadTableUpdateEvent(sender, e, road)
                             Case EnumDatabaseOprState.删除
                                 RaiseEvent roadTableDeleteEvent(sender, e, road)
@@ -258,7 +258,7 @@ Public Class ClassMonitorTablePLZChange
                 If roadAlertSetList.Count > 0 Then
                     For Each road As ClassZoneAlertSet In roadAlertSetList
                         Select Case CType(road.OprState, EnumDatabaseOprState)
-                            Case EnumDatabaseOprState.修改
+                            Case EnumDatabaseOprState.更新
                                 RaiseEvent roadAlertSetTableUpdateEvent(sender, e, road)
                             Case EnumDatabaseOprState.删除
                                 RaiseEvent roadAlertSetTableDeleteEvent(sender, e, road)
@@ -307,7 +307,7 @@ Public Class ClassMonitorTablePLZChange
                 If tangCiSetList.Count > 0 Then
                     For Each tangCiSet As ClassTangCiSet In tangCiSetList
                         Select Case CType(tangCiSet.oprState, EnumDatabaseOprState)
-                            Case EnumDatabaseOprState.修改
+                            Case EnumDatabaseOprState.更新
                                 RaiseEvent tangCiSetTableModifyEvent(sender, e, tangCiSet)
                             Case EnumDatabaseOprState.删除
                                 RaiseEvent tangCiSetTableDeleteEvent(sender, e, tangCiSet)
@@ -340,7 +340,7 @@ Public Class ClassMonitorTablePLZChange
                 If mmlZoneAlertSetList.Count > 0 Then
                     For Each mmlZoneAlertSet As ClassZoneAlertSet In mmlZoneAlertSetList
                         Select Case CType(mmlZoneAlertSet.OprState, EnumDatabaseOprState)
-                            Case EnumDatabaseOprState.修改
+                            Case EnumDatabaseOprState.更新
                                 RaiseEvent zoneAlertSetTableUpdateEvent(sender, e, mmlZoneAlertSet)
                             Case EnumDatabaseOprState.删除
                                 RaiseEvent zoneAlertSetTableDeleteEvent(sender, e, mmlZoneAlertSet)
@@ -370,7 +370,7 @@ Public Class ClassMonitorTablePLZChange
                     For Each zone As Mapx.MMLine In zoneList
 
                         Select Case CType(zone.DbOprState, EnumDatabaseOprState)
-                            Case EnumDatabaseOprState.修改
+                            Case EnumDatabaseOprState.更新
                                 RaiseEvent zoneTableUpdateEvent(sender, e, zone)
                             Case EnumDatabaseOprState.删除
                                 RaiseEvent zoneTableDeleteEvent(sender, e, zone)
@@ -399,7 +399,7 @@ Public Class ClassMonitorTablePLZChange
                 If croList.Count > 0 Then
                     For Each cro As ClassRoadOrders In croList
                         Select Case CType(cro.oprState, EnumDatabaseOprState)
-                            Case EnumDatabaseOprState.修改
+                            Case EnumDatabaseOprState.更新
                                 RaiseEvent roadOrdersTableUpdateEvent(sender, e, cro)
                             Case EnumDatabaseOprState.删除
                                 RaiseEvent roadOrdersTableDeleteEvent(sender, e, cro)

@@ -130,11 +130,11 @@ Public Class ClassMonitorTableTaxiChange
                         ' Rows in any other state raise no event, but they are still logged and
                         ' deleted below.
                         Select Case zone.DbOprState
-                            Case EnumDatabaseOprState.Update
+                            Case EnumDatabaseOprState.更新
                                 RaiseEvent zoneTableUpdateEvent(sender, e, zone)
-                            Case EnumDatabaseOprState.Delete
+                            Case EnumDatabaseOprState.删除
                                 RaiseEvent zoneTableDeleteEvent(sender, e, zone)
-                            Case EnumDatabaseOprState.Add
+                            Case EnumDatabaseOprState.添加
                                 RaiseEvent zoneTableAddEvent(sender, e, zone)
                         End Select
                         My.Application.Log.WriteEntry(String.Format("{0},{1}", zone.infoName, [Enum].GetName(GetType(EnumDatabaseOprState), zone.DbOprState)))

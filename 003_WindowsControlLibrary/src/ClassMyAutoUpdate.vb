@@ -2,7 +2,11 @@ Imports System.Net
 Imports System.IO
 
 Public Class ClassMyAutoUpdate
-    Private myFtpBase As String = "ftp://updates.example/"
+    ''' <summary>
+    ''' 升级文件所在的FTP目录，可改到别的服务（例如本机的替身）
+    ''' </summary>
+    Public Shared Property FtpBase As String = "ftp://updates.example/"
+    Private myFtpBase As String = FtpBase
     Private logRef As New RichTextBox
 
     Public Sub WriteLog(ByVal s As Object)

@@ -120,7 +120,7 @@ Public Class ClassNormalGate
             If sa(0).Length = 0 Then Exit Sub
             If sa.Length < 3 Then Exit Sub
             ' Implicit conversion: a non-numeric csn throws and the command is dropped without
-            ' ack. Example: "position,12,1234567" gives csn 12 and tid "1234567".
+            ' ack. Example: "cmdposition,12,1234567" gives csn 12 and tid "1234567".
             Dim csn As Integer = sa(1)
             Dim tid As String = sa(2)
             If Not ISValideTerminalID(tid, tidLen, isNumberic) Then Exit Sub
@@ -147,13 +147,13 @@ Public Class ClassNormalGate
             End If
             ' Commands that never assign ack still raise RecCommCmdAck, with AckInfo.None.
             ' Among them are the voice commands, cmdComOilSet, CmdVinfo, cmdvehicle, cmdipt
-            ' and cmdVdvAdv.
+            ' and cmdVoiceAdv.
             Dim ack As AckInfo = AckInfo.None
             ' sm is disposed as soon as RecCommCmdAck returns, so handlers must not keep it
             ' beyond that event.
             Using sm As New ClassSendMsg
                 With sm
-                    ' Example: "position,12,1234567" is stored as "position//12//1234567".
+                    ' Example: "cmdposition,12,1234567" is stored as "cmdposition//12//1234567".
                     ' Semicolons are already gone at this point.
                     .MySendInfoSeq = para.Replace(",", "//")
                     ' Arguments are converted implicitly to each event's parameter types. A
@@ -161,38 +161,38 @@ Public Class ClassNormalGate
                     ' fit, such as 300 for a Byte, throws an overflow. Both drop the command
                     ' without ack.
                     Select Case cmd
-                        Case EnumCommCmd.SetListenChannel
+                        Case EnumCommCmd.cmdVoiceModiLtnChn
                             RaiseEvent RecCommCmdVoiceModiListenChannel(sa, ti, sa(3))
-                        Case EnumCommCmd.ChangeChannelLock
+                        Case EnumCommCmd.cmdVoiceModiLckSta
                             ' String to Boolean accepts "True" or "False", or a number where
                             ' nonzero means True.
                             RaiseEvent RecCommCmdVoiceModiChannelLockStatus(sa, ti, sa(3))
-                        Case EnumCommCmd.ControlMediaMode
+                        Case EnumCommCmd.cmdVoiceOpenClose
                             RaiseEvent RecCommCmdVoiceOpenCloseMode(sa, ti, sa(3))
-                        Case EnumCommCmd.SetSpeakChannel
+                        Case EnumCommCmd.cmdVoiceModiSpkChn
                             RaiseEvent RecCommCmdVoiceModiSpeakChannel(sa, ti, sa(3))
-                        Case EnumCommCmd.ModifyVoiceServer
+                        Case EnumCommCmd.cmdVoiceModiSvr
                             ' The port must fit UInt16 (0 to 65535). A larger value throws,
                             ' and the command is dropped.
                             RaiseEvent RecCommCmdVoiceModiServer(sa, ti, sa(3), sa(4))
-                        Case EnumCommCmd.QueryArg
+                        Case EnumCommCmd.cmdVoiceQryPara
                             RaiseEvent RecCommCmdVoiceQueryPara(sa, ti)
-                        Case EnumCommCmd.ControlEquipments
+                        Case EnumCommCmd.cmdctrequ
                             RaiseEvent RecCommCmdControlEquipment(sa, ti, sa(3), sa(4), sa(5), sa(6))
                         Case EnumCommCmd.Cmdcorrecttime
                             ' sa(3) selects the sub-mode. A value matching no case raises no
                             ' event but still acknowledges with the value set below.
                             Dim cmdt As EnumCmdCorrectTimeMode = sa(3)
                             Select Case cmdt
-                                Case EnumCmdCorrectTimeMode.SetOrQueryWorkTime
+                                Case EnumCmdCorrectTimeMode.校时
                                     Dim cmdts As EnumCmdCorrectTimeMode0 = sa(4)
                                     Select Case cmdts
-                                        Case EnumCmdCorrectTimeMode0.Query
+                                        Case EnumCmdCorrectTimeMode0.查询时间
                                             RaiseEvent RecCommCmdQueryTime(sa, ti)
-                                        Case EnumCmdCorrectTimeMode0.Set
+                                        Case EnumCmdCorrectTimeMode0.校正时间
                                             RaiseEvent RecCommCmdCorrectTime(sa, ti)
                                     End Select
-                                Case EnumCmdCorrectTimeMode.SetWorkDay
+                                Case EnumCmdCorrectTimeMode.设置工作日作息时间表
                                     ' actionStart is passed as the subMode argument of the
                                     ' event. sa(6) is the text given to
                                     ' ConvertHexStringToArray1.
@@ -202,7 +202,7 @@ Public Class ClassNormalGate
                                     Dim byts() As Byte = ConvertHexStringToArray1(str)
 
                                     RaiseEvent RecCommCmdSetWorkDayFor3Y(sa, ti, cmdt, actionStart, workDay, byts)
-                                Case EnumCmdCorrectTimeMode.SetWorkTime
+                                Case EnumCmdCorrectTimeMode.设置追踪器工作模式
                                     ' Rejoins every field from sa(3) onward, the mode field
                                     ' included, so commas inside the work-time data survive
                                     ' the split. Example: fields "m","0800","1800" become
@@ -221,23 +221,23 @@ Public Class ClassNormalGate
                             ' ack code.
                             ack = EnumCommCmd.Cmdcorrecttime
 
-                        Case EnumCommCmd.oilom
+                        Case EnumCommCmd.cmdoilom
                             Dim oom As String = sa(3)
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdOilOm(sa, ti, oom)
                                 ack = AckInfo.cmdoilom
                             End If
-                        Case EnumCommCmd.position
+                        Case EnumCommCmd.cmdposition
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdPosition(sa, ti)
                                 ack = AckInfo.AckPositionOk
                             End If
-                        Case EnumCommCmd.comcontrol
+                        Case EnumCommCmd.cmdcomctrl
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdComCtrl(sa, ti, sa(3), sa(4))
                                 ack = AckInfo.ackComControl
                             End If
-                        Case EnumCommCmd.interval
+                        Case EnumCommCmd.cmdinterval
                             If Not ti Is Nothing Then
                                 ' Defaults used when the optional trailing fields are absent.
                                 ' With exactly eight fields only sa(7) overrides its default;
@@ -257,17 +257,17 @@ Public Class ClassNormalGate
                                 RaiseEvent RecCommCmdInterval(sa, ti, sa(3), sa(4), sa(5), driverNotLoginInterval, emergencyInterval, heartInterval)
                                 ack = AckInfo.AckIntervalOk
                             End If
-                        Case EnumCommCmd.update
+                        Case EnumCommCmd.cmdupdate
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdUpdate(sa, ti)
                                 ack = AckInfo.cmdupdate
                             End If
-                        Case EnumCommCmd.accalert
+                        Case EnumCommCmd.cmdaccalert
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdAccAlert(sa, ti, sa(3))
                                 ack = AckInfo.AckAccAlertOk
                             End If
-                        Case EnumCommCmd.modifyip
+                        Case EnumCommCmd.cmdmodifyip
                             If Not ti Is Nothing Then
                                 Dim newip As String = sa(3)
                                 Dim newPort As Integer = 0
@@ -283,7 +283,7 @@ Public Class ClassNormalGate
                                 RaiseEvent RecCommCmdModifyIp(sa, ti, newip, newPort)
                                 ack = AckInfo.AckModifyIPOk
                             End If
-                        Case EnumCommCmd.modifyid
+                        Case EnumCommCmd.cmdmodifyid
                             If Not ti Is Nothing Then
                                 Dim newid As String = sa(3)
                                 ' An empty ID field leaves without any ack event, like an
@@ -296,23 +296,23 @@ Public Class ClassNormalGate
                                 RaiseEvent RecCommCmdModifyId(sa, ti, newid)
                                 ack = AckInfo.AckModifyIdOk
                             End If
-                        Case EnumCommCmd.cancelalert
+                        Case EnumCommCmd.cmdcancelalert
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdCancelAlert(sa, ti)
                                 ack = AckInfo.AckCancelAlertOk
                             End If
-                        Case EnumCommCmd.stopalert
+                        Case EnumCommCmd.cmdstopalert
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdStopAlert(sa, ti, sa(3), sa(4))
                                 ack = AckInfo.AckStopAlertOk
                             End If
-                        Case EnumCommCmd.drivelongtimealert
+                        Case EnumCommCmd.cmddltalert
                             If Not ti Is Nothing Then
                                 Dim mode As EnumDriveLongTimeAlertOprMode = sa(3)
                                 RaiseEvent RecCommCmdDLTAlert(sa, ti, mode, sa(4), sa(5))
                                 ack = AckInfo.AckDriveLongTimeAlertOk
                             End If
-                        Case EnumCommCmd.lowspeedalert
+                        Case EnumCommCmd.cmdlowspdalert
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdLowSpdAlert(sa, ti, sa(3), sa(4))
                                 ack = AckInfo.AckLowSpdAlertOk
@@ -331,12 +331,12 @@ Public Class ClassNormalGate
 
                                 ack = AckInfo.AckSendMsgOk
                             End If
-                        Case EnumCommCmd.ControlDistance
+                        Case EnumCommCmd.cmddistance
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdDistance(sa, ti, sa(3), sa(4))
                                 ack = AckInfo.AckDistanceOk
                             End If
-                        Case EnumCommCmd.SetDistance
+                        Case EnumCommCmd.cmdsetdis
                             If Not ti Is Nothing Then
                                 ' The three extra distances default to 200 unless at least
                                 ' eight fields are present; then they come from sa(5) to
@@ -352,12 +352,12 @@ Public Class ClassNormalGate
                                 RaiseEvent RecCommCmdSetDistance(sa, ti, sa(3), driverNotLoginDistance, sleepDistance, emergencyDistance)
                                 ack = AckInfo.AckCmdSetDistance
                             End If
-                        Case EnumCommCmd.settinggaizhuanlight
+                        Case EnumCommCmd.cmdcut
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdCut(sa, ti, sa(3))
                                 ack = AckInfo.AckCutOk
                             End If
-                        Case EnumCommCmd.overspeed
+                        Case EnumCommCmd.cmdoverspeed
                             If Not ti Is Nothing Then
                                 ' The duration defaults to 180 when only the speed field is
                                 ' given.
@@ -368,24 +368,24 @@ Public Class ClassNormalGate
                                 RaiseEvent RecCommCmdOverspeed(sa, ti, sa(3), continueTime)
                                 ack = AckInfo.AckOverspeedOk
                             End If
-                        Case EnumCommCmd.overspeedtips
+                        Case EnumCommCmd.cmdostips
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdOverspeedTips(sa, ti, sa(3))
                                 ' This shares AckOverspeedOk with overspeed, so the ack alone
                                 ' cannot tell the two commands apart.
                                 ack = AckInfo.AckOverspeedOk
                             End If
-                        Case EnumCommCmd.setmode
+                        Case EnumCommCmd.cmdmodeselect
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdModeSelect(sa, ti, sa(3), sa(4))
                                 ack = AckInfo.AckModeSelectOk
                             End If
-                        Case EnumCommCmd.cmdset
+                        Case EnumCommCmd.cmdphoneset
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdPhoneSet(sa, ti, sa(3), sa(4), sa(5))
                                 ack = AckInfo.AckPhoneSetOk
                             End If
-                        Case EnumCommCmd.ledOpenClose
+                        Case EnumCommCmd.cmdledopenclose
                             If Not ti Is Nothing Then
                                 ' String plus number adds numerically, so the field is shifted
                                 ' by one before it becomes EnumSetModePara. Example: "0"
@@ -395,29 +395,29 @@ Public Class ClassNormalGate
                                 RaiseEvent RecCommCmdLedOpenClose(sa, ti, openOrClose)
                                 ack = AckInfo.AckLedOpenCloseOk
                             End If
-                        Case EnumCommCmd.msgboxdelete
+                        Case EnumCommCmd.cmdledmsgboxdelete
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdlEDMsgBoxDelete(sa, ti)
                                 ack = AckInfo.AckLedMsgBoxDeleteOk
                             End If
-                        Case EnumCommCmd.edtime
+                        Case EnumCommCmd.cmdledtime
                             If Not ti Is Nothing Then
                                 ' Sends the gateway's local clock, not a field of the command.
                                 RaiseEvent RecCommCmdlEDTime(sa, ti, Now)
                                 ack = AckInfo.AckLedTimeOk
                             End If
-                        Case EnumCommCmd.edlight
+                        Case EnumCommCmd.cmdledlight
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdlEDLight(sa, ti, sa(3))
                                 ack = AckInfo.AckLedLightOk
                             End If
-                        Case EnumCommCmd.edalert
-                        Case EnumCommCmd.listen
+                        ' cmdledalert (edalert) is handled below with the LED alert ack
+                        Case EnumCommCmd.cmdlisten
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdListen(sa, ti, sa(3), sa(4))
                                 ack = AckInfo.AckListenOk
                             End If
-                        Case EnumCommCmd.OilAlert
+                        Case EnumCommCmd.cmdoilalert
                             If Not ti Is Nothing Then
                                 ' The field order is reversed against the event: sa(4) is the
                                 ' continue time, sa(3) is the alert value and sa(5) is the
@@ -425,32 +425,32 @@ Public Class ClassNormalGate
                                 RaiseEvent RecCommCmdOilAlert(sa, ti, sa(4), sa(3), sa(5))
                                 ack = AckInfo.AckOilAlertOk
                             End If
-                        Case EnumCommCmd.reset
+                        Case EnumCommCmd.cmdreset
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdReset(sa, ti)
                                 ack = AckInfo.AckResetOk
                             End If
-                        Case EnumCommCmd.query
+                        Case EnumCommCmd.cmdquery
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdQuery(sa, ti, sa(3))
                                 ack = AckInfo.AckQueryOk
                             End If
-                        Case EnumCommCmd.sleep
+                        Case EnumCommCmd.cmdsleep
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdSleep(sa, ti, sa(3))
                                 ack = AckInfo.AckSleepOk
                             End If
-                        Case EnumCommCmd.setjzarea
+                        Case EnumCommCmd.cmdjzarea
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdJZArea(sa, ti, sa(3))
                                 ack = AckInfo.AckJZAreaOk
                             End If
-                        Case EnumCommCmd.takephoto
+                        Case EnumCommCmd.cmdtakephoto
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdTakePhoto(sa, ti, sa(3), sa(4), sa(5))
                                 ack = AckInfo.AckTakePhotoOk
                             End If
-                        Case EnumCommCmd.atpset
+                        Case EnumCommCmd.cmdatpopen
                             If Not ti Is Nothing Then
                                 ' sa(3) chooses the action: 0, 1 and 2 map to the three
                                 ' members below. Any other value leaves actiont at the enum's
@@ -469,30 +469,30 @@ Public Class ClassNormalGate
                                 RaiseEvent RecCommCmdAutoTakePhotoSet(sa, ti, actiont, sa(4), sa(5), sa(6), sa(7), sa(8))
                                 ack = AckInfo.AckAtpSetOk
                             End If
-                        Case EnumCommCmd.setmsgtransmit
+                        Case EnumCommCmd.cmdmsg
                             If Not ti Is Nothing Then
                                 Dim action As EnumMsgOprMode = sa(3)
                                 RaiseEvent RecCommCmdMsgTransMit(sa, ti, action)
                                 ack = AckInfo.AckMsgOk
                             End If
-                        Case EnumCommCmd.posforMobile
+                        Case EnumCommCmd.cmdpos
                             If Not ti Is Nothing Then
                                 ' Exit Sub leaves before the ack fields are set, so
-                                ' posforMobile and posForMobileXin never raise RecCommCmdAck.
+                                ' cmdpos and cmdposxin never raise RecCommCmdAck.
                                 ' sm is still disposed by Using.
                                 My.Application.Log.WriteEntry(String.Format("向终端：{0},地址：{1},电话：{2}", ti.terminalID, sa(3), sa(4)))
                                 RaiseEvent RecCommCmdPosForMobile(sa, ti, sa(3), sa(4))
                                 ack = AckInfo.AckGetPosForMobile
                                 Exit Sub
                             End If
-                        Case EnumCommCmd.posForMobileXin
+                        Case EnumCommCmd.cmdposxin
                             If Not ti Is Nothing Then
                                 My.Application.Log.WriteEntry(String.Format("向终端：{0},地址：{1},电话：{2}", ti.terminalID, sa(3), sa(4)))
                                 RaiseEvent RecCommCmdPosForMobileXin(sa, ti, sa(3), sa(4))
                                 ack = AckInfo.AckGetPosForMobile
                                 Exit Sub
                             End If
-                        Case EnumCommCmd.cmddefaultTts
+                        Case EnumCommCmd.cmddfttts
                             If Not ti Is Nothing Then
                                 ' ptName comes from sa(5); sa(4) is not passed on.
                                 RaiseEvent RecCommCmdDftTTS(sa, ti, sa(3), sa(5))
@@ -522,12 +522,12 @@ Public Class ClassNormalGate
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommVinfo(sa, ti)
                             End If
-                        Case EnumCommCmd.LedAlert
+                        Case EnumCommCmd.cmdledalert
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommLedAlert(sa, ti)
                                 ack = AckInfo.AckLedAlertOk
                             End If
-                        Case EnumCommCmd.cmdguaidian
+                        Case EnumCommCmd.cmdgdian
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCommCmdGuaiDian(sa, ti, sa(3))
                                 ack = AckInfo.cmdgdian
@@ -552,7 +552,7 @@ Public Class ClassNormalGate
                                 RaiseEvent RecCmdOKNavi(sa, ti, sa(3), sa(4))
                                 ack = AckInfo.cmdoknavi
                             End If
-                        Case EnumCommCmd.cmdshakealert
+                        Case EnumCommCmd.cmdsetshakealert
                             If Not ti Is Nothing Then
                                 RaiseEvent RecCmdShakeAlert(sa, ti, sa(3), sa(4), sa(5), sa(6), sa(7), sa(8))
                                 ack = AckInfo.cmdshakealert
@@ -562,7 +562,7 @@ Public Class ClassNormalGate
                                 RaiseEvent RecCmdSetLtInterval(sa, ti, sa(3), sa(4), sa(5))
                                 ack = AckInfo.cmdsetltinterval
                             End If
-                        Case EnumCommCmd.cmdnavi
+                        Case EnumCommCmd.naviroute
                             If Not ti Is Nothing Then
                                 Dim jsonStr As String = sa(3)
                                 Dim mml As New Mapx.MMLine
@@ -585,7 +585,7 @@ Public Class ClassNormalGate
                                 RaiseEvent RecCmdTaxiFeeSet(Me, ti, taxifeeSet)
                                 ack = AckInfo.cmdTaxiFeeSet
                             End If
-                        Case EnumCommCmd.cmdVdvAdv
+                        Case EnumCommCmd.cmdVoiceAdv
                             Dim advType As EnumAdvType = sa(3)
                             ' Fields 4 and 5 are Base64. Its alphabet has no commas or
                             ' semicolons, so the content survives the split.

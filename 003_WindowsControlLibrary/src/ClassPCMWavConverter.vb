@@ -1,5 +1,5 @@
 ''' <summary>
-''' Builds and parses the 44-byte WAV header for 16-bit mono PCM at 8000 Hz. The header values of
+''' Builds and parses the 44-byte WAV header (numbers little-endian, as RIFF requires) for 16-bit mono PCM at 8000 Hz. The header values of
 ''' the last call stay in the properties.
 ''' </summary>
 Public Class ClassPCMWavConverter
@@ -65,18 +65,18 @@ Public Class ClassPCMWavConverter
             With Me
                 Dim index As Integer = 0
                 Array.Copy(dataBuff, index, .riff, 0, 4) : index += 4
-                .file_len = GetInt32FromByteArray(dataBuff, index) : index += 4
+                .file_len = GetInt32FromByteArrayL(dataBuff, index) : index += 4
                 Array.Copy(dataBuff, index, .wave, 0, 4) : index += 4
                 Array.Copy(dataBuff, index, .fmt, 0, 4) : index += 4
-                .NI1 = GetInt32FromByteArray(dataBuff, index) : index += 4
-                .format_type = GetShortFromByteArray(dataBuff, index) : index += 2
-                .channels = GetShortFromByteArray(dataBuff, index) : index += 2
-                .frequency = GetInt32FromByteArray(dataBuff, index) : index += 4
-                .trans_speed = GetInt32FromByteArray(dataBuff, index) : index += 4
-                .dataBlock = GetShortFromByteArray(dataBuff, index) : index += 2
-                .sample_bits = GetShortFromByteArray(dataBuff, index) : index += 2
+                .NI1 = GetInt32FromByteArrayL(dataBuff, index) : index += 4
+                .format_type = GetShortFromByteArrayL(dataBuff, index) : index += 2
+                .channels = GetShortFromByteArrayL(dataBuff, index) : index += 2
+                .frequency = GetInt32FromByteArrayL(dataBuff, index) : index += 4
+                .trans_speed = GetInt32FromByteArrayL(dataBuff, index) : index += 4
+                .dataBlock = GetShortFromByteArrayL(dataBuff, index) : index += 2
+                .sample_bits = GetShortFromByteArrayL(dataBuff, index) : index += 2
                 Array.Copy(dataBuff, index, .dataFlag, 0, 4) : index += 4
-                .wav_len = GetInt32FromByteArray(dataBuff, index) : index += 4
+                .wav_len = GetInt32FromByteArrayL(dataBuff, index) : index += 4
                 Dim pcmData(.wav_len - 1) As Byte
                 Array.Copy(dataBuff, index, pcmData, 0, pcmData.Length)
                 Return pcmData
@@ -119,27 +119,27 @@ Public Class ClassPCMWavConverter
 
                 Dim index As Integer = 0
                 Array.Copy(.riff, 0, dataBuff, index, .riff.Length) : index += .riff.Length
-                Dim value As Byte() = ConvertInt32ToArray(.file_len)
+                Dim value As Byte() = BitConverter.GetBytes(.file_len)
                 Array.Copy(value, 0, dataBuff, index, value.Length) : index += value.Length
                 Array.Copy(.wave, 0, dataBuff, index, .wave.Length) : index += .wave.Length
                 Array.Copy(.fmt, 0, dataBuff, index, .fmt.Length) : index += .fmt.Length
-                value = ConvertInt32ToArray(.NI1)
+                value = BitConverter.GetBytes(.NI1)
                 Array.Copy(value, 0, dataBuff, index, value.Length) : index += value.Length
-                value = ConvertShortToArray(.format_type)
+                value = BitConverter.GetBytes(.format_type)
                 Array.Copy(value, 0, dataBuff, index, value.Length) : index += value.Length
 
-                value = ConvertShortToArray(.channels)
+                value = BitConverter.GetBytes(.channels)
                 Array.Copy(value, 0, dataBuff, index, value.Length) : index += value.Length
-                value = ConvertInt32ToArray(.frequency)
+                value = BitConverter.GetBytes(.frequency)
                 Array.Copy(value, 0, dataBuff, index, value.Length) : index += value.Length
-                value = ConvertInt32ToArray(.trans_speed)
+                value = BitConverter.GetBytes(.trans_speed)
                 Array.Copy(value, 0, dataBuff, index, value.Length) : index += value.Length
-                value = ConvertShortToArray(.dataBlock)
+                value = BitConverter.GetBytes(.dataBlock)
                 Array.Copy(value, 0, dataBuff, index, value.Length) : index += value.Length
-                value = ConvertShortToArray(.sample_bits)
+                value = BitConverter.GetBytes(.sample_bits)
                 Array.Copy(value, 0, dataBuff, index, value.Length) : index += value.Length
                 Array.Copy(.dataFlag, 0, dataBuff, index, .dataFlag.Length) : index += .dataFlag.Length
-                value = ConvertInt32ToArray(.wav_len)
+                value = BitConverter.GetBytes(.wav_len)
                 Array.Copy(value, 0, dataBuff, index, value.Length) : index += value.Length
 
                 Return dataBuff

@@ -420,15 +420,15 @@ Public Class ClassQJLedManager
 
             Select Case cmdType
                 ' Commands with empty arms are accepted and ignored.
-                Case EnumQJLEDCmd.GPS平台发送登录结果到LED平台
+                Case EnumQJLEDCmd.LED平台申请登录回复
 
-                Case EnumQJLEDCmd.GPS平台发送登录结果到LED平台的ACK
+                Case EnumQJLEDCmd.LED平台申请登录回复
 
                 Case EnumQJLEDCmd.GPS平台返回在线车辆列表给LED平台
 
                 Case EnumQJLEDCmd.GPS平台收到透传数据给LED平台
 
-                Case EnumQJLEDCmd.GPS平台发送透传命令给LED平台
+                Case EnumQJLEDCmd.GPS平台收到透传数据给LED平台的确认
                     index = 0
                     ' The first four content bytes are the BCD terminal id. The array is then
                     ' reused for the rest of the content, which is the payload. Content shorter
@@ -442,7 +442,7 @@ Public Class ClassQJLedManager
                     RaiseEvent QJLed_TransLedDataToLEDSERVERACK(sender, tId, tbaryId, itcp)
                 Case EnumQJLEDCmd.GPS平台收到透传数据给LED平台的确认
 
-                Case EnumQJLEDCmd.LED平台发送在线车辆列表确认
+                Case EnumQJLEDCmd.GPS平台返回在线车辆列表给LED平台的回复
                     index = 0
                     Dim username As Byte() = New Byte(3) {}
                     Array.Copy(pContent, index, username, 0, username.Length)
@@ -465,7 +465,7 @@ Public Class ClassQJLedManager
                     RaiseEvent QJled_RecGetAccOnListFromLedServer(sender, itcp)
                 Case EnumQJLEDCmd.LED平台发送ACCON请求的回复
 
-                Case EnumQJLEDCmd.LED平台发送心跳包
+                Case EnumQJLEDCmd.LED平台发送的心跳包
                     index = 0
                     Dim username As Byte() = New Byte(3) {}
                     ' The four bytes are not used. Content shorter than four bytes throws, and
@@ -481,7 +481,7 @@ Public Class ClassQJLedManager
                     Array.Resize(tbaryId, pContent.Length - tbaryId.Length)
                     Array.Copy(pContent, index, tbaryId, 0, tbaryId.Length)
                     RaiseEvent QJLed_RecLedDataFromLedServer(sender, tId, tbaryId, itcp)
-                Case EnumQJLEDCmd.LED平台发送GPS透传命令的确认
+                Case EnumQJLEDCmd.LED平台发送透传命令给GPS确认
 
                 Case EnumQJLEDCmd.LED平台获取在线车辆列表
                     index = 0

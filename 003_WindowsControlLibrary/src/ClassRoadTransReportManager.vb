@@ -186,7 +186,7 @@ Public Class ClassRoadTransReportManager
                             sheet.Cell(nowLine, nowIdx).Value = "--"
                         End If
                         nowIdx += 1
-                        sheet.Cell(nowLine, nowIdx).DataType = XLCellValues.Text
+                        sheet.Cell(nowLine, nowIdx).DataType = XLDataType.Text
                         sheet.Cell(nowLine, nowIdx).Value = ConvertSecondToHourStrChinese(CInt(pt.BeginRegion.StayTime))
                         If pt.BeginRegion.LastIsInZone Then
                             sheet.Cell(nowLine, nowIdx).Value = ""
@@ -202,7 +202,7 @@ Public Class ClassRoadTransReportManager
                             sheet.Cell(nowLine, nowIdx).Value = "--"
                         End If
                         nowIdx += 1
-                        sheet.Cell(nowLine, nowIdx).DataType = XLCellValues.Text
+                        sheet.Cell(nowLine, nowIdx).DataType = XLDataType.Text
                         sheet.Cell(nowLine, nowIdx).Value = ConvertSecondToHourStrChinese(CInt(CLng(pt.DstRegion.StayTime) \ 60))
                         If pt.DstRegion.LastIsInZone Then
                             sheet.Cell(nowLine, nowIdx).Value = ""

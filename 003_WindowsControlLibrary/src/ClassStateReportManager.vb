@@ -67,8 +67,8 @@ Public Class ClassStateReportManager
       Try
 
          Select Case sm.MyProtocolNo
-            Case ClassSendMsg.ProtolNumber.sendGpsData, ClassSendMsg.ProtolNumber.recPosData, ClassSendMsg.ProtolNumber.recCMD, _
-               ClassSendMsg.ProtolNumber.cmd
+            Case AckInfo.RecIntervalPosition, AckInfo.RecAckPosition, AckInfo.RecAckCmd, _
+               AckInfo.RecCompressPosition
                ' Work on a copy so the stored state is not the caller's object; the derived ACC,
                ' load-on and usage fields are then copied back onto the caller's message.
                Dim tmpSm As ClassSendMsg = sm.Clone

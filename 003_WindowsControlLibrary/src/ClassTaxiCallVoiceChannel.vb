@@ -150,7 +150,7 @@ Public Class ClassTaxiCallVoiceChannel
                     Select Case Me.CallSrc
                         ' The wait is twice an estimate of 3 s per voice chunk plus 5 s. For
                         ' example, 4 chunks give ((4*3)+5)*1000*2 = 34000 ms.
-                        Case EnumAccessDeviceType.E68xios, EnumAccessDeviceType.E68xAndroid
+                        Case EnumAccessDeviceType.IOS, EnumAccessDeviceType.安卓
                             overTimeTimer.Interval = (((Me.CallVoiceData.Count * 3) + 5) * 1000) * 2
                         Case Else
                             ' Other sources get a fixed wait, whatever the recording length.

@@ -88,12 +88,12 @@ Public Class ClassTaxiFeiRecordManager
                          "  TaxiFeiRecord ON Vehicle.TerminalID = TaxiFeiRecord.TID " & _
  " WHERE     (_Grouping.CenterSN = " & centersn & ") and (oprDate>='" & startTime & "' and oprDate<='" & endTime & "')"
             Dim ftbyte As Byte = ft
-            ' Only 充值 and 计费 add a feiType filter. 充值和计费, and any other value, return records of
+            ' Only 充值 and 扣费 add a feiType filter. 所有, and any other value, return records of
             ' every type.
             Select Case ft
-                Case EnumTaxiFeiType.充值, EnumTaxiFeiType.计费
+                Case EnumTaxiFeiType.充值, EnumTaxiFeiType.扣费
                     sqlStr &= " and TaxiFeiRecord.feiType=" & ftbyte
-                Case EnumTaxiFeiType.充值和计费
+                Case EnumTaxiFeiType.所有
                     '不加过滤条件 
             End Select
             '查询轿顶上下线所包含的所有车辆

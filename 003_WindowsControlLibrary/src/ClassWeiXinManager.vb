@@ -48,9 +48,9 @@ Public Class ClassWeiXinManager
             Dim iActCode As Byte = actCode
 
             Select Case actCode
-                Case EnumACKResult.ACK_ERR, EnumACKResult.ACK_OK
+                Case EnumACKResult.失败, EnumACKResult.成功_确认
                     sqlstr += " and actCode=@actCode"
-                Case EnumACKResult.UNDEF
+                Case Else
                     'do nothing
 
             End Select

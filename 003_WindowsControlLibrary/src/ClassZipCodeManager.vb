@@ -34,11 +34,11 @@ Public Class ClassZipCodeManager
             ' ignores cityName. Names are inlined with single quotes doubled.
             Dim sqltext As String = "select * from zipcode where sn in(select min(sn) from zipcode group by provincename)"
             Select Case zipType
-                Case EnumZipType.Province
+                Case EnumZipType.省
                     sqltext = "select * from zipcode where sn in(select min(sn) from zipcode group by provincename)"
-                Case EnumZipType.City
+                Case EnumZipType.市
                     sqltext = "select * from zipcode where sn in(select min(sn) from zipcode where provincename='" & Replace(provinceName, "'", "''") & "' group by cityname)"
-                Case EnumZipType.Region
+                Case EnumZipType.县
                     sqltext = "select * from zipcode where sn in(select min(sn) from zipcode where provincename='" & Replace(provinceName, "'", "''") & "' and cityname='" & Replace(cityName, "'", "''") & "' group by regionname)"
             End Select
             Dim zcList As New List(Of ClassZipCode)

@@ -9,6 +9,8 @@ Public Enum AckInfo
     RecAlert = &H17  '接收报警
     RecAckPosition = &H18 '接收应答的定位信息
     RecHistoryPosition = &H1A '接收补传定位信息
+    RecAccPosition = &H1B '接收点火定位信息
+    DisAccPosition = &H1C '接收熄火定位信息
     RecParaAnswer = 33 '接收中心设置应答及终端设置应答
     RecTerminalExtInfo = &H62  '接收终端扩展信息
     RecTerminalOffline = &H63  '接收终端离线

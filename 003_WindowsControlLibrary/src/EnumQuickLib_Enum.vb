@@ -128,6 +128,7 @@ End Enum
 Public Enum EnumClientUserType As Byte
     无 = &H0 '普通
     汇联出租车 = 1
+    出租车乘客 = 2
 End Enum
 
 ''' <summary>

@@ -142,7 +142,7 @@ Public Class GpsProtocolHandler
             ' An empty para gives a 17-byte command before framing.
             Array.Resize(para, 0)
 
-            packet = GetEscapePacket(tid, EnumXWRJCmdType.查询命令, EnumXWRJCmdSubPARA.提取版本号, para)
+            packet = GetEscapePacket(tid, EnumXWRJCmdType.参数设置与参数查询, EnumXWRJCmdSubPARA.查询版本信息, para)
 
 
             My.Application.Log.WriteEntry("SendInterval" & BitConverter.ToString(packet))
@@ -179,7 +179,7 @@ Public Class GpsProtocolHandler
             index = index + 1
             para(index) = (interval) And 255
 
-            packet = GetEscapePacket(tid, EnumXWRJCmdType.定时上传, EnumXWRJCmdSubPos.定时上传, para)
+            packet = GetEscapePacket(tid, EnumXWRJCmdType.定位监控, EnumXWRJCmdSubPos.定时监控设置, para)
 
             itcp.Send(packet)
 
@@ -236,7 +236,7 @@ Public Class GpsProtocolHandler
             '起始符 到包长
             Array.Copy(packet, 0, CrcTemp, 0, CrcTemp.Length)
 
-            tmpCrc = CRC16_CCITT(CrcTemp)
+            tmpCrc = GBPlatform.ModuleCRC16.CRC16(CrcTemp)
 
             Array.Copy(tmpCrc, 0, packet, index, 2)
 
@@ -295,7 +295,7 @@ Public Class GpsProtocolHandler
 
             Array.Copy(packet, 6, Crctemp, 0, Crctemp.Length)
 
-            tmpCrc = CRC16(Crctemp)
+            tmpCrc = GBPlatform.ModuleCRC16.CRC16(Crctemp)
 
             Array.Copy(tmpCrc, 0, packet, index, 2)
 
@@ -672,7 +672,7 @@ Public Class GpsProtocolHandler
 
                     Select Case cmd
 
-                        Case EnumXWRJCmdType.下传命令
+                        Case EnumXWRJCmdType.参数设置与参数查询
                             Dim Subcmd2 As EnumXWRJCmdSubPARA = body(index)
                             index = index + 1
 
@@ -684,11 +684,11 @@ Public Class GpsProtocolHandler
 
                             RaiseEvent recMingWenMsgPara(body, tid, seq, cmd, Subcmd2, MWPara, itcp)
 
-                        Case EnumXWRJCmdType.上传命令
+                        Case EnumXWRJCmdType.调度
 
-                        Case EnumXWRJCmdType.查询命令
+                        Case EnumXWRJCmdType.参数设置与参数查询
 
-                        Case EnumXWRJCmdType.消息命令
+                        Case EnumXWRJCmdType.定位监控
                             Dim Subcmd1 As EnumXWRJCmdSubPos = body(index)
                             index = index + 1
 
@@ -717,9 +717,9 @@ Public Class GpsProtocolHandler
                             End Select
 
 
-                        Case EnumXWRJCmdType.终端控制
+                        Case EnumXWRJCmdType.安防
 
-                        Case EnumXWRJCmdType.升级命令
+                        Case EnumXWRJCmdType.参数设置与参数查询
 
                     End Select
 
@@ -727,17 +727,17 @@ Public Class GpsProtocolHandler
 
                     Select Case cmd
 
-                        Case EnumXWRJCmdType.下传命令
+                        Case EnumXWRJCmdType.参数设置与参数查询
 
-                        Case EnumXWRJCmdType.上传命令
+                        Case EnumXWRJCmdType.调度
 
-                        Case EnumXWRJCmdType.查询命令
+                        Case EnumXWRJCmdType.参数设置与参数查询
 
-                        Case EnumXWRJCmdType.消息命令
+                        Case EnumXWRJCmdType.定位监控
 
-                        Case EnumXWRJCmdType.终端控制
+                        Case EnumXWRJCmdType.安防
 
-                        Case EnumXWRJCmdType.升级命令
+                        Case EnumXWRJCmdType.参数设置与参数查询
 
                     End Select
 

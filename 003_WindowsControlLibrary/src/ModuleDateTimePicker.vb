@@ -6,7 +6,7 @@ Module ModuleDateTimePicker
     Sub InitLoadOnDate(ByRef dateTimePickerStartTime As DateTimePicker, ByRef dateTimePickerEndTime As DateTimePicker)
         Dim intYear As Integer = Year(Now)
         Dim intMonth As Integer = Month(Now)
-        Dim intDay As Integer = Day(Now)
+        Dim intDay As Integer = DateAndTime.Day(Now)
         Dim datetemp As DateTime = New DateTime(intYear, intMonth, intDay, 8, 0, 0)
         dateTimePickerEndTime.Value = datetemp
         ' Steps back one day from today's 08:00, rolling over month and year, so 1 March gives the

@@ -631,7 +631,7 @@ Public Class ClassZoneReportManager
             While i < zrList.Count
                 Dim za As ClassZoneAlert = zrList.Item(i)
                 Select Case za.ZoneAlertType
-                    Case EnumZoneState.out
+                    Case EnumZoneState.出区域
                         ' The pairing assumes zrList alternates in and out. An out at index 0
                         ' has no predecessor, so it gets a blank ClassZoneAlert as its in
                         ' alert.
@@ -659,7 +659,7 @@ Public Class ClassZoneReportManager
                             ttt.Add(czr)
                             czr.ToString()
                         End If
-                    Case EnumZoneState.in
+                    Case EnumZoneState.入区域
                 End Select
                 za = Nothing
                 i = i + 1

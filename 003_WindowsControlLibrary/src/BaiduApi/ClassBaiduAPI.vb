@@ -13,6 +13,11 @@ Namespace BaiduApi
 ''' a worker thread. Errors are logged and swallowed.
 ''' </summary>
 Public Class ClassBaiduAPI
+    ''' <summary>
+    ''' 百度地图接口的地址，可改到别的服务（例如本机的替身）
+    ''' </summary>
+    Public Shared Property BaseUrl As String = "http://api.map.baidu.com"
+
     Public Delegate Sub recBaiduAddrEventHandler(ByVal o As Object, ByVal addr As ClassBaiduGeocoderSearchResponse, ByVal lng As Double, ByVal lat As Double)
     Public Event recBaiduAddr As recBaiduAddrEventHandler
 
@@ -24,7 +29,7 @@ Public Class ClassBaiduAPI
         Try
             CorrectLngLat(EnumIsGoogleMap.isBaiduSate, lng, lat)
             ' The query puts latitude first: lng 116.4 and lat 39.9 give location=39.9,116.4.
-            wr = WebRequest.Create(String.Format("http://api.map.baidu.com/geocoder?output=xml&location={0},{1}&key={2}", lat, lng, key))
+            wr = WebRequest.Create(String.Format(BaseUrl & "/geocoder?output=xml&location={0},{1}&key={2}", lat, lng, key))
 
             ' The array order must match the indexes GetBaiduAddrRow reads: 0 is the request and 1
             ' is the row.
@@ -65,7 +70,7 @@ Public Class ClassBaiduAPI
             dblBdLng = lng
             dblBdLat = lat
             CorrectLngLat(EnumIsGoogleMap.isBaiduSate, lng, lat)
-            wr = WebRequest.Create(String.Format("http://api.map.baidu.com/geocoder?output=xml&location={0},{1}&key={2}", lat, lng, key))
+            wr = WebRequest.Create(String.Format(BaseUrl & "/geocoder?output=xml&location={0},{1}&key={2}", lat, lng, key))
 
             ' AddressOf binds by signature to the private IAsyncResult overload of the same name.
             wr.BeginGetResponse(AddressOf GetBaiDuAddr, New Object() {wr, dblBdLng, dblBdLat})
@@ -103,7 +108,7 @@ Public Class ClassBaiduAPI
     Public Sub GetBaiduCoord(ByVal addr As String, ByVal key As String)
         Dim wr As HttpWebRequest
         Try
-            wr = WebRequest.Create(String.Format("http://api.map.baidu.com/place/v2/search?ak={1}&output=json&query={0}&scope =1&region=全国", addr, key))
+            wr = WebRequest.Create(String.Format(BaseUrl & "/place/v2/search?ak={1}&output=json&query={0}&scope =1&region=全国", addr, key))
             wr.BeginGetResponse(AddressOf GetBaiduCoord, New Object() {wr, addr})
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetBaiDuAddr")
@@ -143,7 +148,7 @@ Public Class ClassBaiduAPI
         Dim url As String
         Dim JsonRspStr As String
         Try
-            url = String.Format("http://api.map.baidu.com/location/ip?ak={0}&coor=bd09ll", key)
+            url = String.Format(BaseUrl & "/location/ip?ak={0}&coor=bd09ll", key)
             If ip.Length > 0 Then
                 url &= "&ip=" & ip
             End If
@@ -187,7 +192,7 @@ Public Class ClassBaiduAPI
         Dim wr As HttpWebRequest
         Dim url As String
         Try
-            url = String.Format("http://api.map.baidu.com/location/ip?ak={0}&coor=bd09ll", key)
+            url = String.Format(BaseUrl & "/location/ip?ak={0}&coor=bd09ll", key)
             If ip.Length > 0 Then
                 url &= "&ip=" & ip
             End If

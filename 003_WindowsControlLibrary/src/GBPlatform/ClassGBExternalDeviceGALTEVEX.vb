@@ -281,9 +281,10 @@ Public Class ClassGBExternalDeviceGALTEVEX
         data(index) = cmd : index = index + 1
         ' Turns F padding nibbles into 0 before BCD encoding: "FFF12345" becomes "00012345".
         recDriverCode = recDriverCode.Replace("f", "0").Replace("F", "0")
-        tempb = GetBCDArray(recDriverCode) '司机编码
-        ' Offsets are fixed. A longer driver code or plate spills into the next field or throws,
-        ' and a shorter one leaves zero bytes. Exceptions here are not caught in this method.
+        tempb = GetBCDArray(recDriverCode, 8) '司机编码
+        ' Offsets are fixed. The driver code fills 4 BCD bytes; a longer plate spills into the
+        ' next field or throws, and a shorter one leaves zero bytes. Exceptions here are not caught
+        ' in this method.
         Array.Copy(tempb, 0, data, index, tempb.Length) : index = index + 4
 
         tempb = System.Text.Encoding.ASCII.GetBytes(recVno)

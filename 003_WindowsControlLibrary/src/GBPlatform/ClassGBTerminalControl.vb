@@ -121,7 +121,7 @@ Public Class ClassGBTerminalControl
                         i += 1
                         .FtpPass = cmdList(i)
                     End With
-                Case EnumGBTerminalControlCmd.连接指定服务器
+                Case EnumGBTerminalControlCmd.控制终端连接指定服务器
                     With Me
                         .连接控制 = cmdList(i)
                         i += 1

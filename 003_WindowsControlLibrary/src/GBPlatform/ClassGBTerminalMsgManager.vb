@@ -691,7 +691,7 @@ Public Class ClassGBTerminalMsgManager
                     pos += 1
                     Dim dateBCD As DateTime = ModulePacket.ConvertBcdHexToDate(mc.Msgbody, 6, pos)
                     Select Case cmd
-                        Case EnumDriverOperation.登签
+                        Case EnumDriverWorkState.登签
                             ' pos moves past the time only in this branch.
                             pos += 6
                             Dim readStatus As EnumDriverCardReadStatus = mc.Msgbody(pos)
@@ -717,7 +717,7 @@ Public Class ClassGBTerminalMsgManager
                             Else
                                 RaiseEvent recDriverInfo(sender, EnumDriverWorkState.登签, readStatus, New ClassDriver, mc)
                             End If
-                        Case EnumDriverOperation.退签
+                        Case EnumDriverWorkState.退签
                             ' 退签 always reports a successful read with an empty ClassDriver.
                             RaiseEvent recDriverInfo(sender, EnumDriverWorkState.退签, EnumDriverCardReadStatus.IC卡读卡成功, New ClassDriver, mc)
                         ' Other operation codes raise no event.
@@ -760,7 +760,7 @@ Public Class ClassGBTerminalMsgManager
                         ' Layout after the sub-command: user ID 5 bytes, terminal ID 10, channel
                         ' 1, lock flag 1, listen channel 1, stop-listen flag 1, server length 1,
                         ' server text, port 2. Any nonzero flag byte counts as true.
-                        Case EnumVoiceSubCmd.终端状态信息上报
+                        Case EnumVoiceSubCmd.获取终端对讲信息应答
                             Dim userID As String = ModulePacket.GetBCDStr(mc.Msgbody, 10)
                             pos += 5
                             Dim terminalID As String = ModulePacket.GetBCDStr(mc.Msgbody, 20)
@@ -996,9 +996,9 @@ Public Class ClassGBTerminalMsgManager
                     Select Case msgType
                         ' The next TTS segment or voice chunk is sent from here. This path reads
                         ' mc.TITCP, so it needs a TCP connection.
-                        Case EnumAdvType.TTS
+                        Case EnumAdvType.TTS格式
                             CmdSendAdvMsgToTerminalTTS(mc.SimCard, mc.TITCP, Nothing, mc.TITCP.RemoteIp, mc.TITCP.RemotePort, ackIndex, ackResult)
-                        Case EnumAdvType.语音播报
+                        Case EnumAdvType.AMBE格式
                             CmdSendAdvMsgToTerminal(mc.SimCard, mc.TITCP, Nothing, mc.TITCP.RemoteIp, mc.TITCP.RemotePort, ackIndex, ackResult)
                     End Select
                     RaiseEvent recVoiceAdvAck(sender, mc, ackResult, ackIndex, msgType)
@@ -1574,11 +1574,11 @@ Public Class ClassGBTerminalMsgManager
                         voiceAdvMsgHashTTS.Remove(kvp)
                         kvp = GetKVFromHashTTS(terminalID)
                         If Not kvp.Value Is Nothing Then
-                            BatchSendMsg(EnumGBMsgDefine.信息播报, terminalID, kvp.Value, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
+                            BatchSendMsg(EnumGBMsgDefine.信息播报下发, terminalID, kvp.Value, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
                             My.Application.Log.WriteEntry(String.Format("终端{0}的确认{1}，发送下一包{2}", terminalID, ackIndex - 1, ackIndex))
                         End If
                     End If
-                Case EnumACKResult.失败要求重发
+                Case EnumACKResult.失败
                     My.Application.Log.WriteEntry(String.Format("终端{0}的确认{1}，失败，重发{2}", terminalID, ackIndex, 0))
                 Case EnumACKResult.消息有误
                     My.Application.Log.WriteEntry(String.Format("终端{0}的确认{1}，消息有误:{2}", terminalID, ackIndex, 0))
@@ -1601,13 +1601,13 @@ Public Class ClassGBTerminalMsgManager
                     ackIndex += 1
                     Dim body() As Byte = voiceAdvMsgHash(New KeyValuePair(Of String, Byte)(terminalID, ackIndex))
                     If Not body Is Nothing Then
-                        BatchSendMsg(EnumGBMsgDefine.信息播报, terminalID, body, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
+                        BatchSendMsg(EnumGBMsgDefine.信息播报下发, terminalID, body, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
                         My.Application.Log.WriteEntry(String.Format("终端{0}的确认{1}，发送下一包{2}", terminalID, ackIndex - 1, ackIndex))
                     End If
-                Case EnumACKResult.失败要求重发
+                Case EnumACKResult.失败
                     Dim body() As Byte = voiceAdvMsgHash(New KeyValuePair(Of String, Byte)(terminalID, ackIndex))
                     If Not body Is Nothing Then
-                        BatchSendMsg(EnumGBMsgDefine.信息播报, terminalID, body, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
+                        BatchSendMsg(EnumGBMsgDefine.信息播报下发, terminalID, body, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
                         My.Application.Log.WriteEntry(String.Format("终端{0}的确认{1}，失败，重发{2}", terminalID, ackIndex, BitConverter.ToString(body)))
                     End If
                 Case EnumACKResult.消息有误
@@ -1623,7 +1623,7 @@ Public Class ClassGBTerminalMsgManager
     Public Sub CmdSendAdvMsgToTerminal(ByVal advType As EnumAdvType, ByVal advContentStr As String, ByVal terminalID As String, ByVal itcp As TITCP, ByVal udpServer As ClassUdpServer, ByVal ip As String, ByVal port As Integer, ByVal advProperty As String)
         Try
             Select Case advType
-                Case EnumAdvType.语音播报
+                Case EnumAdvType.AMBE格式
                     ' Chunks are stored under terminal ID and index, and only chunk 0 is sent
                     ' here; each success ack sends the next. i is a Byte, so more than 255 blocks
                     ' overflows and is logged.
@@ -1657,10 +1657,10 @@ Public Class ClassGBTerminalMsgManager
                         Dim lastLength As Integer = fileBytes.Length
                         Array.Resize(Of Byte)(fileBytes, fileBytes.Length + overage.Length)
                         Array.Copy(overage, 0, fileBytes, lastLength, overage.Length)
-                        BatchSendMsg(EnumGBMsgDefine.信息播报, terminalID, fileBytes, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
+                        BatchSendMsg(EnumGBMsgDefine.信息播报下发, terminalID, fileBytes, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
                     End If
                     Exit Select
-                Case EnumAdvType.TTS
+                Case EnumAdvType.TTS格式
 
                     Dim i As Integer = 0
                     ' Each comma-separated part becomes one gb2312 packet. Its layout is type, 1,
@@ -1706,9 +1706,9 @@ Public Class ClassGBTerminalMsgManager
                     ' the oldest of those, not the first new part.
                     Dim kvp As KeyValuePair(Of String, Byte()) = GetKVFromHashTTS(terminalID)
                     If Not kvp.Value Is Nothing Then
-                        BatchSendMsg(EnumGBMsgDefine.信息播报, terminalID, kvp.Value, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
+                        BatchSendMsg(EnumGBMsgDefine.信息播报下发, terminalID, kvp.Value, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
                     End If
-                Case EnumAdvType.文本
+                Case EnumAdvType.提示信息
                     Dim body() As Byte = System.Text.Encoding.GetEncoding("gb2312").GetBytes(advContentStr)
                     Dim tmpBody(0 To body.Length + 1 + 1 + 2 + 1 - 1) As Byte
                     Dim pos As Integer = 0
@@ -1741,7 +1741,7 @@ Public Class ClassGBTerminalMsgManager
                     Array.Resize(Of Byte)(tmpBody, tmpBody.Length + advExtByteTotal.Length)
                     Array.Copy(advExtByteTotal, 0, tmpBody, pos, advExtByteTotal.Length)
                     If Not tmpBody Is Nothing Then
-                        BatchSendMsg(EnumGBMsgDefine.信息播报, terminalID, tmpBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
+                        BatchSendMsg(EnumGBMsgDefine.信息播报下发, terminalID, tmpBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
                     End If
             End Select
         Catch ex As Exception
@@ -1931,8 +1931,8 @@ Public Class ClassGBTerminalMsgManager
             Dim voiceBody(0) As Byte
             Array.Resize(voiceBody, 1)
             Dim pos As Integer = 0
-            voiceBody(pos) = EnumVoiceSubCmd.语音参数设置
-            BatchSendMsg(EnumGBMsgDefine.对讲协议, terminalID, voiceBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
+            voiceBody(pos) = EnumVoiceSubCmd.获取终端对讲信息
+            BatchSendMsg(EnumGBMsgDefine.对讲协议下发, terminalID, voiceBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdSendTerminalVoiceParaQuery")
         End Try
@@ -1941,10 +1941,10 @@ Public Class ClassGBTerminalMsgManager
         Try
             Dim voiceBody(0 To 1) As Byte
             Dim pos As Integer = 0
-            voiceBody(pos) = EnumVoiceSubCmd.语音开关控制
+            voiceBody(pos) = EnumVoiceSubCmd.关闭_开启对讲功能
             pos += 1
             voiceBody(pos) = oc
-            BatchSendMsg(EnumGBMsgDefine.对讲协议, terminalID, voiceBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
+            BatchSendMsg(EnumGBMsgDefine.对讲协议下发, terminalID, voiceBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdSendTerminalVoiceOpenClose")
         End Try
@@ -1954,10 +1954,10 @@ Public Class ClassGBTerminalMsgManager
             Dim voiceBody(0) As Byte
             Array.Resize(voiceBody, 2)
             Dim pos As Integer = 0
-            voiceBody(pos) = EnumVoiceSubCmd.修改频道号
+            voiceBody(pos) = EnumVoiceSubCmd.修改终端对讲频道
             pos += 1
             voiceBody(pos) = channelId
-            BatchSendMsg(EnumGBMsgDefine.对讲协议, terminalID, voiceBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
+            BatchSendMsg(EnumGBMsgDefine.对讲协议下发, terminalID, voiceBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdSendTerminalVoiceModifyChannelid")
         End Try
@@ -1972,7 +1972,7 @@ Public Class ClassGBTerminalMsgManager
             Dim voiceLength As Integer = 2 + voiceIp.Length + 2
             Array.Resize(voiceBody, voiceLength)
             Dim pos As Integer = 0
-            voiceBody(pos) = EnumVoiceSubCmd.修改远程服务器Ip
+            voiceBody(pos) = EnumVoiceSubCmd.修改对讲服务器地址
             pos += 1
             voiceBody(pos) = voiceIp.Length
             pos += 1
@@ -1982,7 +1982,7 @@ Public Class ClassGBTerminalMsgManager
             voiceIpByte = ModulePacket.ConvertShortToArray(voicePort)
             Array.Copy(voiceIpByte, 0, voiceBody, pos, voiceIpByte.Length)
             pos += voiceIpByte.Length
-            BatchSendMsg(EnumGBMsgDefine.对讲协议, terminalID, voiceBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
+            BatchSendMsg(EnumGBMsgDefine.对讲协议下发, terminalID, voiceBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdSendTerminalVoiceModifyIp")
         End Try
@@ -1992,11 +1992,11 @@ Public Class ClassGBTerminalMsgManager
             Dim voiceBody(0) As Byte
             Array.Resize(voiceBody, 1 + 1)
             Dim pos As Integer = 0
-            voiceBody(pos) = EnumVoiceSubCmd.MMI通话锁定
+            voiceBody(pos) = EnumVoiceSubCmd.修改终端频道锁定状态
             pos += 1
             ' 1 locks, 0 unlocks.
             voiceBody(pos) = IIf(isLockIt, 1, 0)
-            BatchSendMsg(EnumGBMsgDefine.对讲协议, terminalID, voiceBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
+            BatchSendMsg(EnumGBMsgDefine.对讲协议下发, terminalID, voiceBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdSendTerminalVoiceChannelLock")
         End Try
@@ -2006,10 +2006,10 @@ Public Class ClassGBTerminalMsgManager
             Dim voiceBody(0) As Byte
             Array.Resize(voiceBody, 2)
             Dim pos As Integer = 0
-            voiceBody(pos) = EnumVoiceSubCmd.监听频道控制
+            voiceBody(pos) = EnumVoiceSubCmd.修改终端监听频道
             pos += 1
             voiceBody(pos) = channelId
-            BatchSendMsg(EnumGBMsgDefine.对讲协议, terminalID, voiceBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
+            BatchSendMsg(EnumGBMsgDefine.对讲协议下发, terminalID, voiceBody, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdSendTerminalModifyVoiceListenChannel")
         End Try

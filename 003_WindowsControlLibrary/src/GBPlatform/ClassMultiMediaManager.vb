@@ -60,7 +60,7 @@ Public Class ClassMultiMediaManager
                         multiMediaDataList.RemoveAt(tid)
                         Dim id(3) As Byte
                         Dim bt1() As Byte
-                        bt1 = ConvertLongToArray(done.ID)
+                        bt1 = ConvertInt32ToArray(done.ID)
                         Array.Copy(bt1, 0, id, 0, 4)
                         ' This resend event carries only the four ID bytes, with no missing-packet
                         ' list.
@@ -84,9 +84,9 @@ Public Class ClassMultiMediaManager
                     Exit Sub
                 End If
                 Select Case mc.MsgID
-                    Case EnumGBMsgDefine.BatchMuitmediadataUpload
+                    Case EnumGBMsgDefine.多媒体事件信息上传
                         RaiseEvent recMsgPacket(body, mmd, mc)
-                    Case EnumGBMsgDefine.cameraPictureResend
+                    Case EnumGBMsgDefine.多媒体数据上传
                         ' For camera resend messages only image media raises an event; other types
                         ' are ignored.
                         Select Case mmd.MultiMediaType
@@ -110,7 +110,7 @@ Public Class ClassMultiMediaManager
             Dim bt() As Byte = GetResendList(mmdList.MultiMediaDataList, mmdList.TotalPackCount)
             If bt IsNot Nothing Then
                 Dim b(bt.Length - 1 + 4) As Byte
-                Dim bpub() As Byte = ConvertLongToArray(mmdList.ID)
+                Dim bpub() As Byte = ConvertInt32ToArray(mmdList.ID)
                 Array.Copy(bpub, 0, b, 0, 4)
                 Array.Copy(bt, 0, b, 4, bt.Length)
                 RaiseEvent recNeedResendPacket(b, mmdList, b)

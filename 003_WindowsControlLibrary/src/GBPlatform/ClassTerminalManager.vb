@@ -6,7 +6,7 @@ Namespace GBPlatform
 Public Class ClassTerminalManager
     Private vehicleControlManagerValue As ClassVehicleControlManager  '车辆控制管理
     Private crcTerminalValue As New ClassCrcSendByte(30000)
-    Private smtt As ClassSendMsgToTerminal ''发送到终端
+    Private smtt As New ClassSendMsgToTerminal ''发送到终端
     ''' <summary>
     ''' One entry per SIM card: Add replaces an existing entry instead of appending, and every
     ''' lookup goes through GetTerminalIndex, which returns the first match.
@@ -56,7 +56,7 @@ Public Class ClassTerminalManager
     ''' <remarks></remarks>
     Public Sub SendHeart(ByVal mc As ClassGBMsgContent, ByVal crcList As ClassCrcSendByte)
         ''回复确认
-        smtt.SendNormalACKToTerminal(mc.SimCard, mc.TITCP, crcList, mc.SerialNo, EnumGBMsgDefine.终端通用应答, EnumACKResult.成功_确认)
+        smtt.SendNormalACKToTerminal(mc.SimCard, mc.TITCP, crcList, mc.SerialNo, EnumGBMsgDefine.终端心跳, EnumACKResult.成功_确认)
         ' The acknowledgement above goes out whether or not the SIM card is logged in. Update then
         ' only refreshes a terminal already in the list and never adds one.
         Update(mc)

@@ -469,7 +469,7 @@ Public Class ClassTrackRecorderManager
 
             trrc = ClassTrackRecorderBasic.TrackRecordControlCmd.设置记录仪时钟
             data = EscapeRecorderData(trrc, CmdBatchClockData)
-            tm.SendMsgToTerminal(EnumGBMsgDefine.数据采集检测命令, terminalId, data, crcList)
+            tm.SendMsgToTerminal(EnumGBMsgDefine.行驶记录仪参数下传命令, terminalId, data, crcList)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "设置记录仪时钟")
         End Try
@@ -489,7 +489,7 @@ Public Class ClassTrackRecorderManager
             data = EscapeRecorderData(trrc, CmdBatchClockData)
             ' The ClassGBMsgContent overloads ask for a confirmation, while the terminal-id
             ' overloads leave sending to ClassTerminalManager.
-            smt.BatchSendMsg(EnumGBMsgDefine.数据采集检测命令, mc.SimCard, data, mc.TITCP, crcList, EnumGBIsNeedAck.需要确认)
+            smt.BatchSendMsg(EnumGBMsgDefine.行驶记录仪参数下传命令, mc.SimCard, data, mc.TITCP, crcList, EnumGBIsNeedAck.需要确认)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "设置记录仪时钟")
         End Try
@@ -510,7 +510,7 @@ Public Class ClassTrackRecorderManager
             trrc = ClassTrackRecorderBasic.TrackRecordControlCmd.设置车辆特征系数
             mcc = CmdBatchVehicleSpecification(spc)
             data = EscapeRecorderData(trrc, mcc)
-            tm.SendMsgToTerminal(EnumGBMsgDefine.数据采集检测命令, terminalId, data, crcList)
+            tm.SendMsgToTerminal(EnumGBMsgDefine.行驶记录仪参数下传命令, terminalId, data, crcList)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "设置车辆特征系数")
         End Try
@@ -530,7 +530,7 @@ Public Class ClassTrackRecorderManager
             trrc = ClassTrackRecorderBasic.TrackRecordControlCmd.设置车辆特征系数
             mcc = CmdBatchVehicleSpecification(spc)
             data = EscapeRecorderData(trrc, mcc)
-            smt.BatchSendMsg(EnumGBMsgDefine.数据采集检测命令, mc.SimCard, data, mc.TITCP, crcList, EnumGBIsNeedAck.需要确认)
+            smt.BatchSendMsg(EnumGBMsgDefine.行驶记录仪参数下传命令, mc.SimCard, data, mc.TITCP, crcList, EnumGBIsNeedAck.需要确认)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "设置车辆特征系数")
         End Try
@@ -563,7 +563,7 @@ Public Class ClassTrackRecorderManager
 
             mcc = CmdBatchVinVnoVtype(trvvv)
             data = EscapeRecorderData(trrc, mcc)
-            tm.SendMsgToTerminal(EnumGBMsgDefine.数据采集检测命令, terminalId, data, crcList)
+            tm.SendMsgToTerminal(EnumGBMsgDefine.行驶记录仪参数下传命令, terminalId, data, crcList)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "设置记录仪中车辆VIN号车牌号分类")
         End Try
@@ -595,7 +595,7 @@ Public Class ClassTrackRecorderManager
 
             mcc = CmdBatchVinVnoVtype(trvvv)
             data = EscapeRecorderData(trrc, mcc)
-            smt.BatchSendMsg(EnumGBMsgDefine.数据采集检测命令, mc.SimCard, data, mc.TITCP, crcList, EnumGBIsNeedAck.需要确认)
+            smt.BatchSendMsg(EnumGBMsgDefine.行驶记录仪参数下传命令, mc.SimCard, data, mc.TITCP, crcList, EnumGBIsNeedAck.需要确认)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "设置记录仪中车辆VIN号车牌号分类")
         End Try
@@ -626,7 +626,7 @@ Public Class ClassTrackRecorderManager
 
             mcc = CmdBatchDriverCode(trdcdb)
             data = EscapeRecorderData(trrc, mcc)
-            tm.SendMsgToTerminal(EnumGBMsgDefine.数据采集检测命令, terminalId, data, crcList)
+            tm.SendMsgToTerminal(EnumGBMsgDefine.行驶记录仪参数下传命令, terminalId, data, crcList)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdTrackRecordUpdata")
         End Try
@@ -656,7 +656,7 @@ Public Class ClassTrackRecorderManager
 
             mcc = CmdBatchDriverCode(trdcdb)
             data = EscapeRecorderData(trrc, mcc)
-            smt.BatchSendMsg(EnumGBMsgDefine.数据采集检测命令, mc.SimCard, data, mc.TITCP, crcList, EnumGBIsNeedAck.需要确认)
+            smt.BatchSendMsg(EnumGBMsgDefine.行驶记录仪参数下传命令, mc.SimCard, data, mc.TITCP, crcList, EnumGBIsNeedAck.需要确认)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdTrackRecordUpdata")
         End Try
@@ -676,7 +676,7 @@ Public Class ClassTrackRecorderManager
             ' The request is a single command byte with no frame or checksum. A command value that
             ' does not fit in a byte throws and is only logged.
             mcc(0) = cmd
-            tm.SendMsgToTerminal(EnumGBMsgDefine.数据采集命令, terminalid, mcc, crcList)
+            tm.SendMsgToTerminal(EnumGBMsgDefine.行驶记录仪数据采集命令, terminalid, mcc, crcList)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdTrackRecordUpdata")
         End Try
@@ -693,7 +693,7 @@ Public Class ClassTrackRecorderManager
             Dim mcc(0) As Byte
 
             mcc(0) = cmd
-            smt.BatchSendMsg(EnumGBMsgDefine.数据采集命令, mc.SimCard, mcc, mc.TITCP, crcList, EnumGBIsNeedAck.需要确认)
+            smt.BatchSendMsg(EnumGBMsgDefine.行驶记录仪数据采集命令, mc.SimCard, mcc, mc.TITCP, crcList, EnumGBIsNeedAck.需要确认)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdTrackRecordUpdata")
         End Try

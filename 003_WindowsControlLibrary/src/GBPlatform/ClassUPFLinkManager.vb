@@ -210,7 +210,7 @@ Public Class ClassUPFLinkManager
             Dim msgPLatFormBody(0) As Byte
             ' The enum is declared As Byte, so it goes straight into the one-byte body.
             msgPLatFormBody(0) = disconnectReason
-            smtup.BatchSendMsg(DataType.UP_DISCONNECT_INFORM, msgPLatFormBody, itcp, SendUpSerialNo)
+            smtup.BatchSendMsg(DataType.UP_DISCONNECT_INFOR, msgPLatFormBody, itcp, SendUpSerialNo)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "Batch_Slave_Send_up_Disconnect_inform")
         End Try

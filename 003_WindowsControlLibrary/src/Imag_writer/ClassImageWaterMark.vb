@@ -381,19 +381,19 @@ Public Class ClassImageWaterMark
             wHeight = Convert.ToInt32(lwmImage.Height * percent)
 
             Select Case _watermarkPosition
-                Case EnumWaterMarkPosition.右上
+                Case EnumWaterMarkPosition.右上角
                     x = _width - wWidth - 10
                     y = 10
 
-                Case EnumWaterMarkPosition.右下
+                Case EnumWaterMarkPosition.右下角
                     x = _width - wWidth - 10
                     y = _height - wHeight - 10
 
-                Case EnumWaterMarkPosition.左上
+                Case EnumWaterMarkPosition.左上角
                     x = 10
                     y = 10
 
-                Case EnumWaterMarkPosition.左下
+                Case EnumWaterMarkPosition.左下角
                     x = 10
                     y = _height - wHeight - 10
             End Select

@@ -25,10 +25,14 @@ Public Class ClassLcqxtSmsManager
 End Class
 <Serializable()> _
 Public Class ClassLcqxtSmsAsync
+    ''' <summary>
+    ''' 短信接口的地址，可改到别的服务（例如本机的替身）
+    ''' </summary>
+    Public Shared Property BaseUrl As String = "http://www.lcqxt.com"
     Public Event sendOver(ByVal sender As Object, ByVal sendResult As ClassLcqxtReturnsms, ByVal sendObj As Object)
     Function Send(ByVal userID As String, ByVal account As String, ByVal password As String, ByVal mobileList As String, ByVal content As String, ByVal o As Object) As String
         Try
-            Dim ur = String.Format("http://www.lcqxt.com/sms.aspx?action=send&userid={0}&account={1}&password={2}&mobile={3}&content={4}", HttpUtility.UrlEncode(userID), HttpUtility.UrlEncode(account), HttpUtility.UrlEncode(password), HttpUtility.UrlEncode(mobileList), HttpUtility.UrlEncode(content))
+            Dim ur = String.Format(BaseUrl & "/sms.aspx?action=send&userid={0}&account={1}&password={2}&mobile={3}&content={4}", HttpUtility.UrlEncode(userID), HttpUtility.UrlEncode(account), HttpUtility.UrlEncode(password), HttpUtility.UrlEncode(mobileList), HttpUtility.UrlEncode(content))
             Try
                 Dim req = DirectCast(WebRequest.Create(ur), HttpWebRequest)
                 With req

@@ -316,7 +316,7 @@ Public Class ClassMC8000
                     Case EnumConnectState.已连接
                         '第一次有数据的时候，才向控制通道发送信令
                         Me.firstRecPacket = True
-                    Case EnumConnectState.连接已关闭
+                    Case EnumConnectState.已断开
                 End Select
             End With
         Catch ex As Exception

@@ -8,6 +8,15 @@ Namespace Mapabc
 ''' caller's thread.
 ''' </summary>
 Public Class ClassMapAbcApi
+    ''' <summary>
+    ''' Mapabc 逆地理编码接口的地址，可改到别的服务（例如本机的替身）
+    ''' </summary>
+    Public Shared Property MapAbcBaseUrl As String = "http://apis.mapabc.com"
+    ''' <summary>
+    ''' 高德逆地理编码接口的地址
+    ''' </summary>
+    Public Shared Property AmapBaseUrl As String = "http://restapi.amap.com"
+
     Private MapAbcKey As String = ""
     Private WithEvents checkTimer As New Timers.Timer
     ''' <summary>
@@ -43,7 +52,7 @@ Public Class ClassMapAbcApi
         Try
             Dim dlng As Double = lng
             Dim dlat As Double = lat
-            Dim req As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(String.Format("http://apis.mapabc.com/rgeocode/simple?resType=json&encode=utf-8&range=2000&roadnum=3&crossnum=2&poinum=2&retvalue=0&key={2}&sid=7001&region={0},{1}&rid=76182", lng, lat, MapAbcKey))
+            Dim req As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(String.Format(MapAbcBaseUrl & "/rgeocode/simple?resType=json&encode=utf-8&range=2000&roadnum=3&crossnum=2&poinum=2&retvalue=0&key={2}&sid=7001&region={0},{1}&rid=76182", lng, lat, MapAbcKey))
             ' The callback reads this state array by position: request, longitude, latitude. Keep
             ' both sides in the same order.
             req.BeginGetResponse(AddressOf GetMapAbcAddr, New Object() {req, dlng, dlat})
@@ -84,7 +93,7 @@ Public Class ClassMapAbcApi
         Try
             Dim dlng As Double = lng
             Dim dlat As Double = lat
-            Dim req As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(String.Format("http://restapi.amap.com/v3/geocode/regeo?location={0},{1}&key={2}&s=rsv3&radius=1000&extensions=all", lng, lat, MapAbcKey))
+            Dim req As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(String.Format(AmapBaseUrl & "/v3/geocode/regeo?location={0},{1}&key={2}&s=rsv3&radius=1000&extensions=all", lng, lat, MapAbcKey))
             ' Index 3 carries the row index, which the callback reads back by position.
             req.BeginGetResponse(AddressOf GetMapAbcAddrRow, New Object() {req, dlng, dlat, rowIndex})
         Catch ex As Exception

@@ -276,11 +276,11 @@ Namespace Mapx
                         Continue While
                     End If
 
-                    If p.X < Min(pre.X, [next].X) Then
+                    If p.X < Math.Min(pre.X, [next].X) Then
                         i = i + 1
                         Continue While
                     End If
-                    If p.X >= Max(pre.X, [next].X) Then
+                    If p.X >= Math.Max(pre.X, [next].X) Then
                         i = i + 1
                         Continue While
                     End If

@@ -20,7 +20,7 @@ Namespace Mapx
     End Enum
 
     ''' <summary>
-    ''' No As Byte. Zone codes other than 普通 run from 400 to 410, apart from the line types at 201
+    ''' No As Byte. Zone codes other than 普通 run from 400 to 412, apart from the line types at 201
     ''' to 205.
     ''' </summary>
     Public Enum EnumMapxZoneType
@@ -36,6 +36,8 @@ Namespace Mapx
         厂区 = 408
         机位 = 409
         港口 = 410
+        出库在途 = 411
+        库内中转 = 412
     End Enum
 
     ''' <summary>

@@ -101,9 +101,9 @@ Public Class ClassMelmeMexManager
                     Case EnumMelmeMexUploadMsgID.时间同步请求
                         Dim timeReason As EnumMelmeMexTimeRequestReason = CType(.MsgBody(pos), EnumMelmeMexTimeRequestReason)
                         Select Case timeReason
-                            Case EnumMelmeMexTimeRequestReason.终端开机
-                            Case EnumMelmeMexTimeRequestReason.终端周期校时
-                            Case EnumMelmeMexTimeRequestReason.终端初始化
+                            Case EnumMelmeMexTimeRequestReason.上电
+                            Case EnumMelmeMexTimeRequestReason.定期
+                            Case EnumMelmeMexTimeRequestReason.设防
                         End Select
                         itcp.Send(GetSendData(.TerminalID, CType(pass, UInteger), EnumMelmeMexDownloadMsgID.时间同步应答, ConvertDateToBytes(Now), 0))
                         RaiseEvent TimeRequestEvent(Me, mc, itcp, timeReason, recBytes)
@@ -264,7 +264,7 @@ Public Class ClassMelmeMexManager
         Dim pos As Integer = 0
         body(pos) = CType(ackResult, Byte)
         Select Case ackResult
-            Case EnumMelmeMexLoginAck.成功, EnumMelmeMexLoginAck.已登陆过
+            Case EnumMelmeMexLoginAck.允许登录, EnumMelmeMexLoginAck.禁止登录
                 Return GetSendData(tid, pass, EnumMelmeMexDownloadMsgID.登录回应, body, 0)
             Case Else
                 pos += 1

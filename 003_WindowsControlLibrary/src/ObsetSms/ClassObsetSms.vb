@@ -23,6 +23,10 @@ End Class
 <Serializable()> _
 Public Class ClassObsetSmsAsync
     ''' <summary>
+    ''' 短信接口的地址，可改到别的服务（例如本机的替身）
+    ''' </summary>
+    Public Shared Property BaseUrl As String = "http://sms3.mobset.com"
+    ''' <summary>
     ''' 发送完毕事件 
     ''' </summary>
     ''' <param name="sender"></param>
@@ -33,7 +37,7 @@ Public Class ClassObsetSmsAsync
 
     Public Function Send(ByVal userID As String, ByVal account As String, ByVal password As String, ByVal mobileList As String, ByVal content As String, ByVal o As Object) As String
         Try
-            Dim uriString As String = String.Format("http://sms3.mobset.com/SDK/Sms_Send.asp?CorpID={0}&LoginName={1}&Passwd={2}&send_no={3}&msg={4}&LongSms=1", userID, account, password, mobileList, HttpUtility.UrlEncode(content, System.Text.Encoding.GetEncoding("gbk")))
+            Dim uriString As String = String.Format(BaseUrl & "/SDK/Sms_Send.asp?CorpID={0}&LoginName={1}&Passwd={2}&send_no={3}&msg={4}&LongSms=1", userID, account, password, mobileList, HttpUtility.UrlEncode(content, System.Text.Encoding.GetEncoding("gbk")))
             Try
                 Dim hwr As HttpWebRequest = WebRequest.Create(uriString)
                 With hwr

@@ -86,6 +86,11 @@ End Class
 ''' Requests are queued and sent one per timer tick, so at most one geocoder call starts per second.
 ''' </summary>
 Public Class ClassQQApi
+    ''' <summary>
+    ''' 接口的地址，可改到别的服务（例如本机的替身）
+    ''' </summary>
+    Public Shared Property BaseUrl As String = "http://apis.map.qq.com"
+
     Private qqKey As String = ""
     Private WithEvents checkTimer As New Timers.Timer
     Private requestCache As New Queue(Of KeyValuePair(Of Double, Double))
@@ -120,7 +125,7 @@ Public Class ClassQQApi
             '逆转换为火星坐标，否则腾讯返回的地址会偏北2~4个路
             DeCorrectLngLat(EnumIsGoogleMap.notGoogleSate, lng, lat)
             ' The service takes latitude first, then longitude.
-            Dim req As HttpWebRequest = WebRequest.Create(String.Format("http://apis.map.qq.com/ws/geocoder/v1/?location={0},{1}&key={2}&get_poi=1", lat, lng, qqKey))
+            Dim req As HttpWebRequest = WebRequest.Create(String.Format(BaseUrl & "/ws/geocoder/v1/?location={0},{1}&key={2}&get_poi=1", lat, lng, qqKey))
             With req
                 ' AsyncState order is request, longitude, latitude; the callback reads them back
                 ' by these indexes.

@@ -27,6 +27,11 @@ Namespace Sogou
     ''' result arrives through recSogouAddr.
     ''' </summary>
     Public Class ClassSogouApi
+        ''' <summary>
+        ''' 接口的地址，可改到别的服务（例如本机的替身）
+        ''' </summary>
+        Public Shared Property BaseUrl As String = "http://api.go2map.com"
+
         Private SogouKey As String = ""
 
         Sub New(ByVal key As String)
@@ -74,7 +79,7 @@ Namespace Sogou
 
                 Dim request As System.Net.HttpWebRequest
                 ' The points parameter is built as lng,lat, because {1} is lng and {0} is lat.
-                request = System.Net.WebRequest.Create(String.Format("http://api.go2map.com/engine/api/regeocoder/json?points={1},{0}&type=1", lat, lng, SogouKey))
+                request = System.Net.WebRequest.Create(String.Format(BaseUrl & "/engine/api/regeocoder/json?points={1},{0}&type=1", lat, lng, SogouKey))
 
                 With request
                     ' The state array order (request, lng0, lat0) must match indices 0 to 2 read

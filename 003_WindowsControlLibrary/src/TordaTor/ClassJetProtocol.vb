@@ -46,7 +46,6 @@ Public Class ClassJetProtocol
 
             indexPacket += 1
 
-            indexPacket += 1
 
             Array.Copy(data, 0, originalPacket, indexPacket, data.Length)
             indexPacket += data.Length

@@ -353,13 +353,13 @@ Public Class ClassAndroidUdpCompany
                     ' changing a Hashtable while enumerating it throws InvalidOperationException.
                     If DateDiff(DateInterval.Second, cc.callDate, Now()) > 80 Then
                         Select Case cc.isAcked
-                            Case EnumTaxiCallAckResult.未应答
+                            Case EnumTaxiCallAckResult.未知_失败
                                 tobeRemove.Add(cc.callID)
 
                                 My.Application.Log.WriteEntry(String.Format("检查超时：{0}", cc.ToString))
 
 
-                            Case EnumTaxiCallAckResult.已应答_成功确认, EnumTaxiCallAckResult.乘客已撤消
+                            Case EnumTaxiCallAckResult.已应答_成功确认, EnumTaxiCallAckResult.用户取消订单
                                 '什么都不做
 
                             Case EnumTaxiCallAckResult.已进入cdma调度

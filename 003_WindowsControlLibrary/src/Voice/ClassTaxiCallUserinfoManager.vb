@@ -551,10 +551,10 @@ Public Class ClassTaxiCallUserinfoManager
                 Case EnumTaxiZhengShuUpdateType.驾驶证
                     cmdStr = "UPDATE    taxiCallUserinfo " &
                    " SET  jiaShiZhengDir='" & SqlText(Trim(objDir)) & "' where userID=" & userID
-                Case EnumTaxiZhengShuUpdateType.合影照
+                Case EnumTaxiZhengShuUpdateType.人车合影照
                     cmdStr = "UPDATE    taxiCallUserinfo " &
                    " SET  heYingDir='" & SqlText(Trim(objDir)) & "' where userID=" & userID
-                Case EnumTaxiZhengShuUpdateType.预约证
+                Case EnumTaxiZhengShuUpdateType.网络预约出租车证
                     cmdStr = "UPDATE    taxiCallUserinfo " &
                    " SET  yuYueZhengDir='" & SqlText(Trim(objDir)) & "' where userID=" & userID
                 Case Else

@@ -142,7 +142,7 @@ Public Class ClassTaxiNetCallServer
             .MySendInfoSeq = 0
             .MyProtocolNo = AckInfo.RecIntervalPosition
         End With
-        tm.UpDateVehicle(tidIMEI, ip, port, Nothing, sm.IsValideGpsInfo, EnumTerminalLoginMode.环法语音对讲_登录程序, sm.MyRecLongtitude, sm.MyRecLatitude, 0)
+        tm.UpDateVehicle(tidIMEI, ip, port, Nothing, sm.IsValideGpsInfo, EnumTerminalLoginMode.udp, sm.MyRecLongtitude, sm.MyRecLatitude, 0)
         BatchPosition = sm
     End Function
     Private Sub packetManager_RecEntirePacket(sender As Object, entirePacket As Byte()) Handles packetManager.RecEntirePacket
@@ -176,7 +176,7 @@ Public Class ClassTaxiNetCallServer
                                .recBytes = entirePacket, .serialNo = sn, .tidImei = tid}
 
             Select Case cmd
-                Case EnumAppUdpCmd.做位置查询应答
+                Case EnumAppUdpCmd.上传定位信息
                     '做位置查询
                     Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
                     RaiseEvent RecPosition(sender, pos, aub, "", EnumDataTransType.无, vehicleSn)
@@ -194,18 +194,18 @@ Public Class ClassTaxiNetCallServer
                             My.Application.Log.WriteEntry(String.Format("{0},tid:{1}上传数据，没有处理", deviceType, tid))
                     End Select
 
-                    SendCommandAckToTer(EnumAppUdpCmd.做位置查询应答应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
-                Case EnumAppUdpCmd.终端上传定位信息
+                    SendCommandAckToTer(EnumAppUdpCmd.上传定位信息应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
+                Case EnumAppUdpCmd.上传定位信息到分组
                     Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
 
-                    SendCommandAckToTer(EnumAppUdpCmd.终端上传定位信息应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
+                    SendCommandAckToTer(EnumAppUdpCmd.上传定位信息到分组应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
                     Dim sendBytesCount As Byte = entirePacket(serialNo)
                     serialNo += 1
                     Dim sendTid As String = GetStringFromByteArray(entirePacket, sendBytesCount, serialNo)
                     '转发定位数据
                     RaiseEvent RecPosition(sender, pos, aub, sendTid, EnumDataTransType.转发给分组, vehicleSn)
 
-                Case EnumAppUdpCmd.终端上传定位信息转发到用户
+                Case EnumAppUdpCmd.上传定位信息到用户
                     Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
 
                     Dim sendBytesCount As Byte = entirePacket(serialNo)
@@ -213,7 +213,7 @@ Public Class ClassTaxiNetCallServer
                     Dim sendTid As String = GetStringFromByteArray(entirePacket, sendBytesCount, serialNo)
                     '转发定位数据
                     RaiseEvent RecPosition(sender, pos, aub, sendTid, EnumDataTransType.转发给用户, vehicleSn)
-                    SendCommandAckToTer(EnumAppUdpCmd.终端上传定位信息转发到用户应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
+                    SendCommandAckToTer(EnumAppUdpCmd.上传定位信息到用户应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
                 Case EnumAppUdpCmd.上传多媒体信息
                     Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
                     Dim mt As EnumMultiMediaType = entirePacket(serialNo)
@@ -255,7 +255,7 @@ Public Class ClassTaxiNetCallServer
                     RaiseEvent RecMultimediaUser(Me, pos, path, mt, grouptid, aub, tid)
                 Case EnumAppUdpCmd.终端登录
                     SendCommandAckToTer(EnumAppUdpCmd.终端登录应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
-                    tm.UpDateVehicle(tid, ua.RemoteIp, ua.RemotePort, Nothing, EnumIsValideGps.无效, EnumTerminalLoginMode.环法语音对讲_登录程序, 0, 0, 0)
+                    tm.UpDateVehicle(tid, ua.RemoteIp, ua.RemotePort, Nothing, EnumIsValideGps.无效, EnumTerminalLoginMode.udp, 0, 0, 0)
                     '其他有应答的命令
                 Case EnumAppUdpCmd.通知司机有乘客叫车 _
                 , EnumAppUdpCmd.司机回报_忽略叫车消息 _
@@ -264,7 +264,7 @@ Public Class ClassTaxiNetCallServer
 
                     Dim ackSerialNo As UInt16 = GetShortFromByteArray(entirePacket, serialNo)
                     RaiseEvent RecClientAck(Me, cmd, ackSerialNo, aub)
-                Case EnumAppUdpCmd.乘客呼叫
+                Case EnumAppUdpCmd.乘客叫车
 
                     Try
                         Dim cm As New ClassTaxiCallMsg
@@ -322,7 +322,7 @@ Public Class ClassTaxiNetCallServer
                                 If tci Is Nothing Then
                                     My.Application.Log.WriteEntry(String.Format("{0}在系统中没有找到对应的邮编3,depLng:{1}, depLat:{2}, phoneNum:{3}", .depAddr, .depLng, .depLat, .callPhone))
                                     Dim updateResult As Integer = taxiCallMsgManager.Update(_databaseStr, -2, .sn, .depAddr)
-                                    SendCommandCallMsgAckToTer(EnumAppUdpCmd.乘客呼叫应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.当地无服务, sn, "当地没有开通此服务", 0)
+                                    SendCommandCallMsgAckToTer(EnumAppUdpCmd.乘客叫车应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.当地无服务, sn, "当地没有开通此服务", 0)
                                     RaiseEvent RecTaxiCallMsg(Me, pos, cm, callInfo, EnumTaxiCallAckResult.当地无服务, -2, deviceType)
                                     Exit Try
                                 End If
@@ -366,12 +366,12 @@ Public Class ClassTaxiNetCallServer
                                 Dim callHash As ClassAndroidUdpClientCallMsg = auc.GetCallHash(callIndex)
                                 callHash.SaveDriverListSendedTo(callIndex, auui)
                                 '发送命令应答到用户端
-                                SendCommandCallMsgAckToTer(EnumAppUdpCmd.乘客呼叫应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn, "", callIndex)
+                                SendCommandCallMsgAckToTer(EnumAppUdpCmd.乘客叫车应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn, "", callIndex)
 
                             Else
                                 '电话是黑名单，发送叫车失败到客户端
                                 My.Application.Log.WriteEntry(String.Format("判断{0}是禁用叫车电话", .callPhone))
-                                SendCommandCallMsgAckToTer(EnumAppUdpCmd.乘客呼叫应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.失败_已禁用, sn, "叫车电话已禁止", 0)
+                                SendCommandCallMsgAckToTer(EnumAppUdpCmd.乘客叫车应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.失败_已禁用, sn, "叫车电话已禁止", 0)
                                 RaiseEvent RecTaxiCallMsg(Me, pos, cm, callInfo, EnumTaxiCallAckResult.失败_已禁用, -2, deviceType)
                                 Exit Try
                             End If
@@ -381,9 +381,9 @@ Public Class ClassTaxiNetCallServer
                     Catch ex As Exception
 
                         My.Application.Log.WriteException(ex, TraceEventType.Critical, "packetManager_ recEntirePacket" & ex.StackTrace)
-                        SendCommandCallMsgAckToTer(EnumAppUdpCmd.乘客呼叫应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.未知_失败, sn, "", 0)
+                        SendCommandCallMsgAckToTer(EnumAppUdpCmd.乘客叫车应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.未知_失败, sn, "", 0)
                     End Try
-                Case EnumAppUdpCmd.司机应答_抢单
+                Case EnumAppUdpCmd.司机抢单
                     Try
                         Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
                         Dim callIndex As UShort = GetShortFromByteArray(entirePacket, serialNo)
@@ -391,7 +391,7 @@ Public Class ClassTaxiNetCallServer
                         If auu Is Nothing Then
                             My.Application.Log.WriteEntry(String.Format("收到司机抢单，但没有找到司机的注册信息，tid:{0},callIndex:{1},deviceType:{2}, cuserType:{3}", pos.MyTerminalID, callIndex, deviceType, cuserType))
                             Dim ackContent As Byte() = GetQiangDanDriverAckBytes(EnumTaxiCallAckResult.失败_未找到司机信息, callIndex, sn, "", 0, 0, "")
-                            SendCommandAckToTer(EnumAppUdpCmd.司机应答_抢单应答, remoteIp, remotePort, tid, deviceType, cuserType, ackContent, sn)
+                            SendCommandAckToTer(EnumAppUdpCmd.司机抢单应答, remoteIp, remotePort, tid, deviceType, cuserType, ackContent, sn)
                             RaiseEvent RecDriverAckOrder(Me, pos, callIndex, EnumTaxiCallAckResult.失败_未找到司机信息, "", Nothing, deviceType, "")
                             Exit Try
                         End If
@@ -401,14 +401,14 @@ Public Class ClassTaxiNetCallServer
                             My.Application.Log.WriteEntry(String.Format("收到司机抢单，但没有找到对应的企业信息，tid:{0},callIndex:{1},deviceType:{2}, cuserType:{3},ClassTaxiCallUserinfo:{4}",
                                                                         pos.MyTerminalID, callIndex, deviceType, cuserType, auu.ToString))
                             Dim ackContent As Byte() = GetQiangDanDriverAckBytes(EnumTaxiCallAckResult.失败_未找到企业信息, callIndex, sn, "", 0, 0, "")
-                            SendCommandAckToTer(EnumAppUdpCmd.司机应答_抢单应答, remoteIp, remotePort, tid, deviceType, cuserType, ackContent, sn)
+                            SendCommandAckToTer(EnumAppUdpCmd.司机抢单应答, remoteIp, remotePort, tid, deviceType, cuserType, ackContent, sn)
                             RaiseEvent RecDriverAckOrder(Me, pos, callIndex, EnumTaxiCallAckResult.失败_未找到企业信息, "", Nothing, deviceType, "")
                             Exit Try
                         End If
                         Dim callHash As ClassAndroidUdpClientCallMsg = auc.GetCallHash(callIndex)
                         If callHash Is Nothing Then
                             Dim ackcontent As Byte() = GetQiangDanDriverAckBytes(EnumTaxiCallAckResult.失败_订单已失效, callIndex, sn, "", 0, 0, "")
-                            SendCommandAckToTer(EnumAppUdpCmd.司机应答_抢单应答, remoteIp, remotePort, tid, deviceType, cuserType, ackcontent, sn)
+                            SendCommandAckToTer(EnumAppUdpCmd.司机抢单应答, remoteIp, remotePort, tid, deviceType, cuserType, ackcontent, sn)
                             RaiseEvent RecDriverAckOrder(Me, pos, callIndex, EnumTaxiCallAckResult.失败_订单已失效, "", Nothing, deviceType, "")
                             Exit Try
                         End If
@@ -417,7 +417,7 @@ Public Class ClassTaxiNetCallServer
                             callHash.SetAcked(EnumTaxiCallAckResult.已应答_成功确认)
 
                             Dim ackContent As Byte() = GetQiangDanDriverAckBytes(EnumTaxiCallAckResult.已应答_成功确认, callIndex, sn, callHash.passengerTid, callHash.depLng, callHash.depLat, callHash.callPhone)
-                            SendCommandAckToTer(EnumAppUdpCmd.司机应答_抢单应答, remoteIp, remotePort, tid, deviceType, cuserType, ackContent, sn)
+                            SendCommandAckToTer(EnumAppUdpCmd.司机抢单应答, remoteIp, remotePort, tid, deviceType, cuserType, ackContent, sn)
                             Dim driverVno As String = tid
                             If Not vi Is Nothing Then
                                 driverVno = vi.VehicleNO
@@ -458,13 +458,13 @@ Public Class ClassTaxiNetCallServer
 
                         Else  '无论是已抢占还是已取消，都认为是失败的抢
                             Dim ackContent As Byte() = GetQiangDanDriverAckBytes(callHash.isAcked, callIndex, sn, "", 0, 0, "")
-                            SendCommandAckToTer(EnumAppUdpCmd.司机应答_抢单应答, remoteIp, remotePort, tid, deviceType, cuserType, ackContent, sn)
+                            SendCommandAckToTer(EnumAppUdpCmd.司机抢单应答, remoteIp, remotePort, tid, deviceType, cuserType, ackContent, sn)
                         End If
                         callHash.RemoveSendCallInfoToDriver(tid, callIndex)
                     Catch ex As Exception
                         My.Application.Log.WriteException(ex, TraceEventType.Critical, "司机抢单:" & ex.StackTrace)
                     End Try
-                Case EnumAppUdpCmd.司机回报_确认接到乘客
+                Case EnumAppUdpCmd.司机确认接到乘客
                     Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
                     Dim callIndex As UShort = GetShortFromByteArray(entirePacket, serialNo)
                     Try
@@ -480,9 +480,9 @@ Public Class ClassTaxiNetCallServer
                         My.Application.Log.WriteException(ex, TraceEventType.Critical, "司机确认接到乘客:" & ex.StackTrace)
                     End Try
 
-                    SendCommandAckToTer(EnumAppUdpCmd.司机回报_确认接到乘客应答, remoteIp, remotePort, tid, deviceType, cuserType, GetPassengerOnCarAckBytes(callIndex, sn), sn)
+                    SendCommandAckToTer(EnumAppUdpCmd.司机确认接到乘客应答, remoteIp, remotePort, tid, deviceType, cuserType, GetPassengerOnCarAckBytes(callIndex, sn), sn)
 
-                Case EnumAppUdpCmd.司机回报_订单结束
+                Case EnumAppUdpCmd.司机确认订单结束
                     Try
                         Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
                         Dim callIndex As UShort = GetShortFromByteArray(entirePacket, serialNo)
@@ -554,7 +554,7 @@ Public Class ClassTaxiNetCallServer
                             My.Application.Log.WriteEntry(String.Format("{0}未找到对应的taxiFeeSetReport信息,cmd:{1},companyID:{2},ackVno:{3}", tid, cmd, auu.companyID, vi.TId))
                         End If
                         If fee <= 0 Then fee = 0
-                        SendCommandAckToTer(EnumAppUdpCmd.司机回报_订单结束应答, remoteIp, remotePort, tid, deviceType, cuserType, GetDDOverAckBytes(callIndex, sn, distance, fee), sn)
+                        SendCommandAckToTer(EnumAppUdpCmd.司机确认订单结束应答, remoteIp, remotePort, tid, deviceType, cuserType, GetDDOverAckBytes(callIndex, sn, distance, fee), sn)
                         Dim tri As New ClassTaxiRunningInfo
                         With tri
                             .beginDate = callHash.startTime '行车开始时间
@@ -599,7 +599,7 @@ Public Class ClassTaxiNetCallServer
                 , EnumAppUdpCmd.通知乘客订单结束并提示付款
                     Dim ackSerialNo As UInt16 = GetShortFromByteArray(entirePacket, serialNo)
                     RaiseEvent RecClientAck(Me, cmd, ackSerialNo, aub)
-                Case EnumAppUdpCmd.临时分组信息变化通知
+                Case EnumAppUdpCmd.临时分组变化
                     Dim oprState As EnumDatabaseOprState = entirePacket(serialNo)
                     serialNo += 1
                     Dim oprManLen As Byte = entirePacket(serialNo)
@@ -766,7 +766,7 @@ Public Class ClassTaxiNetCallServer
                         SendCommandAckToTer(EnumAppUdpCmd.乘客取消叫车应答, remoteIp, remotePort, tid, deviceType, cuserType, GetNormalAckBytes(sn, EnumTaxiCallAckResult.已应答_成功确认), sn)
 
                     End Try
-                Case EnumAppUdpCmd.数据转发上行
+                Case EnumAppUdpCmd.数据转发
                     Try
                         Dim transEntireData(entirePacket.Length - serialNo - 3 - 1) As Byte
                         Array.Copy(entirePacket, serialNo, transEntireData, 0, transEntireData.Length)
@@ -783,7 +783,7 @@ Public Class ClassTaxiNetCallServer
                         Array.Copy(entirePacket, serialNo, transData, 0, transLen)
 
                         RaiseEvent RecDataTrans(Me, dataTransType, dstObjId, transData, transEntireData, deviceType, cuserType)
-                        SendCommandAckToTer(EnumAppUdpCmd.数据转发上行应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
+                        SendCommandAckToTer(EnumAppUdpCmd.数据转发应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
                     Catch ex As Exception
                         My.Application.Log.WriteException(ex, TraceEventType.Critical, "数据转发:" & ex.StackTrace)
                     End Try
@@ -1288,7 +1288,7 @@ Public Class ClassTaxiNetCallServer
 
     Private Sub companyManager_NeedSendTimeOutEvent(sender As Object, cm As ClassAndroidUdpClientCallMsg, companyID As String) Handles companyManager.NeedSendTimeOutEvent
         Try
-            SendCommandCallMsgAckToTer(EnumAppUdpCmd.乘客呼叫应答, cm.passengerTid, EnumAccessDeviceType.手机APP, EnumClientUserType.出租车乘客, EnumTaxiCallAckResult.超时_无应答, 0, "超时无应答", cm.callID)
+            SendCommandCallMsgAckToTer(EnumAppUdpCmd.乘客叫车应答, cm.passengerTid, EnumAccessDeviceType.手机APP, EnumClientUserType.出租车乘客, EnumTaxiCallAckResult.超时无应答, 0, "超时无应答", cm.callID)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "companyManager_NeedSendTimeOutEvent")
         End Try

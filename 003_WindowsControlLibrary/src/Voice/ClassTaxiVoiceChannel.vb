@@ -302,7 +302,7 @@ Public Class ClassTaxiVoiceChannel
                                                 Select Case pinfo.IsLoadOn
                                                     ' In normal mode only these three states receive the
                                                     ' frame. Any other state skips the terminal.
-                                                    Case EnumLoadOnState.非法, EnumLoadOnState.出重车, EnumLoadOnState.暂停
+                                                    Case EnumLoadOnState.未知, EnumLoadOnState.正转, EnumLoadOnState.停转
                                                         ''已在上面发送了 不重复发送
                                                     Case Else
                                                         Continue For
@@ -585,7 +585,7 @@ Public Class ClassTaxiVoiceChannel
         If Me.ChannelID = 9 And terminalManager.GetTerminalCount > 5 Then
             Return -1
         End If
-        terminalManager.UpDateVehicle(tid, itcp, EnumIsValideGps.有效, EnumTerminalLoginMode.登入, "0")
+        terminalManager.UpDateVehicle(tid, itcp, EnumIsValideGps.高精度, EnumTerminalLoginMode.tcp, "0")
         Return 0
     End Function
     Public ReadOnly Property IsSpeaking As Boolean

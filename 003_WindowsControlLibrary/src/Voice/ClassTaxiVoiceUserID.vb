@@ -442,11 +442,11 @@ Public Class ClassTaxiVoiceUserID
                         End If
                     Case EnumAccessDeviceType.车载台, EnumAccessDeviceType.正式热线, EnumAccessDeviceType.网络电话, EnumAccessDeviceType.微信叫车
                         My.Application.Log.WriteEntry(CByte(callSrc) & "叫车下发,开始:0")
-                        ' These sources send srcData as one 叫车信息下发 message to the vehicles found
+                        ' These sources send srcData as one 非语音叫车下发 message to the vehicles found
                         ' by GetVehicleListNearby, not as voice segments. That is why the call is
                         ' marked as fully sent straight away.
                         Dim result As List(Of String) = GetVehicleListNearby(depLng, depLat)
-                        SendVoiceMsgToAll(tid, channelID, srcData, isSingleTest, writeFile, srcData, EnumVoiceCmd.叫车信息下发, EnumVoiceCmdResult.成功, gbSendCache, result, companyInfoManager, cvc)
+                        SendVoiceMsgToAll(tid, channelID, srcData, isSingleTest, writeFile, srcData, EnumVoiceCmd.非语音叫车下发, EnumVoiceCmdResult.成功, gbSendCache, result, companyInfoManager, cvc)
                         If cvc.IsSendOver = False Then cvc.IsSendOver = True
                         RaiseEvent TaxiCallVoiceRcvEnd(srcData, phoneNum, callSrc, callChannel, EnumVoiceCmdResult.成功, srcIndex, Me.UserId, cvc.GetVoiceEntireData, dbSn)
                         ' These sources send a single message, so this call's queue entry is

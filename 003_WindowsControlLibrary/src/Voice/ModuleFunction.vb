@@ -36,7 +36,7 @@ Namespace Voice
                 ' length byte written just before.
                 arr = System.Text.Encoding.ASCII.GetBytes(phone)
                 Array.Copy(arr, 0, content, index, arr.Length)
-                Return EscapeTerminalPack(EnumVoiceCmd.结束上传叫车语音, tid, userID, channelID, content)
+                Return EscapeTerminalPack(EnumVoiceCmd.结束上传接车语音确认, tid, userID, channelID, content)
             Catch ex As Exception
                 My.Application.Log.WriteException(ex, TraceEventType.Critical, "EndSendCallVoice")
             End Try
@@ -44,11 +44,11 @@ Namespace Voice
         End Function
 
         Public Function SendHeart(ByVal userID As String, ByVal tid As String, ByVal channelID As Byte) As Byte()
-            Return EscapeTerminalPack(EnumVoiceCmd.心跳包_设备空闲, tid, userID, channelID, New Byte() {})
+            Return EscapeTerminalPack(EnumVoiceCmd.心跳包确认, tid, userID, channelID, New Byte() {})
         End Function
 
         Public Function SendLogin(ByVal userID As String, ByVal tid As String, ByVal channelID As Byte) As Byte()
-            Return EscapeTerminalPack(EnumVoiceCmd.登陆, tid, userID, channelID, New Byte() {})
+            Return EscapeTerminalPack(EnumVoiceCmd.登陆确认, tid, userID, channelID, New Byte() {})
         End Function
 
         Public Function SendLogOut(ByVal userID As String, ByVal tid As String, ByVal channelID As Byte) As Byte()
@@ -82,7 +82,7 @@ Namespace Voice
                 index += arr.Length
 
                 Array.Copy(voiceData, 0, content, index, voiceData.Length)
-                Return EscapeTerminalPack(EnumVoiceCmd.上传叫车语音, tid, userID, channelID, content)
+                Return EscapeTerminalPack(EnumVoiceCmd.上传叫车语音确认, tid, userID, channelID, content)
             Catch ex As Exception
                 My.Application.Log.WriteException(ex, TraceEventType.Critical, "SendCallVoice")
             End Try
@@ -109,7 +109,7 @@ Namespace Voice
                 arr = System.Text.Encoding.ASCII.GetBytes(phone)
                 Array.Copy(arr, 0, content, index, arr.Length)
 
-                Return EscapeTerminalPack(EnumVoiceCmd.申请上传叫车语音, tid, userID, channelID, content)
+                Return EscapeTerminalPack(EnumVoiceCmd.申请上传叫车语音确认, tid, userID, channelID, content)
             Catch ex As Exception
                 My.Application.Log.WriteException(ex, TraceEventType.Critical, "ReqSendCallVoice")
             End Try

@@ -54,9 +54,11 @@ Namespace Voice
         司机抢单确认 = &H91
         派单已被抢 = &H92
         非语音叫车下发 = &H93
+        司机抢单上传 = &H94
         人工派单消息转发确认 = &H95
         其他终端申请通话通知 = &H96
         乘客取消订单 = &H97
+        司机抢单上传和确认 = &H98
 
         失败确认 = &H99
 
@@ -100,7 +102,7 @@ Namespace Voice
     End Enum
 
     ''' <summary>
-    ''' 0 stands for both unknown and failure. Only 1 is success, and 7 and 16 are undefined.
+    ''' 0 stands for both unknown and failure (a call not yet acknowledged). 1 and 7 are success.
     ''' </summary>
     Public Enum EnumTaxiCallAckResult As Byte
 
@@ -112,6 +114,7 @@ Namespace Voice
         系统服务失败 = 4
         用户取消订单 = 5
         司机取消订单 = 6
+        司机抢到订单 = 7
         失败_已存在 = 8
         失败_已禁用 = 9
         失败_未找到司机信息 = 10
@@ -120,6 +123,7 @@ Namespace Voice
         失败_订单已结束 = 13
         失败_正在接乘客途中 = 14
         失败_未找到订单 = 15
+        已进入cdma调度 = 16
         失败_未找到对应车辆 = 17
         失败_订单已失效 = 18
         失败_更新失败 = 19

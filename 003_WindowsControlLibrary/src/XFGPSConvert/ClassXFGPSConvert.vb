@@ -39,7 +39,7 @@ Public Class ClassXFGPSConvert
             ' Left-pads to 11 characters with zeros, so "12345" becomes "00000012345". Longer
             ' values pass through unchanged.
             If sjh.Length < 11 Then
-                sjh = StrDup(11 - sjh.Length, "0") + sjh
+                sjh = Strings.StrDup(11 - sjh.Length, "0") + sjh
             End If
             str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.SJHM, sjh)
             ' Runs after the padding, so an empty plate takes the padded number.
@@ -63,7 +63,7 @@ Public Class ClassXFGPSConvert
                     m_statusStr = Me.GetStatusString(EnumStatus.出水)
                     str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr)
 
-                Case EnumLoadOnState.停止
+                Case EnumLoadOnState.停转
                     m_statusStr = Me.GetStatusString(EnumStatus.返队)
                     str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr)
                 ' Every other load state still writes CLZT with an empty value, so this message
@@ -103,7 +103,7 @@ Public Class ClassXFGPSConvert
             str.Add(EnumXFXMLCommand.MsgType, "GPS99")
             str.Add(EnumXFXMLCommand.MsgSendTime, Now)
             If sjh.Length < 11 Then
-                sjh = StrDup(11 - sjh.Length, "0") + sjh
+                sjh = Strings.StrDup(11 - sjh.Length, "0") + sjh
             End If
             str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.SJHM, sjh)
             If vno.Length = 0 Then vno = sjh

@@ -1,7 +1,7 @@
 Namespace XFGPSConvert
 
     ''' <summary>
-    ''' Both enums number from 0 without gaps.
+    ''' XML element names come from Enum.GetName, so no two members of one enum share a value.
     ''' </summary>
     Public Enum EnumXFXMLCommand
         MsgType = 0
@@ -18,7 +18,7 @@ Namespace XFGPSConvert
         FX = 4
         SD = 5
         CLZT = 6
-        IMGDECODERAW = 0            '按自动解码后的图形数据输出
+        IMGDECODERAW = 7            '按自动解码后的图形数据输出
 
     End Enum
 

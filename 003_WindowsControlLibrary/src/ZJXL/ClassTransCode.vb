@@ -73,13 +73,13 @@ Namespace ZJXL
                         ' Read the decrypted data out of the crypto stream 
                         ' and place it into the temporary buffer.
                         ''''''''''''''''''''''''''''''''''''''''''''''''''
-                        csDecrypt.Read(fromEncrypt, 0, fromEncrypt.Length)
+                        Dim readCount As Integer = csDecrypt.Read(fromEncrypt, 0, fromEncrypt.Length)
 
                         ''''''''''''''''''''''''''''''''''''''''''
                         ' Convert the buffer into a string and 
                         ' return it.
                         ''''''''''''''''''''''''''''''''''''''''''
-                        Return Encoding.UTF8.GetString(fromEncrypt)
+                        Return Encoding.UTF8.GetString(fromEncrypt, 0, readCount)
 
                     End Using
                 End Using

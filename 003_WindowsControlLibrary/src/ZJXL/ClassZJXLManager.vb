@@ -3,6 +3,10 @@ Imports Newtonsoft.Json
 Namespace ZJXL
     Public Class ClassZJXLManager
         Private transCode As New ClassTransCode
+        ''' <summary>
+        ''' 访问服务用的协议，可改为 http（例如本机的替身）；服务器由构造函数给出
+        ''' </summary>
+        Public Shared Property Scheme As String = "https"
         Private _server As String = "zhiyunopenapitest.95155.com"
         Private _userName As String = "your-user-name"
         Private _password As String = "your-password"
@@ -23,7 +27,7 @@ Namespace ZJXL
             Try
                 Dim dataChange As New ClassDataExchangeService(5000, 5000)
                 Dim postData As String = transCode.Encode(String.Format("token={0}&vclN={1}", loginResult.result, vno))
-                Dim url As String = String.Format("https://{0}/apis/checkVehicleExist/{1}?client_id={2}", _server, postData, Me.GetEncodedClientID())
+                Dim url As String = String.Format(Scheme & "://{0}/apis/checkVehicleExist/{1}?client_id={2}", _server, postData, Me.GetEncodedClientID())
                 Dim results As String = dataChange.GetResult(url)
                 Dim reslt = Me.transCode.Decode(results)
                 Dim deserSetting As New JsonSerializerSettings
@@ -45,7 +49,7 @@ Namespace ZJXL
             Try
                 Dim dataChange As New ClassDataExchangeService(5000, 5000)
                 Dim postData As String = transCode.Encode(String.Format("token={0}&vclNs={1}&timeNearby={2}", loginResult.result, vnoListStr, timeNearby))
-                Dim url As String = String.Format("https://{0}/apis/opGpVclPosBat/{1}?client_id={2}", _server, postData, Me.GetEncodedClientID())
+                Dim url As String = String.Format(Scheme & "://{0}/apis/opGpVclPosBat/{1}?client_id={2}", _server, postData, Me.GetEncodedClientID())
                 Dim results As String = dataChange.GetResult(url)
                 Dim reslt = Me.transCode.Decode(results)
                 Dim deserSetting As New JsonSerializerSettings
@@ -69,7 +73,7 @@ Namespace ZJXL
                 Dim dataChange As New ClassDataExchangeService(5000, 5000)
                 Dim postData As String = transCode.Encode(String.Format("token={0}&vclN={1}&qryBtm={2}&qryEtm={3}", loginResult.result, _
                                                    vno, startDate.ToString("yyyy-MM-dd HH:mm:ss"), endDate.ToString("yyyy-MM-dd HH:mm:ss")))
-                Dim url As String = String.Format("https://{0}/apis/queryHisTrackInfo/{1}?client_id={2}", _server, postData, Me.GetEncodedClientID())
+                Dim url As String = String.Format(Scheme & "://{0}/apis/queryHisTrackInfo/{1}?client_id={2}", _server, postData, Me.GetEncodedClientID())
                 Dim results As String = dataChange.GetResult(url)
                 Dim reslt = Me.transCode.Decode(results)
                 Dim deserSetting As New JsonSerializerSettings
@@ -92,7 +96,7 @@ Namespace ZJXL
 
                 Dim dataChange As New ClassDataExchangeService(5000, 5000)
                 Dim postData As String = transCode.Encode(String.Format("user={0}&pwd={1}", _userName, _password))
-                Dim url As String = String.Format("https://{0}/apis/login/{1}?client_id={2}", _server, postData, Me.GetEncodedClientID())
+                Dim url As String = String.Format(Scheme & "://{0}/apis/login/{1}?client_id={2}", _server, postData, Me.GetEncodedClientID())
                 Dim results As String = dataChange.GetResult(url)
                 Dim loginInfo = JsonConvert.DeserializeObject(Of ClassLoginResult)(Me.transCode.Decode(results))
                 loginResult = loginInfo
@@ -109,7 +113,7 @@ Namespace ZJXL
             Try
                 Dim dataChange As New ClassDataExchangeService(5000, 5000)
                 Dim postData As String = transCode.Encode(String.Format("token={0}&vclN={1}&timeNearby={2}", loginResult.result, vno, timeNearBy))
-                Dim url As String = String.Format("https://{0}/apis/opGpVclPos/{1}?client_id={2}", _server, postData, Me.GetEncodedClientID())
+                Dim url As String = String.Format(Scheme & "://{0}/apis/opGpVclPos/{1}?client_id={2}", _server, postData, Me.GetEncodedClientID())
                 Dim results As String = dataChange.GetResult(url)
                 Dim reslt = Me.transCode.Decode(results)
                 Dim deserSetting As New JsonSerializerSettings

@@ -21,12 +21,12 @@ Public Class ClassFiveDataInterfaceWithSignStatus
     Public Sub GetFiveData(ByVal DocNum As String, ByVal isInterval As Boolean, ByVal dbStr As String, ByVal isTest As Boolean)
         Try
             databaseStr = dbStr
-            Dim httpReq As Net.HttpWebRequest = Net.WebRequest.Create(String.Format("http://203.0.113.10:8082/satellite/sign_time/{0}", DocNum))
+            Dim httpReq As Net.HttpWebRequest = Net.WebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.10:8082/satellite/sign_time/{0}", DocNum)))
             If isInterval = True Then
-                httpReq = Net.WebRequest.Create(String.Format("http://10.1.248.89:8082/satellite/sign_time/{0}", DocNum))
+                httpReq = Net.WebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://10.1.248.89:8082/satellite/sign_time/{0}", DocNum)))
             End If
             If isTest = True Then
-                httpReq = Net.WebRequest.Create(String.Format("http://203.0.113.20:8082/satellite/sign_time/{0}", DocNum))
+                httpReq = Net.WebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.20:8082/satellite/sign_time/{0}", DocNum)))
             End If
             With httpReq
                 ' GetFiveDataAsync reads this state array by position, so the order request,

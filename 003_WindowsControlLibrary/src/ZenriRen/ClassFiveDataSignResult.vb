@@ -45,11 +45,11 @@ Public Class ClassFiveDataSignResultInterface
     Public Sub GetFiveDataSignResult(ByVal lineID As String, ByVal isInterval As Boolean, ByVal isTest As Boolean)
         Try
 
-            Dim hwrLMs As HttpWebRequest = WebRequest.Create(String.Format("http://203.0.113.10:8082/satellite/sign_result/{0}", lineID))
+            Dim hwrLMs As HttpWebRequest = WebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.10:8082/satellite/sign_result/{0}", lineID)))
             ' isTest is checked last, so it wins when both flags are set. With neither flag set,
             ' the first address is used.
-            If isInterval Then hwrLMs = WebRequest.Create(String.Format("http://10.1.248.89:8082/satellite/sign_result/{0}", lineID))
-            If isTest Then hwrLMs = WebRequest.Create(String.Format("http://203.0.113.20:8082/satellite/sign_result/{0}", lineID))
+            If isInterval Then hwrLMs = WebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://10.1.248.89:8082/satellite/sign_result/{0}", lineID)))
+            If isTest Then hwrLMs = WebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.20:8082/satellite/sign_result/{0}", lineID)))
             With hwrLMs
                 .BeginGetResponse(New AsyncCallback(AddressOf GetFiveDataResulteAsync), New Object() {hwrLMs, lineID, isInterval})
             End With
@@ -118,9 +118,9 @@ End Class
 Public Class ClassFiveDataSignInterface
     Public Sub BatchFiveDataSign(ByVal lineID As String, ByVal headerID As String, ByVal oa As String, ByVal lineMsg As String, ByVal isInterval As Boolean, ByVal isTest As Boolean)
         Try
-            Dim hwrLMs As HttpWebRequest = WebRequest.Create(String.Format("http://203.0.113.10:8082/satellite/sign/?LINE_ID={0}&HEADER_ID={1}&SIGNIN_USER_NAME={2}&LINE_REMARK={3}", lineID, headerID, oa, lineMsg))
-            If isInterval Then hwrLMs = WebRequest.Create(String.Format("http://10.1.248.89:8082/satellite/sign/?LINE_ID={0}&HEADER_ID={1}&SIGNIN_USER_NAME={2}&LINE_REMARK={3}", lineID, headerID, oa, lineMsg))
-            If isTest Then hwrLMs = WebRequest.Create(String.Format("http://203.0.113.20:8082/satellite/sign/?LINE_ID={0}&HEADER_ID={1}&SIGNIN_USER_NAME={2}&LINE_REMARK={3}", lineID, headerID, oa, lineMsg))
+            Dim hwrLMs As HttpWebRequest = WebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.10:8082/satellite/sign/?LINE_ID={0}&HEADER_ID={1}&SIGNIN_USER_NAME={2}&LINE_REMARK={3}", lineID, headerID, oa, lineMsg)))
+            If isInterval Then hwrLMs = WebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://10.1.248.89:8082/satellite/sign/?LINE_ID={0}&HEADER_ID={1}&SIGNIN_USER_NAME={2}&LINE_REMARK={3}", lineID, headerID, oa, lineMsg)))
+            If isTest Then hwrLMs = WebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.20:8082/satellite/sign/?LINE_ID={0}&HEADER_ID={1}&SIGNIN_USER_NAME={2}&LINE_REMARK={3}", lineID, headerID, oa, lineMsg)))
             With hwrLMs
                 .BeginGetResponse(New AsyncCallback(AddressOf GetFiveDataSignAsync), New Object() {hwrLMs, lineID, headerID, oa, lineMsg, isInterval})
             End With

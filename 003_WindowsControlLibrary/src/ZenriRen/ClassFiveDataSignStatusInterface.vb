@@ -14,13 +14,13 @@ Public Class ClassFiveDataSignStatusInterface
     '获取五大表的状态信息
     Public Sub GetFiveDataSignStatus(ByVal lineID As String, ByVal headerID As String, ByVal signUserName As String, ByVal isInterval As Boolean, ByVal isTest As Boolean)
         Try
-            Dim hwrq As HttpWebRequest = CType(HttpWebRequest.Create(String.Format("http://203.0.113.10:8082/satellite/sign_status/?LINE_ID={0}&HEADER_ID={1}&SIGNIN_USER_NAME={2}", lineID, headerID, signUserName)), HttpWebRequest)
+            Dim hwrq As HttpWebRequest = CType(HttpWebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.10:8082/satellite/sign_status/?LINE_ID={0}&HEADER_ID={1}&SIGNIN_USER_NAME={2}", lineID, headerID, signUserName))), HttpWebRequest)
             If isInterval Then
-                hwrq = CType(HttpWebRequest.Create(String.Format("http://203.0.113.20:8082/satellite/sign_status/?LINE_ID={0}&HEADER_ID={1}&SIGNIN_USER_NAME={2}", lineID, headerID, signUserName)), HttpWebRequest)
+                hwrq = CType(HttpWebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.20:8082/satellite/sign_status/?LINE_ID={0}&HEADER_ID={1}&SIGNIN_USER_NAME={2}", lineID, headerID, signUserName))), HttpWebRequest)
             End If
             ' Checked last, so isTest wins over isInterval when both are True.
             If isTest Then
-                hwrq = CType(HttpWebRequest.Create(String.Format("http://203.0.113.30:8082/satellite/sign_status/?LINE_ID={0}&HEADER_ID={1}&SIGNIN_USER_NAME={2}", lineID, headerID, signUserName)), HttpWebRequest)
+                hwrq = CType(HttpWebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.30:8082/satellite/sign_status/?LINE_ID={0}&HEADER_ID={1}&SIGNIN_USER_NAME={2}", lineID, headerID, signUserName))), HttpWebRequest)
             End If
             With hwrq
                 ' The callback reads this array by indices 0 to 4, so the order must stay in step

@@ -24,12 +24,12 @@ Public Class ClassSignedFailedFiveDataInterface
     Public Sub GetSignedFailedFiveData(ByVal oa As String, ByVal isInterval As Boolean, ByVal dbStr As String, ByVal isTest As String)
         Try
             dataBaseStr = dbStr
-            Dim hwrt As HttpWebRequest = WebRequest.Create(String.Format("http://203.0.113.10:8082/satellite/sign_exception/?SIGNIN_USER_NAME={0}", oa))
+            Dim hwrt As HttpWebRequest = WebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.10:8082/satellite/sign_exception/?SIGNIN_USER_NAME={0}", oa)))
             If (isInterval = True) Then
-                hwrt = WebRequest.Create(String.Format("http://10.1.248.89:8082/satellite/sign_exception/?SIGNIN_USER_NAME={0}", oa))
+                hwrt = WebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://10.1.248.89:8082/satellite/sign_exception/?SIGNIN_USER_NAME={0}", oa)))
             End If
             If (isTest) Then
-                hwrt = WebRequest.Create(String.Format("http://203.0.113.20:8082/satellite/sign_exception/?SIGNIN_USER_NAME={0}", oa))
+                hwrt = WebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.20:8082/satellite/sign_exception/?SIGNIN_USER_NAME={0}", oa)))
             End If
             With hwrt
                 ' The state array order (request, staff number, isInterval) must match the indices

@@ -23,13 +23,13 @@ Public Class ClassUnsignedFiveDataInterface
     Public Sub GetUnsignedFiveData(ByVal oa As String, ByVal isInterval As Boolean, ByVal dbStr As String, ByVal docNumber As String, ByVal isTest As Boolean)
         Try
             Me.dataBaseStr = dbStr
-            Dim hwrq As HttpWebRequest = CType(HttpWebRequest.Create(String.Format("http://203.0.113.10:8082/satellite/no_sign/?DOC_NUMBER={0}&SIGNIN_USER_NAME={1}", docNumber, oa)), HttpWebRequest)
+            Dim hwrq As HttpWebRequest = CType(HttpWebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.10:8082/satellite/no_sign/?DOC_NUMBER={0}&SIGNIN_USER_NAME={1}", docNumber, oa))), HttpWebRequest)
             If isInterval Then
-                hwrq = CType(HttpWebRequest.Create(String.Format("http://203.0.113.20:8082/satellite/no_sign/?DOC_NUMBER={0}&SIGNIN_USER_NAME={1}", docNumber, oa)), HttpWebRequest)
+                hwrq = CType(HttpWebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.20:8082/satellite/no_sign/?DOC_NUMBER={0}&SIGNIN_USER_NAME={1}", docNumber, oa))), HttpWebRequest)
             End If
             ' Checked last, so isTest wins over isInterval when both are True.
             If isTest Then
-                hwrq = CType(HttpWebRequest.Create(String.Format("http://203.0.113.30:8082/satellite/no_sign/?DOC_NUMBER={0}&SIGNIN_USER_NAME={1}", docNumber, oa)), HttpWebRequest)
+                hwrq = CType(HttpWebRequest.Create(ClassZenriRenWebApiAddress.FiveDataUrl(String.Format("http://203.0.113.30:8082/satellite/no_sign/?DOC_NUMBER={0}&SIGNIN_USER_NAME={1}", docNumber, oa))), HttpWebRequest)
             End If
             With hwrq
                 ' The callback reads this array by index, so the order {request, oa, isInterval}

@@ -170,10 +170,10 @@ Partial Public Class ClassZenriRenManager
             If unloadType <> Mapx.EnumMapxZoneType.港口 Then
                 sqlStr &= " and FiveData.Rcv_Name='" & Replace(projectName, "'", "''") & "'"
             End If
-            ' None and All add no category filter. Any other value is appended as its numeric
+            ' 未定义 and 全部 add no category filter. Any other value is appended as its numeric
             ' value.
             Select Case categoryType
-                Case EnumZenriRenCategoryType.None, EnumZenriRenCategoryType.All
+                Case EnumZenriRenCategoryType.未定义, EnumZenriRenCategoryType.全部
                 Case Else
                     sqlStr &= " and  FiveDetailData.category_Type=" & categoryType
             End Select
@@ -214,7 +214,7 @@ Partial Public Class ClassZenriRenManager
             " WHERE     (UserInfo.UserName = '" & Replace(oa, "'", "''") & "')" & _
              " and ( FiveDetailData.currentState =" & EnumFiveDataState.AlreadySign & " or FiveDetailData.currentState =" & EnumFiveDataState.ReadyToRun & " or FiveDetailData.currentState =" & EnumFiveDataState.AlreadyUpload & " or FiveDetailData.currentState =" & EnumFiveDataState.AlreadySignInField & " or FiveDetailData.currentState =" & EnumFiveDataState.AlreadySignOutField & " or FiveDetailData.currentState =" & EnumFiveDataState.AlreadySignInStore & " )"
             Select Case categoryType
-                Case EnumZenriRenCategoryType.None, EnumZenriRenCategoryType.All
+                Case EnumZenriRenCategoryType.未定义, EnumZenriRenCategoryType.全部
                 Case Else
                     strSql &= " and  FiveDetailData.category_Type=" & categoryType
             End Select

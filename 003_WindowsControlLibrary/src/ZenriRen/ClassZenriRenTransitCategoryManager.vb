@@ -852,22 +852,22 @@ Public Class ClassZenriRenTransitCategoryManager
             End Select
             Dim findText As String = ""
             Select Case searchType
-                Case EnumZenriRenTransitCategorySearchType.Batch_Number
+                Case EnumZenriRenTransitCategorySearchType.批次号
                     findText = " and FiveDetailData.Batch_Number like '%" & EscapeSql(Trim(searchTxt)) & "%'"
-                Case EnumZenriRenTransitCategorySearchType.Send_Name
+                Case EnumZenriRenTransitCategorySearchType.发货方
                     findText = " and FiveData.Send_Name like '%" & EscapeSql(Trim(searchTxt)) & "%'"
-                Case EnumZenriRenTransitCategorySearchType.category_Type
+                Case EnumZenriRenTransitCategorySearchType.物料类型
                     If searchTxt.Length > 0 Then
                         Dim categroyType As Integer
                         If [Enum].TryParse(Of EnumZenriRenCategoryType)(searchTxt, categroyType) Then
                             findText = " and FiveDetailData.category_Type like '%" & Trim(categroyType) & "%'"
                         End If
                     End If
-                Case EnumZenriRenTransitCategorySearchType.item_desc
+                Case EnumZenriRenTransitCategorySearchType.物料名称
                     findText = " and FiveDetailData.item_desc like '%" & EscapeSql(Trim(searchTxt)) & "%'"
-                Case EnumZenriRenTransitCategorySearchType.Serial_Number
+                Case EnumZenriRenTransitCategorySearchType.序列号
                     findText = " and FiveDetailData.Serial_Number like '%" & EscapeSql(Trim(searchTxt)) & "%'"
-                Case EnumZenriRenTransitCategorySearchType.TransitStoreDate
+                Case EnumZenriRenTransitCategorySearchType.卸货时间
                     findText = " and ZenriRenTransitCategory.TransitStoreDate>='" & st & "' and ZenriRenTransitCategory.TransitStoreDate<='" & et & "'"
             End Select
             If findText.Length > 0 Then

@@ -145,7 +145,7 @@ End Class
 Public Class ClassZenriRenWeatherGetTokenAsync
     Public Event GetToken(ByVal o As Object, ByVal tokenResult As ClassZenriRenWeatherTokenResult)
     Public Sub GetAccessToken()
-        Dim urlStr As String = String.Format("http://203.0.113.10:64300/token/api/createToken")
+        Dim urlStr As String = String.Format(ClassZenriRenWebApiAddress.WeatherBaseUrl & "/token/api/createToken")
 
         Dim req As Net.HttpWebRequest = Net.HttpWebRequest.Create(urlStr)
         With req

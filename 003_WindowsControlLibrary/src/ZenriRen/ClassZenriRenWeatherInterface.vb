@@ -13,7 +13,7 @@ Public Class ClassZenriRenWeatherGetYuJingAsync
     Public Sub GetWeather(lng As Decimal, lat As Decimal)
         ' Placeholder {1} is lat and {0} is lng, so the path carries latitude first even though
         ' the arguments come as lng, lat.
-        Dim url As String = String.Format("http://warnings.example:8787/warning/v0/general/records/lat={1}&lon={0}/", lng, lat)
+        Dim url As String = String.Format(ClassZenriRenWebApiAddress.WeatherWarningBaseUrl & "/warning/v0/general/records/lat={1}&lon={0}/", lng, lat)
         Dim request As HttpWebRequest = WebRequest.Create(url)
         With request
             ' The callback reads index 0 as the request and index 1 as the URL, so this array
@@ -71,7 +71,7 @@ End Class
 Public Class ClassZenriRenWeatherGetAsync
     Public Event RcvWeather(ByVal o As Object, ByVal tokenResult As ClassZenrirenWeatherResult)
     Public Sub GetWeather(lng As Decimal, lat As Decimal, token As String)
-        Dim url As String = String.Format("http://203.0.113.10:64300/wf_week?isutc=0&lon={0}&lat={1}&token={2}", lng, lat, token)
+        Dim url As String = String.Format(ClassZenriRenWebApiAddress.WeatherBaseUrl & "/wf_week?isutc=0&lon={0}&lat={1}&token={2}", lng, lat, token)
         Dim request As HttpWebRequest = WebRequest.Create(url)
         With request
             .BeginGetResponse(AddressOf GetWeatherAsync, New Object() {request, url})

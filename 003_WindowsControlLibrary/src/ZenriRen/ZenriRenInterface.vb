@@ -24,6 +24,11 @@ Namespace ZenriRen
         车牌号 = 4
         终端号 = 5
         sim卡号 = 6
+        vno = 7
+        siteName = 8
+        goodsName = 9
+        driverName = 10
+        dsDocNumber = 11
     End Enum
 
     Public Enum EnumZenriRenOnlineFault As Byte

@@ -1,0 +1,123 @@
+Imports System.Data
+Imports System.IO
+Imports ClosedXML.Excel
+Imports WindowsControlLibrary
+
+''' <summary>
+''' What the root data managers compute without SQL Server (no server can be had here, so their
+''' queries and bulk copies are not run): a report's pairs and sums over rows held in memory, the
+''' grid's row map, and the Excel export of a report.
+''' </summary>
+Public Class DataManagersTests
+
+    Private Shared Function Llj(ByVal t As Date, ByVal powerOn As EnumIsPowerOn, ByVal a As Single, ByVal b As Single, ByVal dist As Double) As ClassLiuLiangJi
+        Dim r As New ClassLiuLiangJi
+        r.VehicleSN = 7
+        r.SystemTime = t
+        r.IsPowerOn = powerOn
+        r.POilA = a
+        r.POilB = b
+        r.Distance = dist
+        Return r
+    End Function
+
+    <Fact>
+    Public Sub FlowMeterRecordsPairIgnitionOnWithOffAndSumTheTripOil()
+        Dim t0 As New Date(2026, 3, 1, 8, 0, 0)
+        Dim m As New ClassLiuLiangJiReportManager
+        ' on, on, off, off: the lone first on and the last off are orphans, the middle two a pair.
+        m.BatchLiuLiangJi(New List(Of ClassLiuLiangJi) From {
+            Llj(t0, EnumIsPowerOn.点火, 90, 0, 0),
+            Llj(t0.AddMinutes(10), EnumIsPowerOn.点火, 100, 0, 1000),
+            Llj(t0.AddMinutes(20), EnumIsPowerOn.熄火, 110, 2, 4000),
+            Llj(t0.AddMinutes(30), EnumIsPowerOn.熄火, 110, 2, 4000)})
+
+        Assert.Equal(1, m.liuLiangJiReportList.Count)
+        Assert.Equal(2, m.liuLiangJiOrphantReportList.Count)
+        Dim trip = m.liuLiangJiReportList(0)
+        Assert.Equal(8.0, trip.InTimeOil)
+        Assert.Equal(600, trip.TotalTime)
+        Assert.Equal(3.0, trip.TotalDistance)
+        Assert.Null(m.liuLiangJiOrphantReportList(0).EndLiuLiangJi)
+        Assert.Null(m.liuLiangJiOrphantReportList(1).PreLiuLiangJi)
+    End Sub
+
+    <Fact>
+    Public Sub GridRowMapFollowsTheTableAndCountsOnlyOnlineChanges()
+        Dim dt As New DataTable
+        dt.Columns.Add("ColumnTerminalID", GetType(String))
+        dt.Columns.Add("colVehicleName", GetType(String))
+        dt.Rows.Add("t1", "A1001")
+        dt.Rows.Add("t2", "A1002")
+        Dim m As New ClassDatagridDispRowManager
+        Dim counts As New List(Of Integer)
+        AddHandler m.onlineCountEvent, Sub(s, n, st, tid) counts.Add(n)
+
+        m.Sort(dt)
+        Assert.Equal(1, m.GetRowNum("t2"))
+        Assert.Equal(-1, m.GetRowNum("t9"))
+
+        m.UpdateOnline("t2", "在线")
+        m.UpdateOnline("t2", "在线")
+        m.UpdateOnline("t1", "在线")
+        m.UpdateOnline("t2", "离线")
+        Assert.Equal({1, 2, 1}, counts.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub GateParsesTheCommandStringsTheCommandBuilderWritesAndAcksThem()
+        Dim gate As New ClassNormalGate
+        Dim cut As New List(Of EnumCmdCutMode)
+        Dim acks As New List(Of String)
+        AddHandler gate.RecCommCmdCut, Sub(o, ti, mode) cut.Add(mode)
+        AddHandler gate.RecCommCmdAck, Sub(o, sm) acks.Add(sm.MyProtocolNo.ToString() & "/" & sm.MyRecBytesTotal & "/" & sm.MyTerminalID)
+        Dim tm As New ClassTerminalLoginInfoManager(60000, 10)
+
+        gate.BatchCommStr(ModuleTerminalCommand.GetCmdCut(12, "13800001111", EnumCmdCutMode.切断, "粤A1"), 11, True, tm)
+        Assert.Equal({EnumCmdCutMode.切断}, cut.ToArray())
+        Assert.Equal({"AckCutOk/12/13800001111"}, acks.ToArray())
+
+        ' A name the enum does not declare, or a terminal id of the wrong length, gets no ack.
+        gate.BatchCommStr("position,12,13800001111;", 11, True, tm)
+        gate.BatchCommStr(ModuleTerminalCommand.GetCmdPosition(12, "1380000"), 11, True, tm)
+        Assert.Single(acks)
+    End Sub
+
+    <Fact>
+    Public Sub RoadTransReportExportsItsTripsAndTotalsToAnExcelFile()
+        Dim t0 As New Date(2026, 3, 2, 8, 0, 0)
+        Dim pts As New List(Of ClassRoadTransPoint)
+        Dim i As Integer = 0
+        For Each z In {"库区", "工地", "库区"}
+            Dim p As New ClassRoadTransPoint
+            p.zoneName = z
+            p.mile = i * 12500
+            p.ArriveTime = t0.AddHours(i)
+            p.LeaveTime = t0.AddHours(i).AddMinutes(15)
+            pts.Add(p)
+            i += 1
+        Next
+        Dim report As New ClassRoadTransReport With {.VehicleNo = "粤A12345", .GroupName = "一队"}
+        report.FromPts(pts)
+
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "h4export" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim saved As String = New ClassRoadTransReportManager().ExportDataGridViewToExcelRoadTransDetail(
+            New List(Of ClassRoadTransReport) From {report}, "运输", dir, "road.xlsx", t0, t0.AddDays(1))
+        Try
+            Assert.True(File.Exists(saved), saved)
+            Using wb As New XLWorkbook(saved)
+                Dim sh = wb.Worksheets.First()
+                Assert.Equal("运输线路明细报表从2026-03-02到2026-03-03", sh.Cell(1, 1).GetString())
+                Assert.Equal("粤A12345", sh.Cell(4, 3).GetString())
+                Assert.Equal("库区", sh.Cell(4, 5).GetString())
+                Assert.Equal("工地", sh.Cell(5, 5).GetString())
+                Assert.Equal(12.5, sh.Cell(4, 15).GetDouble())
+                Assert.Equal("25", sh.Cell(4, 21).GetString())
+            End Using
+        Finally
+            File.Delete(saved)
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+End Class
