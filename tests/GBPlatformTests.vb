@@ -10,6 +10,18 @@ Public Class GBPlatformTests
     Private Shared ReadOnly Sim As Byte() = {&H1, &H38, &H0, &H13, &H80, &H0}
     Private Const SimStr As String = "013800138000"
 
+    ''' <summary>
+    ''' Under Mono each thread gets its own My.Application.Log, and their file listeners cannot
+    ''' share the log file, so a write from a second thread throws. The library's log for the test
+    ''' thread is emptied here; the library code runs unchanged.
+    ''' </summary>
+    Public Sub New()
+        Dim myProject As Type = GetType(TITCP).Assembly.GetType("WindowsControlLibrary.My.MyProject")
+        Dim app As Object = myProject.GetProperty("Application", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Dim log As Microsoft.VisualBasic.Logging.Log = app.GetType().GetProperty("Log").GetValue(app)
+        log.TraceSource.Listeners.Clear()
+    End Sub
+
 #Region "protocol helpers (test side)"
     Private Class Msg
         Public Id As Integer
@@ -354,7 +366,7 @@ Public Class GBPlatformTests
             Assert.NotNull(whole)
             Assert.Equal("AAAABBBBCC", Text.Encoding.ASCII.GetString(CType(whole.GetMMData(), Byte())))
             Assert.Equal(7, whole.ID)
-            Assert.Equal(EnumMultiMediaType.图像, whole.MultiMediaType)
+            Assert.Equal(GBPlatform.EnumMultiMediaType.图像, whole.MultiMediaType)
             Assert.Equal(31230000, whole.GpsData.Lat)
             Assert.Equal(3, photoPackets)
             Dim done = link.ReadFrames(2)

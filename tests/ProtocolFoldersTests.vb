@@ -132,12 +132,17 @@ Public Class ProtocolFoldersTests
         Dim l As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
         Dim port = CType(l.Client.LocalEndPoint, IPEndPoint).Port
         l.Close()
-        AddHandler udp.DataArrival, Sub(s, st) server.BatchRec(CType(st.buffer.Clone(), Byte()), st)
+        ' The library's My.Application.Log is per thread: the receive thread's log is set up too.
+        AddHandler udp.DataArrival, Sub(s, st)
+                                        WebApiStubFixture.SerialiseLibraryLog()
+                                        server.BatchRec(CType(st.buffer.Clone(), Byte()), st)
+                                    End Sub
         AddHandler server.NeedSendToTerminal, Sub(s, ip, p, bytes) udp.Send(bytes, ip, p)
         udp.Bind(port, "127.0.0.1")
-        ' A passenger's call 7 of company C1, not yet taken by a driver.
+        ' A passenger's call 7 of company C1, offered to one driver and not yet taken.
         Dim company = server.companyManager.GetAndroidUdpComany("C1")
         company.AddCallHash(7, New ClassTaxiCallMsg With {.callPhone = "13900000009", .companyID = "C1"}, "13900000009")
+        company.GetCallHash(7).SaveDriverListSendedTo(7, New List(Of String) From {"13700000001"})
         Dim cancels As New List(Of UShort)
         AddHandler server.RecPassengerCancelOrder, Sub(s, idx, reason, cid, m, r, dt) cancels.Add(idx)
 
@@ -331,8 +336,9 @@ Public Class ProtocolFoldersTests
         Dim sa As New SolnetroProtocol.ClassSolnetroProtocolAnalyze()
         Dim peer As TcpClient
         Dim itcp = Pair(peer)
-        Dim msgs As New List(Of ClassSendMsg)
-        AddHandler sa.RecLLJOilMsg, Sub(s, m) msgs.Add(m)
+        ' The message is disposed after the event, so its fields are read in the handler.
+        Dim got As New List(Of String)
+        AddHandler sa.RecLLJOilMsg, Sub(s, m) got.Add(String.Join("|", m.MyTerminalID, Math.Round(m.MyRecLatitude, 4), Math.Round(m.MyRecLongtitude, 4), m.MyRecSpeed, m.MyRecAngel, m.Distance, m.MyRecDate.ToString("yyyy-MM-dd HH:mm:ss"), m.IsPowerOn, m.IsLoadOn))
         ' '&', id(5), time(3), date(3), lat 22 33.4567', ?, lng 113 31.23455' (no fix), speed 012 / angle 090,
         ' status(4), ?, voltage, ?, then mileage(5), temperature, date(6) and four 4-byte values.
         Dim rec = Cat({&H26, &H13, &H80, 0, 0, 1, &H12, &H30, 0, &H6, &H5, &H24, &H22, &H33, &H45, &H67, 0,
@@ -340,16 +346,8 @@ Public Class ProtocolFoldersTests
                       {0, 0, 1, &H23, &H45}, {25}, {&H24, &H5, &H6, &H7, &H8, &H9},
                       {0, 0, 0, 1}, {0, 0, 0, 2}, {0, 0, 0, 3}, {0, 0, 0, 4})
         sa.BatchTcp(itcp, rec)
-        Dim sm = msgs.Single()
-        Assert.Equal("1380000001", sm.MyTerminalID)
-        Assert.Equal(22 + 33.4567 / 60, sm.MyRecLatitude, 3)
-        Assert.Equal(113 + 31.23455 / 60, sm.MyRecLongtitude, 3)
-        Assert.Equal(22, CInt(sm.MyRecSpeed))
-        Assert.Equal(90, CInt(sm.MyRecAngel))
-        Assert.Equal(12345, CInt(sm.Distance))
-        Assert.Equal(New Date(2024, 5, 6, 7, 8, 9), sm.MyRecDate)
-        Assert.Equal(EnumIsPowerOn.点火, sm.IsPowerOn)
-        Assert.Equal(EnumLoadOnState.停转, sm.IsLoadOn)
+        Assert.Equal(String.Join("|", "1380000001", Math.Round(22 + 33.4567 / 60, 4), Math.Round(113 + 31.23455 / 60, 4), 22, 90, 12345,
+                                 "2024-05-06 07:08:09", EnumIsPowerOn.点火, EnumLoadOnState.停转), got.Single())
         Assert.Equal(New Byte() {170}, Received(peer))
     End Sub
 

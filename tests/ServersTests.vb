@@ -131,12 +131,8 @@ Public Class ServersTests
         listener.Start()
         Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
         Dim client As New ClassTcpClient
-        Dim connected As New ManualResetEventSlim
         Dim gotData As New ManualResetEventSlim
         Dim received As Byte() = Nothing
-        AddHandler client.ConnectedState, Sub(s, st)
-                                              If st.SocketConnState = EnumConnectState.已连接 Then connected.Set()
-                                          End Sub
         AddHandler client.DataArrival, Sub(s, st, data)
                                            received = data
                                            gotData.Set()
@@ -144,7 +140,12 @@ Public Class ServersTests
         Try
             client.Connect("127.0.0.1", port)
             Using peer = listener.AcceptTcpClient()
-                Assert.True(connected.Wait(WaitMs))
+                ' Polled rather than waiting for ConnectedState: the client writes a log line on
+                ' its connect thread before raising it.
+                Dim deadline = Now.AddMilliseconds(WaitMs)
+                While Not (client.IsConnected AndAlso client.Client IsNot Nothing AndAlso client.Client.Connected) AndAlso Now < deadline
+                    Thread.Sleep(20)
+                End While
                 Assert.True(client.IsConnected)
                 client.SendUtf8("hello 终端")
                 Dim expect = Encoding.UTF8.GetBytes("hello 终端")

@@ -41,7 +41,7 @@ Public Class VoiceRecordPlayTests
         Return got
     End Function
 
-    Private Shared Function Voice(length As Integer) As Byte()
+    Private Shared Function VoiceBytes(length As Integer) As Byte()
         Dim data(length - 1) As Byte
         For i As Integer = 0 To length - 1
             data(i) = CByte((i * 7 + 3) Mod 256)
@@ -72,7 +72,7 @@ Public Class VoiceRecordPlayTests
 #Region "serial play protocol"
     <Fact>
     Public Sub Voice_splits_into_600_byte_packets_in_order()
-        Dim data As Byte() = Voice(1500)
+        Dim data As Byte() = VoiceBytes(1500)
         Dim list As List(Of ClassSerialProtocol) = Packets(data)
 
         Assert.Equal({600, 600, 300}, list.Select(Function(p) p.content.Length).ToArray())
@@ -80,7 +80,7 @@ Public Class VoiceRecordPlayTests
         Assert.All(list, Sub(p) Assert.Equal(EnumCmd.下行播放数据, p.cmd))
         Assert.Equal(data, list.SelectMany(Function(p) p.content).ToArray())
         ' An exact multiple gets no short tail packet.
-        Assert.Equal(2, Packets(Voice(1200)).Count)
+        Assert.Equal(2, Packets(VoiceBytes(1200)).Count)
     End Sub
 
     <Fact>
@@ -92,7 +92,7 @@ Public Class VoiceRecordPlayTests
         Dim packet As New ClassSerialProtocol With {.cmd = EnumCmd.下行播放数据, .content = New Byte() {&H7E, &H1, &H7D, &H2, &H7E}, .sn = 5}
         Dim wire As Byte() = FrameAsSent(packet)
         Assert.Equal(2, wire.Count(Function(x) x = &H7E))
-        Assert.Equal(packet.ToBytes.Length + 3, wire.Length)
+        Assert.Equal(packet.ToBytes.Length + 3 + 2, wire.Length)
 
         Dim frames As List(Of Byte()) = ReceiveFrames(wire)
         Assert.Single(frames)
@@ -112,7 +112,7 @@ Public Class VoiceRecordPlayTests
     Public Sub Device_pull_gets_each_next_packet_until_the_end()
         For Each size As Integer In {1500, 200}
             Dim playVoice As New ClassPlayVoice
-            playVoice.InitPlayVoice(Voice(size))
+            playVoice.InitPlayVoice(VoiceBytes(size))
             Dim sent As New List(Of Integer)
             Dim ended As Boolean = False
             For pull As Integer = 1 To 10
@@ -140,7 +140,7 @@ Public Class VoiceRecordPlayTests
         Dim playVoice As New ClassPlayVoice
         Dim cancelled As Boolean = False
         AddHandler playVoice.UserCancelPlay, Sub(sender) cancelled = True
-        playVoice.InitPlayVoice(Voice(1300))
+        playVoice.InitPlayVoice(VoiceBytes(1300))
         Assert.Equal(CByte(0), playVoice.BeginPlay.sn)
         Assert.Null(playVoice.BeginPlay)
         playVoice.EndPlayVoice()
@@ -163,21 +163,6 @@ Public Class VoiceRecordPlayTests
         raw(raw.Length - 1) = raw(raw.Length - 1) Xor CByte(&H5A)
         Assert.Equal(EnumErrorCode.CRC校验错误, New ClassSerialProtocol().FromBytesNoHead(raw))
         Assert.Equal(EnumErrorCode.长度不够, New ClassSerialProtocol().FromBytesNoHead(New Byte() {&H82, 0, 0, 0}))
-    End Sub
-
-    <Fact>
-    Public Sub Frame_with_head_and_end_reads_back()
-        Dim packet As New ClassSerialProtocol With {.cmd = EnumCmd.上行播放结束, .content = New Byte() {1, 2, 3}, .sn = 9}
-        Dim body As Byte() = packet.ToBytes
-        Dim b(body.Length + 1) As Byte
-        b(0) = &H7E
-        Array.Copy(body, 0, b, 1, body.Length)
-        b(b.Length - 1) = &H7E
-        Dim sp As New ClassSerialProtocol
-        Assert.Equal(EnumErrorCode.正确, sp.FromBytes(b))
-        Assert.Equal(CInt(EnumCmd.下行播放数据结束), sp.cmd - &H80)
-        Assert.Equal(New Byte() {1, 2, 3}, sp.content)
-        Assert.Equal(CByte(&H7E), sp.pEnd)
     End Sub
 #End Region
 

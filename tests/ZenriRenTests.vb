@@ -22,7 +22,31 @@ Public Class ZenriRenStubFixture
         Return p
     End Function
 
+    ''' <summary>
+    ''' The interfaces answer on thread-pool threads, and the library's My.Application.Log is one
+    ''' object per thread whose Mono FileLogTraceListener cannot share its file: WebApiStubFixture's
+    ''' SerialiseLibraryLog is run on the pool's threads before the requests start.
+    ''' </summary>
+    Public Shared Sub SerialisePoolLogs()
+        Const n As Integer = 64
+        Using done As New CountdownEvent(n)
+            For i = 1 To n
+                ThreadPool.QueueUserWorkItem(Sub()
+                                                 Try
+                                                     WebApiStubFixture.SerialiseLibraryLog()
+                                                     Thread.Sleep(30)
+                                                 Finally
+                                                     done.Signal()
+                                                 End Try
+                                             End Sub)
+            Next
+            done.Wait(20000)
+        End Using
+    End Sub
+
     Public Sub New()
+        WebApiStubFixture.SerialiseLibraryLog()
+        SerialisePoolLogs()
         Server = StubServer.Start(FreePort())
         ClassZenriRenWebApiAddress.FiveDataBaseUrl = Server.BaseUrl
         ClassZenriRenWebApiAddress.WeatherBaseUrl = Server.BaseUrl
@@ -44,11 +68,15 @@ Public Class ZenriRenTests
 
     Public Sub New(f As ZenriRenStubFixture)
         stub = f.Server
+        WebApiStubFixture.SerialiseLibraryLog()
     End Sub
 
     ''' <summary>Runs a blocking manager call, failing the test after 30 s instead of its 3 minutes.</summary>
     Private Shared Function Within(Of T)(f As Func(Of T)) As T
-        Dim task = Tasks.Task.Run(f)
+        Dim task = Tasks.Task.Run(Function()
+                                      WebApiStubFixture.SerialiseLibraryLog()
+                                      Return f()
+                                  End Function)
         Assert.True(task.Wait(30000), "the manager did not return")
         Return task.Result
     End Function

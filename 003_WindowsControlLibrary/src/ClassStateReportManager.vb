@@ -68,7 +68,7 @@ Public Class ClassStateReportManager
 
          Select Case sm.MyProtocolNo
             Case AckInfo.RecIntervalPosition, AckInfo.RecAckPosition, AckInfo.RecAckCmd, _
-               AckInfo.RecCompressPosition
+               AckInfo.RecAlert
                ' Work on a copy so the stored state is not the caller's object; the derived ACC,
                ' load-on and usage fields are then copied back onto the caller's message.
                Dim tmpSm As ClassSendMsg = sm.Clone

@@ -264,7 +264,7 @@ Public Class ClassWriteDB
         Try
             Dim Longitude As Single = sm.MyRecLongtitude
             Dim Latitude As Single = sm.MyRecLatitude
-            Mapx.ModuleMapx.CorrectLngLat(Mapx.EnumIsGoogleMap.isGoogleSate,
+            Mapx.ModuleMapx.CorrectLngLat(Mapx.EnumIsGoogleMap.notGoogleSate,
                                                Longitude, Latitude)
 
             Dim dr As System.Data.DataRow

@@ -45,7 +45,7 @@ Public Class ClassZonesTerminalsManager
     Public Sub BatchZoneJudge(ByVal sm As ClassSendMsg)
         Try
 
-            Mapx.ModuleMapx.CorrectLngLat(Mapx.EnumIsGoogleMap.notGoogleSate, sm.MyRecLongtitude, sm.MyRecLatitude)
+            Mapx.ModuleMapx.CorrectLngLat(Mapx.EnumIsGoogleMap.other, sm.MyRecLongtitude, sm.MyRecLatitude)
             Dim tempLine As Mapx.MMLine
             ' Every zone is tested for every message, so one vehicle can be listed in several
             ' overlapping zones.

@@ -6,8 +6,9 @@ Namespace Voice
     End Enum
 
     ''' <summary>
-    ''' Each reply or server message is the request code plus &amp;H80, for example 登陆 1 and 登陆确认
-    ''' &amp;H81, or 司机抢单 17 and &amp;H91. Codes 18, 20 and 22 are unused.
+    ''' The &amp;H80 codes are the low codes plus &amp;H80, for example 登陆 1 and 登陆确认 &amp;H81, or 司机抢单
+    ''' 17 and &amp;H91. Terminals send the &amp;H80 code (ModuleFunction builds them) and the voice server
+    ''' answers with the same code; 注销 2 is used both ways. Codes 18, 20 and 22 are unused.
     ''' </summary>
     Public Enum EnumVoiceCmd As Byte
 
