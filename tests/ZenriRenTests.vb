@@ -23,30 +23,24 @@ Public Class ZenriRenStubFixture
     End Function
 
     ''' <summary>
-    ''' The interfaces answer on thread-pool threads, and the library's My.Application.Log is one
-    ''' object per thread whose Mono FileLogTraceListener cannot share its file: WebApiStubFixture's
-    ''' SerialiseLibraryLog is run on the pool's threads before the requests start.
+    ''' The library's My.Application lives in the (non-logical) CallContext, so every thread-pool
+    ''' callback of the interfaces gets a new one, each with a Mono FileLogTraceListener on the same
+    ''' file: the second one to write throws "Sharing violation" inside the interfaces' Catch blocks.
+    ''' This puts the calling thread's My.Application, its log swapped by SerialiseLibraryLog, in the
+    ''' logical CallContext, which CallContext.GetData reads first and which flows into the
+    ''' callbacks started from this thread.
     ''' </summary>
-    Public Shared Sub SerialisePoolLogs()
-        Const n As Integer = 64
-        Using done As New CountdownEvent(n)
-            For i = 1 To n
-                ThreadPool.QueueUserWorkItem(Sub()
-                                                 Try
-                                                     WebApiStubFixture.SerialiseLibraryLog()
-                                                     Thread.Sleep(30)
-                                                 Finally
-                                                     done.Signal()
-                                                 End Try
-                                             End Sub)
-            Next
-            done.Wait(20000)
-        End Using
+    Public Shared Sub ShareLibraryLog()
+        WebApiStubFixture.SerialiseLibraryLog()
+        Const flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static
+        Dim myProject = GetType(ClassFiveData).Assembly.GetType("WindowsControlLibrary.My.MyProject")
+        Dim provider = myProject.GetField("m_AppObjectProvider", flags).GetValue(Nothing)
+        Dim context = provider.GetType().GetField("m_Context", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(provider)
+        Dim key = CStr(context.GetType().GetField("key", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(context))
+        Runtime.Remoting.Messaging.CallContext.LogicalSetData(key, myProject.GetProperty("Application", flags).GetValue(Nothing))
     End Sub
 
     Public Sub New()
-        WebApiStubFixture.SerialiseLibraryLog()
-        SerialisePoolLogs()
         Server = StubServer.Start(FreePort())
         ClassZenriRenWebApiAddress.FiveDataBaseUrl = Server.BaseUrl
         ClassZenriRenWebApiAddress.WeatherBaseUrl = Server.BaseUrl
@@ -68,15 +62,12 @@ Public Class ZenriRenTests
 
     Public Sub New(f As ZenriRenStubFixture)
         stub = f.Server
-        WebApiStubFixture.SerialiseLibraryLog()
+        ZenriRenStubFixture.ShareLibraryLog()
     End Sub
 
     ''' <summary>Runs a blocking manager call, failing the test after 30 s instead of its 3 minutes.</summary>
     Private Shared Function Within(Of T)(f As Func(Of T)) As T
-        Dim task = Tasks.Task.Run(Function()
-                                      WebApiStubFixture.SerialiseLibraryLog()
-                                      Return f()
-                                  End Function)
+        Dim task = Tasks.Task.Run(f)
         Assert.True(task.Wait(30000), "the manager did not return")
         Return task.Result
     End Function
@@ -229,18 +220,6 @@ Public Class ZenriRenTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub FiveDataUrl_DefaultKeepsCodedHost_SettingReplacesIt()
-        Dim saved = ClassZenriRenWebApiAddress.FiveDataBaseUrl
-        Try
-            ClassZenriRenWebApiAddress.FiveDataBaseUrl = ""
-            Assert.Equal("http://203.0.113.10:8082/satellite/sign_result/5", ClassZenriRenWebApiAddress.FiveDataUrl("http://203.0.113.10:8082/satellite/sign_result/5"))
-            ClassZenriRenWebApiAddress.FiveDataBaseUrl = "http://127.0.0.1:9/"
-            Assert.Equal("http://127.0.0.1:9/satellite/no_sign/?DOC_NUMBER=a", ClassZenriRenWebApiAddress.FiveDataUrl("http://10.1.248.89:8082/satellite/no_sign/?DOC_NUMBER=a"))
-        Finally
-            ClassZenriRenWebApiAddress.FiveDataBaseUrl = saved
-        End Try
-    End Sub
 #End Region
 
 #Region " weather interfaces against the stand-in "

@@ -148,8 +148,10 @@ Public Class ClassHighWayBlockInfoManager
             ' With an empty list no detail request is made, so that run raises no detail event and
             ' inserts nothing.
             If Me.hwList.Count > 0 Then
-                BatchGetHighWayDetailInfo(Me.hwList.Item(Me.totalHighwayInfoCOunt).block_id)
+                ' The counter moves on before the request goes out, so a fast reply never sees the
+                ' old value and asks for the same block twice.
                 Me.totalHighwayInfoCOunt += 1
+                BatchGetHighWayDetailInfo(Me.hwList.Item(Me.totalHighwayInfoCOunt - 1).block_id)
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassHighWayBlockInfoManager_recHighWayTotalInfo")
@@ -192,8 +194,8 @@ Public Class ClassHighWayBlockInfoManager
                                 ' counter reaches 3. The response for 2 finds 3 = Count and
                                 ' finishes.
                                 If Me.totalHighwayInfoCOunt < Me.hwList.Count Then
-                                    BatchGetHighWayDetailInfo(Me.hwList.Item(Me.totalHighwayInfoCOunt).block_id)
                                     Me.totalHighwayInfoCOunt += 1
+                                    BatchGetHighWayDetailInfo(Me.hwList.Item(Me.totalHighwayInfoCOunt - 1).block_id)
                                 Else
                                     ' Joins the concatenated arrays into one. For example,
                                     ' [{a}][{b}] becomes [{a},{b}]. A "][" inside a string value

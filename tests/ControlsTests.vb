@@ -1,0 +1,333 @@
+Imports System.Diagnostics
+Imports System.Drawing
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+Imports WindowsControlLibrary
+Imports WindowsControlLibrary.MyControls
+Imports WindowsControlLibrary.TerminalWorkSheet
+
+''' <summary>
+''' 003 Windows Forms controls (issue 11): each control sits on a shown form (run under xvfb-run),
+''' a value is set, its own button is pressed, and the event or result is read.
+''' </summary>
+Public Class ControlsTests
+
+    Public Sub New()
+        WebApiStubFixture.SerialiseLibraryLog()
+    End Sub
+
+    Private Shared Function Host(ctl As Control) As Form
+        Dim f As New Form With {.StartPosition = FormStartPosition.Manual, .ShowInTaskbar = False,
+                                .ClientSize = New Size(Math.Max(ctl.Width, 300) + 20, Math.Max(ctl.Height, 100) + 20)}
+        f.Controls.Add(ctl)
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    Private Shared Function Find(Of T As Control)(root As Control, name As String) As T
+        Dim found = root.Controls.Find(name, True)
+        Assert.NotEmpty(found)
+        Return CType(found(0), T)
+    End Function
+
+    <Fact>
+    Public Sub Gate_ModifyThenConfirm_RaisesValueChangedWithTheBoxes()
+        Dim gate As New UserControlGate
+        Using f = Host(gate)
+            Dim got As GateCfg = Nothing
+            AddHandler gate.ValueChanged, Sub(s, cfg) got = cfg
+            Dim modi = Find(Of Button)(gate, "ButtonModi")
+            Assert.False(Find(Of TextBox)(gate, "TextBoxCommAddr").Enabled)
+            modi.PerformClick()
+            Assert.True(Find(Of TextBox)(gate, "TextBoxCommAddr").Enabled)
+            gate.AppCommAddr = "127.0.0.1"
+            gate.AppCommPort = 9001
+            gate.AppTransMitServerIP = "127.0.0.2"
+            gate.AppTransMitServerPort = 9002
+            modi.PerformClick()
+            Assert.NotNull(got)
+            Assert.Equal("127.0.0.1", got.appCommAddr)
+            Assert.Equal(9001, got.AppCommPort)
+            Assert.Equal("127.0.0.2", got.AppTransMitServerIP)
+            Assert.Equal(9002, got.AppTransMitServerPort)
+            Assert.False(Find(Of TextBox)(gate, "TextBoxCommAddr").Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GateGB_TypedValuesAreRaisedOnConfirm()
+        Dim gate As New UserControlGateGB
+        Using f = Host(gate)
+            Dim got As GateCfgGB = Nothing
+            AddHandler gate.ValueChanged, Sub(s, cfg) got = cfg
+            Dim modi = Find(Of Button)(gate, "ButtonModi")
+            modi.PerformClick()
+            Find(Of TextBox)(gate, "TextBoxCommAddr").Text = "127.0.0.9"
+            Find(Of MaskedTextBox)(gate, "TextBoxCommPort").Text = "7001"
+            Find(Of TextBox)(gate, "TextBoxTransMitServerIP").Text = "127.0.0.8"
+            modi.PerformClick()
+            Assert.NotNull(got)
+            Assert.Equal("127.0.0.9", got.appCommAddr)
+            Assert.Equal(7001, got.AppCommPort)
+            Assert.Equal("127.0.0.8", got.AppTransMitServerIP)
+            Assert.Equal("修改", modi.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GateConverter_SaveRaisesUserSavedWithThePorts()
+        Dim conv As New UserControlGateConverter
+        Using f = Host(conv)
+            Dim got As StruGateConverterValue? = Nothing
+            AddHandler conv.UserSaved, Sub(s, sv) got = sv
+            Dim btn = Find(Of Button)(conv, "ButtonModify")
+            btn.PerformClick()
+            Assert.Equal("保存", btn.Text)
+            conv.ListenPort = 6000
+            conv.TransIP = "127.0.0.3"
+            conv.TransPort = 6001
+            conv.TMTransIp = "127.0.0.4"
+            conv.TmTransPort = 6002
+            btn.PerformClick()
+            Assert.True(got.HasValue)
+            Assert.Equal(6000, got.Value.listenPort)
+            Assert.Equal("127.0.0.3", got.Value.transIP)
+            Assert.Equal(6001, got.Value.transPort)
+            Assert.Equal("127.0.0.4", got.Value.tmTransIP)
+            Assert.Equal(6002, got.Value.tmTransPort)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OilSpeedGate_ReadsTheBoxes_AndFallsBackTo10OnEmpty()
+        Dim gate As New UserControlOilSpeedGate
+        Using f = Host(gate)
+            gate.OilAddGate = 25
+            gate.OverSpeedGate = 120
+            Assert.Equal(CUShort(25), gate.OilAddGate)
+            Assert.Equal(CUShort(120), gate.OverSpeedGate)
+            Find(Of MaskedTextBox)(gate, "MaskedTextBoxLowSpeedGate").Text = ""
+            Assert.Equal(CUShort(10), gate.LowSpeedGate)
+            Assert.Equal("10", Find(Of MaskedTextBox)(gate, "MaskedTextBoxLowSpeedGate").Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Comm_ModifyThenConfirm_RaisesValueChanged()
+        Dim comm As New UserControlComm
+        Using f = Host(comm)
+            Dim got As CommCfg = Nothing
+            AddHandler comm.valueChanged, Sub(s, cfg) got = cfg
+            Dim modi = Find(Of Button)(comm, "ButtonModi")
+            modi.PerformClick()
+            comm.CommAddr = "127.0.0.5"
+            comm.CommPort = 5001
+            comm.DBAddr = "127.0.0.6"
+            comm.DBUsername = "sa"
+            modi.PerformClick()
+            Assert.NotNull(got)
+            Assert.Equal("127.0.0.5", got.CommAddr)
+            Assert.Equal(5001, got.CommPort)
+            Assert.Equal("127.0.0.6", got.DBAddr)
+            Assert.Equal("sa", got.DBUsername)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ComList_ButtonOpensAndClosesThePort()
+        ' Two linked pseudo terminals (Debian's socat) stand in for a serial device.
+        Dim dir = Path.Combine(Path.GetTempPath(), "h9com_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim ttyA = Path.Combine(dir, "ttyA")
+        Dim socat = Process.Start(New ProcessStartInfo("socat", String.Format("pty,raw,echo=0,link={0} pty,raw,echo=0,link={1}", ttyA, Path.Combine(dir, "ttyB"))) With {.UseShellExecute = False})
+        Try
+            Dim deadline = Now.AddSeconds(5)
+            While Not File.Exists(ttyA) AndAlso Now < deadline
+                Thread.Sleep(20)
+            End While
+            Dim ports As New UserControlComList
+            Using f = Host(ports)
+                Dim states As New List(Of Boolean)
+                Dim errors As New List(Of String)
+                AddHandler ports.portStatusChanged, Sub(s, name, status, sp) states.Add(status)
+                AddHandler ports.RecError, Sub(s, msg) errors.Add(msg)
+                ports.PortName = ttyA
+                Dim oc = Find(Of Button)(ports, "ButtonOC")
+                oc.PerformClick()
+                Assert.Empty(errors)
+                Assert.True(ports.Port().IsOpen)
+                Assert.Equal("关闭", oc.Text)
+                Assert.False(Find(Of ComboBox)(ports, "ComboBoxComList").Enabled)
+                oc.PerformClick()
+                Assert.False(ports.Port().IsOpen)
+                Assert.Equal("打开", oc.Text)
+                Assert.Equal(New Boolean() {True, False}, states.ToArray())
+            End Using
+        Finally
+            If Not socat.HasExited Then socat.Kill()
+            socat.WaitForExit(2000)
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DateTimePicker_ChoosingYesterday_GivesItsRange()
+        Dim picker As New UserControlDateTimePicker
+        Using f = Host(picker)
+            Dim last As MyEventArgs = Nothing
+            AddHandler picker.MyValueChange, Sub(s, e) last = e
+            Find(Of ComboBox)(picker, "ComboBoxList").SelectedIndex = 1   ' 昨天
+            Application.DoEvents()
+            Dim y = Now.Date.AddDays(-1)
+            Assert.Equal(y.AddSeconds(1), picker.StartTime)
+            Assert.Equal(y.AddHours(23).AddMinutes(59).AddSeconds(59), picker.EndTime)
+            Assert.NotNull(last)
+            Assert.Equal(picker.EndTime, last.EndTime)
+            Assert.Contains("从" & y.ToString("yyyy年MM月dd日") & "00时00分开始", picker.ReportTotalString)
+            ' An end before the start is moved to three days after the start.
+            picker.EndTime = y.AddDays(-5)
+            Assert.Equal(y.AddSeconds(1).AddDays(3), picker.EndTime)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DisplayMonitor_CheckBoxShowsTheColumn()
+        Dim dm As New UserControlDisplayMonitor
+        Using f = Host(dm)
+            Dim before = dm.appcolLongtitudeShow
+            Find(Of CheckBox)(dm, "CheckBoxcolLongtitude").Checked = Not before
+            Assert.Equal(Not before, dm.appcolLongtitudeShow)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LongTimeControl_StandardModeParameterString()
+        Dim lt As New UserControlLongTimeControl
+        Using f = Host(lt)
+            Find(Of CheckBox)(lt, "CheckBoxZhou1").Checked = True
+            Find(Of CheckBox)(lt, "CheckBoxZhou3").Checked = True
+            Find(Of MaskedTextBox)(lt, "MaskedTextBoxZhou1").Text = "0830"
+            Assert.Equal("1,1,0,1,0,0,0,0,0830" & String.Concat(Enumerable.Repeat("0000", 6)), lt.GetParaSet())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Transmit_ModifyThenConfirm_RaisesValueChanged()
+        Dim tr As New UserControlTransmit
+        Using f = Host(tr)
+            Dim got As CommCfgFuJian = Nothing
+            AddHandler tr.valueChanged, Sub(s, cfg) got = cfg
+            Dim modi = Find(Of Button)(tr, "ButtonModi")
+            modi.PerformClick()
+            tr.TransmitserverIP = "127.0.0.7"
+            tr.TransmitServerTcp1 = 7101
+            tr.ClientID = "c01"
+            modi.PerformClick()
+            Assert.NotNull(got)
+            Assert.Equal("127.0.0.7", got.TransmitServerIP)
+            Assert.Equal(7101, got.transmitServerTcp1)
+            Assert.Equal("c01", got.ClientID)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TransmitHeNan_ModifyThenConfirm_RaisesValueChanged()
+        Dim tr As New UserControlTransmitHeNan
+        Using f = Host(tr)
+            Dim got As CommCfgHeNan = Nothing
+            AddHandler tr.valueChanged, Sub(s, cfg) got = cfg
+            Dim modi = Find(Of Button)(tr, "ButtonModi")
+            modi.PerformClick()
+            tr.RemoteserverIP = "127.0.0.10"
+            tr.RemoteServerPort = 7201
+            tr.ConnCode = 1234
+            modi.PerformClick()
+            Assert.NotNull(got)
+            Assert.Equal("127.0.0.10", got.RemoteServerIP)
+            Assert.Equal(7201, got.RemoteServerPort)
+            Assert.Equal(1234, got.ConnCode)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UserConfig_CheckBoxEnablesTheConfig()
+        Dim uc As New UserControlUserConfig
+        Using f = Host(uc)
+            uc.UserConfigHeader = "ACC"
+            Find(Of CheckBox)(uc, "CheckBoxIsEnable").Checked = True
+            Assert.True(uc.UserConfigIsEnable)
+            Assert.Equal("ACC", Find(Of TextBox)(uc, "TextBoxUserCfgHeader").Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WorkSheet_UpdateStoresThePoint_AndSyncRaisesItsEvent()
+        Dim ws As New UserControlWorkSheet
+        Using f = Host(ws)
+            Find(Of ComboBox)(ws, "ComboBoxWorkDay").SelectedIndex = 2
+            Find(Of ComboBox)(ws, "ComboBoxWorkDayPoint").SelectedIndex = 3
+            Find(Of ComboBox)(ws, "ComboBoxStartTime").SelectedIndex = 24   ' 08:00
+            Find(Of MaskedTextBox)(ws, "MaskedTextBoxWorkTime").Text = "45"
+            Find(Of Button)(ws, "ButtonUpdateData").PerformClick()
+            Dim p = ws.GetWorkDayData()(2).workSheetPoint(3)
+            Assert.Equal("0800", p.StartTime)
+            Assert.Equal(CUShort(45), p.WorkTime)
+            Assert.Equal(3, ws.SelectedWorkDay)
+            Assert.Equal("08:00", Find(Of DataGridView)(ws, "DataGridViewWorkSheetList").Rows(3).Cells(2).Value)
+            Dim synced = False
+            AddHandler ws.SyncWithServer, Sub(s) synced = True
+            Find(Of Button)(ws, "ButtonSyncWithServer").PerformClick()
+            Assert.True(synced)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ManualInputPoint_OkRaisesTheTypedPoint()
+        Dim dlg As New UserControlmanulInputPointDialog
+        Using f = Host(dlg)
+            Dim got As UserControlmanulInputPointDialog.ManulInput = Nothing
+            AddHandler dlg.valueChanged, Sub(s, v) got = v
+            Find(Of TextBox)(dlg, "TextBoxPtName").Text = "站点A"
+            Find(Of TextBox)(dlg, "TextBoxLng").Text = "113.5"
+            Find(Of TextBox)(dlg, "TextBoxLat").Text = "22.25"
+            Find(Of Button)(dlg, "OK_Button").PerformClick()
+            Assert.NotNull(got)
+            Assert.True(got.BtnOk)
+            Assert.Equal("站点A", got.ptname)
+            Assert.Equal(113.5F, got.Lng)
+            Assert.Equal(22.25F, got.Lat)
+            Find(Of Button)(dlg, "Cancel_Button").PerformClick()
+            Assert.False(got.BtnOk)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub YNButton_ShowsTheResourceImages()
+        Dim btn As New YNButton With {.Text = "确定", .Size = New Size(80, 30)}
+        Using f = Host(btn)
+            Dim normal = btn.BackgroundImage
+            Assert.NotNull(normal)
+            GetType(Control).GetMethod("OnMouseEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(btn, New Object() {EventArgs.Empty})
+            Assert.NotNull(btn.BackgroundImage)
+            Assert.NotSame(normal, btn.BackgroundImage)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub YDataGridView_PaintsItsHeaderWithTheGradient()
+        Dim grid As New YDataGridView With {.Size = New Size(300, 120)}
+        grid.Columns.Add("a", "A")
+        grid.Rows.Add("1")
+        Using f = Host(grid)
+            Using bmp As New Bitmap(grid.Width, grid.Height)
+                grid.DrawToBitmap(bmp, New Rectangle(0, 0, grid.Width, grid.Height))
+                ' The column header cell is filled from white (left) to 241,242,244 (right).
+                Dim px = bmp.GetPixel(grid.RowHeadersWidth + 2, 3)
+                Assert.True(px.R >= 240 AndAlso px.G >= 241 AndAlso px.B >= 243, px.ToString())
+            End Using
+        End Using
+    End Sub
+
+End Class
