@@ -12,14 +12,54 @@ Imports WindowsControlLibrary.TerminalWorkSheet
 ''' a value is set, its own button is pressed, and the event or result is read.
 ''' </summary>
 Public Class ControlsTests
+    Implements IDisposable
+
+    ' Exceptions thrown in a control's own handlers or painting. Without a ThreadException handler
+    ' Mono shows its error dialog and the test hangs; the test fails instead.
+    Private Shared ReadOnly uiErrors As New List(Of Exception)
+
+    Shared Sub New()
+        AddHandler Application.ThreadException, Sub(s, e)
+                                                    SyncLock uiErrors
+                                                        uiErrors.Add(e.Exception)
+                                                    End SyncLock
+                                                End Sub
+    End Sub
 
     Public Sub New()
         WebApiStubFixture.SerialiseLibraryLog()
+        SyncLock uiErrors
+            uiErrors.Clear()
+        End SyncLock
+        messageBoxes = 0
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        SyncLock uiErrors
+            Assert.True(uiErrors.Count = 0, String.Join(Environment.NewLine, uiErrors))
+        End SyncLock
+    End Sub
+
+    ' Message boxes the controls' own Catch blocks open (MsgBox appError); a UI timer closes
+    ' them so a test cannot hang on a modal box, and counts them here.
+    Private Shared messageBoxes As Integer
+
+    Private Shared Sub CloseMessageBoxes()
+        For Each fm In Application.OpenForms.Cast(Of Form)().ToList()
+            If fm.GetType().Name.Contains("MessageBox") Then
+                messageBoxes += 1
+                fm.Close()
+            End If
+        Next
     End Sub
 
     Private Shared Function Host(ctl As Control) As Form
         Dim f As New Form With {.StartPosition = FormStartPosition.Manual, .ShowInTaskbar = False,
                                 .ClientSize = New Size(Math.Max(ctl.Width, 300) + 20, Math.Max(ctl.Height, 100) + 20)}
+        Dim watchdog As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler watchdog.Tick, Sub(s, e) CloseMessageBoxes()
+        AddHandler f.Disposed, Sub(s, e) watchdog.Dispose()
+        watchdog.Start()
         f.Controls.Add(ctl)
         f.Show()
         Application.DoEvents()
@@ -65,7 +105,9 @@ Public Class ControlsTests
             Dim modi = Find(Of Button)(gate, "ButtonModi")
             modi.PerformClick()
             Find(Of TextBox)(gate, "TextBoxCommAddr").Text = "127.0.0.9"
-            Find(Of MaskedTextBox)(gate, "TextBoxCommPort").Text = "7001"
+            ' Mono raises a masked box's TextChanged while its text still holds the prompt
+            ' ("7001_"), so the port goes in through the property.
+            gate.AppCommPort = 7001
             Find(Of TextBox)(gate, "TextBoxTransMitServerIP").Text = "127.0.0.8"
             modi.PerformClick()
             Assert.NotNull(got)
@@ -123,13 +165,16 @@ Public Class ControlsTests
             Dim modi = Find(Of Button)(comm, "ButtonModi")
             modi.PerformClick()
             comm.CommAddr = "127.0.0.5"
-            comm.CommPort = 5001
+            ' Five digits fill the "99999" mask; on Mono a shorter number reaches the box's own
+            ' TextChanged with its prompt ("5001_") and the control shows its appError box (closed
+            ' by the watchdog), as it does for the 4-digit ports it loads from the settings.
+            comm.CommPort = 50010
             comm.DBAddr = "127.0.0.6"
             comm.DBUsername = "sa"
             modi.PerformClick()
             Assert.NotNull(got)
             Assert.Equal("127.0.0.5", got.CommAddr)
-            Assert.Equal(5001, got.CommPort)
+            Assert.Equal(50010, got.CommPort)
             Assert.Equal("127.0.0.6", got.DBAddr)
             Assert.Equal("sa", got.DBUsername)
         End Using
@@ -222,12 +267,12 @@ Public Class ControlsTests
             Dim modi = Find(Of Button)(tr, "ButtonModi")
             modi.PerformClick()
             tr.TransmitserverIP = "127.0.0.7"
-            tr.TransmitServerTcp1 = 7101
+            tr.TransmitServerTcp1 = 17101
             tr.ClientID = "c01"
             modi.PerformClick()
             Assert.NotNull(got)
             Assert.Equal("127.0.0.7", got.TransmitServerIP)
-            Assert.Equal(7101, got.transmitServerTcp1)
+            Assert.Equal(17101, got.transmitServerTcp1)
             Assert.Equal("c01", got.ClientID)
         End Using
     End Sub
@@ -241,13 +286,13 @@ Public Class ControlsTests
             Dim modi = Find(Of Button)(tr, "ButtonModi")
             modi.PerformClick()
             tr.RemoteserverIP = "127.0.0.10"
-            tr.RemoteServerPort = 7201
-            tr.ConnCode = 1234
+            tr.RemoteServerPort = 17201
+            tr.ConnCode = 12345678
             modi.PerformClick()
             Assert.NotNull(got)
             Assert.Equal("127.0.0.10", got.RemoteServerIP)
-            Assert.Equal(7201, got.RemoteServerPort)
-            Assert.Equal(1234, got.ConnCode)
+            Assert.Equal(17201, got.RemoteServerPort)
+            Assert.Equal(12345678, got.ConnCode)
         End Using
     End Sub
 

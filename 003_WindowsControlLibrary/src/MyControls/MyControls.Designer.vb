@@ -60,7 +60,7 @@ Public Class YGroupBox
 
     Private LG As LinearGradientBrush
 
-    Private textValue As String
+    Private textValue As String = String.Empty ' Control.Text 不返回 Nothing
     Protected Overrides Sub OnPaintBackground(ByVal pevent As System.Windows.Forms.PaintEventArgs)
 
         MyBase.OnPaintBackground(pevent)
