@@ -1,7 +1,4 @@
-Imports System.Diagnostics
 Imports System.Drawing
-Imports System.IO
-Imports System.Threading
 Imports System.Windows.Forms
 Imports WindowsControlLibrary
 Imports WindowsControlLibrary.MyControls
@@ -32,9 +29,16 @@ Public Class ControlsTests
             uiErrors.Clear()
         End SyncLock
         messageBoxes = 0
+        ' Started before the control is made: its designer code can already open a box.
+        AddHandler watchdog.Tick, Sub(s, e) CloseMessageBoxes()
+        watchdog.Start()
     End Sub
 
+    Private ReadOnly watchdog As New System.Windows.Forms.Timer With {.Interval = 50}
+
     Public Sub Dispose() Implements IDisposable.Dispose
+        watchdog.Dispose()
+        Assert.Equal(0, messageBoxes)
         SyncLock uiErrors
             Assert.True(uiErrors.Count = 0, String.Join(Environment.NewLine, uiErrors))
         End SyncLock
@@ -56,10 +60,6 @@ Public Class ControlsTests
     Private Shared Function Host(ctl As Control) As Form
         Dim f As New Form With {.StartPosition = FormStartPosition.Manual, .ShowInTaskbar = False,
                                 .ClientSize = New Size(Math.Max(ctl.Width, 300) + 20, Math.Max(ctl.Height, 100) + 20)}
-        Dim watchdog As New System.Windows.Forms.Timer With {.Interval = 50}
-        AddHandler watchdog.Tick, Sub(s, e) CloseMessageBoxes()
-        AddHandler f.Disposed, Sub(s, e) watchdog.Dispose()
-        watchdog.Start()
         f.Controls.Add(ctl)
         f.Show()
         Application.DoEvents()
@@ -105,9 +105,7 @@ Public Class ControlsTests
             Dim modi = Find(Of Button)(gate, "ButtonModi")
             modi.PerformClick()
             Find(Of TextBox)(gate, "TextBoxCommAddr").Text = "127.0.0.9"
-            ' Mono raises a masked box's TextChanged while its text still holds the prompt
-            ' ("7001_"), so the port goes in through the property.
-            gate.AppCommPort = 7001
+            Find(Of MaskedTextBox)(gate, "TextBoxCommPort").Text = "7001"
             Find(Of TextBox)(gate, "TextBoxTransMitServerIP").Text = "127.0.0.8"
             modi.PerformClick()
             Assert.NotNull(got)
@@ -165,56 +163,40 @@ Public Class ControlsTests
             Dim modi = Find(Of Button)(comm, "ButtonModi")
             modi.PerformClick()
             comm.CommAddr = "127.0.0.5"
-            ' Five digits fill the "99999" mask; on Mono a shorter number reaches the box's own
-            ' TextChanged with its prompt ("5001_") and the control shows its appError box (closed
-            ' by the watchdog), as it does for the 4-digit ports it loads from the settings.
-            comm.CommPort = 50010
+            comm.CommPort = 5001
             comm.DBAddr = "127.0.0.6"
             comm.DBUsername = "sa"
             modi.PerformClick()
             Assert.NotNull(got)
             Assert.Equal("127.0.0.5", got.CommAddr)
-            Assert.Equal(50010, got.CommPort)
+            Assert.Equal(5001, got.CommPort)
             Assert.Equal("127.0.0.6", got.DBAddr)
             Assert.Equal("sa", got.DBUsername)
         End Using
     End Sub
 
     <Fact>
-    Public Sub ComList_ButtonOpensAndClosesThePort()
-        ' Two linked pseudo terminals (Debian's socat) stand in for a serial device.
-        Dim dir = Path.Combine(Path.GetTempPath(), "h9com_" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        Dim ttyA = Path.Combine(dir, "ttyA")
-        Dim socat = Process.Start(New ProcessStartInfo("socat", String.Format("pty,raw,echo=0,link={0} pty,raw,echo=0,link={1}", ttyA, Path.Combine(dir, "ttyB"))) With {.UseShellExecute = False})
-        Try
-            Dim deadline = Now.AddSeconds(5)
-            While Not File.Exists(ttyA) AndAlso Now < deadline
-                Thread.Sleep(20)
-            End While
-            Dim ports As New UserControlComList
-            Using f = Host(ports)
-                Dim states As New List(Of Boolean)
-                Dim errors As New List(Of String)
-                AddHandler ports.portStatusChanged, Sub(s, name, status, sp) states.Add(status)
-                AddHandler ports.RecError, Sub(s, msg) errors.Add(msg)
-                ports.PortName = ttyA
-                Dim oc = Find(Of Button)(ports, "ButtonOC")
-                oc.PerformClick()
-                Assert.Empty(errors)
-                Assert.True(ports.Port().IsOpen)
-                Assert.Equal("关闭", oc.Text)
-                Assert.False(Find(Of ComboBox)(ports, "ComboBoxComList").Enabled)
-                oc.PerformClick()
-                Assert.False(ports.Port().IsOpen)
-                Assert.Equal("打开", oc.Text)
-                Assert.Equal(New Boolean() {True, False}, states.ToArray())
-            End Using
-        Finally
-            If Not socat.HasExited Then socat.Kill()
-            socat.WaitForExit(2000)
-            Directory.Delete(dir, True)
-        End Try
+    Public Sub ComList_ListsThePorts_AndReportsAPortItCannotOpen()
+        ' Mono opens a serial port only on a real serial device: on a pseudo terminal (socat) or
+        ' any other file its DTR/termios ioctl fails. /dev/null is such a file, so the button's
+        ' open attempt goes down the control's error path: RecError with the reason, the port
+        ' stays closed and the selectors stay editable.
+        Dim ports As New UserControlComList
+        Using f = Host(ports)
+            Assert.Equal(New Microsoft.VisualBasic.Devices.Ports().SerialPortNames.ToArray(), Find(Of ComboBox)(ports, "ComboBoxComList").Items.Cast(Of String)().ToArray())
+            Dim errors As New List(Of String)
+            Dim states As New List(Of Boolean)
+            AddHandler ports.RecError, Sub(s, msg) errors.Add(msg)
+            AddHandler ports.portStatusChanged, Sub(s, name, status, sp) states.Add(status)
+            ports.PortName = "/dev/null"
+            Dim oc = Find(Of Button)(ports, "ButtonOC")
+            oc.PerformClick()
+            Assert.Single(errors)
+            Assert.Empty(states)
+            Assert.False(ports.Port().IsOpen)
+            Assert.Equal("打开", oc.Text)
+            Assert.True(Find(Of ComboBox)(ports, "ComboBoxBaudrate").Enabled)
+        End Using
     End Sub
 
     <Fact>
@@ -267,12 +249,12 @@ Public Class ControlsTests
             Dim modi = Find(Of Button)(tr, "ButtonModi")
             modi.PerformClick()
             tr.TransmitserverIP = "127.0.0.7"
-            tr.TransmitServerTcp1 = 17101
+            tr.TransmitServerTcp1 = 7101
             tr.ClientID = "c01"
             modi.PerformClick()
             Assert.NotNull(got)
             Assert.Equal("127.0.0.7", got.TransmitServerIP)
-            Assert.Equal(17101, got.transmitServerTcp1)
+            Assert.Equal(7101, got.transmitServerTcp1)
             Assert.Equal("c01", got.ClientID)
         End Using
     End Sub
@@ -286,13 +268,13 @@ Public Class ControlsTests
             Dim modi = Find(Of Button)(tr, "ButtonModi")
             modi.PerformClick()
             tr.RemoteserverIP = "127.0.0.10"
-            tr.RemoteServerPort = 17201
-            tr.ConnCode = 12345678
+            tr.RemoteServerPort = 7201
+            tr.ConnCode = 1234
             modi.PerformClick()
             Assert.NotNull(got)
             Assert.Equal("127.0.0.10", got.RemoteServerIP)
-            Assert.Equal(17201, got.RemoteServerPort)
-            Assert.Equal(12345678, got.ConnCode)
+            Assert.Equal(7201, got.RemoteServerPort)
+            Assert.Equal(1234, got.ConnCode)
         End Using
     End Sub
 

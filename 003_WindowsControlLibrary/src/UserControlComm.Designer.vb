@@ -66,6 +66,7 @@ Partial Class UserControlComm
         '
         Me.TextBoxDBPort.Location = New System.Drawing.Point(100, 165)
         Me.TextBoxDBPort.Mask = "99999"
+        Me.TextBoxDBPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxDBPort.Name = "TextBoxDBPort"
         Me.TextBoxDBPort.Size = New System.Drawing.Size(39, 21)
         Me.TextBoxDBPort.TabIndex = 13
@@ -75,6 +76,7 @@ Partial Class UserControlComm
         '
         Me.TextBoxCommPort.Location = New System.Drawing.Point(100, 45)
         Me.TextBoxCommPort.Mask = "99999"
+        Me.TextBoxCommPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxCommPort.Name = "TextBoxCommPort"
         Me.TextBoxCommPort.Size = New System.Drawing.Size(39, 21)
         Me.TextBoxCommPort.TabIndex = 13

@@ -114,6 +114,7 @@ Partial Class UserControlGateGB
         '
         Me.MaskedTextBoxDatabaseServerPort.Location = New System.Drawing.Point(100, 226)
         Me.MaskedTextBoxDatabaseServerPort.Mask = "99999"
+        Me.MaskedTextBoxDatabaseServerPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.MaskedTextBoxDatabaseServerPort.Name = "MaskedTextBoxDatabaseServerPort"
         Me.MaskedTextBoxDatabaseServerPort.Size = New System.Drawing.Size(38, 21)
         Me.MaskedTextBoxDatabaseServerPort.TabIndex = 48
@@ -148,6 +149,7 @@ Partial Class UserControlGateGB
         '
         Me.TextBoxTransMitServerPort.Location = New System.Drawing.Point(100, 165)
         Me.TextBoxTransMitServerPort.Mask = "99999"
+        Me.TextBoxTransMitServerPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxTransMitServerPort.Name = "TextBoxTransMitServerPort"
         Me.TextBoxTransMitServerPort.Size = New System.Drawing.Size(38, 21)
         Me.TextBoxTransMitServerPort.TabIndex = 44
@@ -157,6 +159,7 @@ Partial Class UserControlGateGB
         '
         Me.TextBoxLocalPort.Location = New System.Drawing.Point(100, 75)
         Me.TextBoxLocalPort.Mask = "99999"
+        Me.TextBoxLocalPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxLocalPort.Name = "TextBoxLocalPort"
         Me.TextBoxLocalPort.Size = New System.Drawing.Size(38, 21)
         Me.TextBoxLocalPort.TabIndex = 43
@@ -166,6 +169,7 @@ Partial Class UserControlGateGB
         '
         Me.TextBoxCommPort.Location = New System.Drawing.Point(100, 45)
         Me.TextBoxCommPort.Mask = "99999"
+        Me.TextBoxCommPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxCommPort.Name = "TextBoxCommPort"
         Me.TextBoxCommPort.Size = New System.Drawing.Size(38, 21)
         Me.TextBoxCommPort.TabIndex = 42

@@ -153,6 +153,7 @@ Partial Class UserControlTransmit
         '
         Me.MaskedTextBoxTransmitServerTCP2.Location = New System.Drawing.Point(100, 255)
         Me.MaskedTextBoxTransmitServerTCP2.Mask = "99999"
+        Me.MaskedTextBoxTransmitServerTCP2.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.MaskedTextBoxTransmitServerTCP2.Name = "MaskedTextBoxTransmitServerTCP2"
         Me.MaskedTextBoxTransmitServerTCP2.Size = New System.Drawing.Size(39, 21)
         Me.MaskedTextBoxTransmitServerTCP2.TabIndex = 13
@@ -162,6 +163,7 @@ Partial Class UserControlTransmit
         '
         Me.MaskedTextBoxTransmitServerTCP1.Location = New System.Drawing.Point(100, 225)
         Me.MaskedTextBoxTransmitServerTCP1.Mask = "99999"
+        Me.MaskedTextBoxTransmitServerTCP1.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.MaskedTextBoxTransmitServerTCP1.Name = "MaskedTextBoxTransmitServerTCP1"
         Me.MaskedTextBoxTransmitServerTCP1.Size = New System.Drawing.Size(39, 21)
         Me.MaskedTextBoxTransmitServerTCP1.TabIndex = 13
@@ -171,6 +173,7 @@ Partial Class UserControlTransmit
         '
         Me.TextBoxDBPort.Location = New System.Drawing.Point(100, 165)
         Me.TextBoxDBPort.Mask = "99999"
+        Me.TextBoxDBPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxDBPort.Name = "TextBoxDBPort"
         Me.TextBoxDBPort.Size = New System.Drawing.Size(39, 21)
         Me.TextBoxDBPort.TabIndex = 13
@@ -180,6 +183,7 @@ Partial Class UserControlTransmit
         '
         Me.TextBoxCommPort.Location = New System.Drawing.Point(100, 45)
         Me.TextBoxCommPort.Mask = "99999"
+        Me.TextBoxCommPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxCommPort.Name = "TextBoxCommPort"
         Me.TextBoxCommPort.Size = New System.Drawing.Size(39, 21)
         Me.TextBoxCommPort.TabIndex = 13

@@ -150,6 +150,7 @@ Partial Class UserControlTransmitHeNan
         '
         Me.MaskedTextBoxLocalServerPort.Location = New System.Drawing.Point(100, 255)
         Me.MaskedTextBoxLocalServerPort.Mask = "99999"
+        Me.MaskedTextBoxLocalServerPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.MaskedTextBoxLocalServerPort.Name = "MaskedTextBoxLocalServerPort"
         Me.MaskedTextBoxLocalServerPort.Size = New System.Drawing.Size(39, 21)
         Me.MaskedTextBoxLocalServerPort.TabIndex = 13
@@ -159,6 +160,7 @@ Partial Class UserControlTransmitHeNan
         '
         Me.MaskedTextBoxRemoteServerTCP1.Location = New System.Drawing.Point(100, 225)
         Me.MaskedTextBoxRemoteServerTCP1.Mask = "99999"
+        Me.MaskedTextBoxRemoteServerTCP1.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.MaskedTextBoxRemoteServerTCP1.Name = "MaskedTextBoxRemoteServerTCP1"
         Me.MaskedTextBoxRemoteServerTCP1.Size = New System.Drawing.Size(39, 21)
         Me.MaskedTextBoxRemoteServerTCP1.TabIndex = 13
@@ -168,6 +170,7 @@ Partial Class UserControlTransmitHeNan
         '
         Me.TextBoxDBPort.Location = New System.Drawing.Point(100, 165)
         Me.TextBoxDBPort.Mask = "99999"
+        Me.TextBoxDBPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxDBPort.Name = "TextBoxDBPort"
         Me.TextBoxDBPort.Size = New System.Drawing.Size(39, 21)
         Me.TextBoxDBPort.TabIndex = 13
@@ -177,6 +180,7 @@ Partial Class UserControlTransmitHeNan
         '
         Me.TextBoxCommPort.Location = New System.Drawing.Point(100, 45)
         Me.TextBoxCommPort.Mask = "99999"
+        Me.TextBoxCommPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxCommPort.Name = "TextBoxCommPort"
         Me.TextBoxCommPort.Size = New System.Drawing.Size(39, 21)
         Me.TextBoxCommPort.TabIndex = 13
@@ -287,6 +291,7 @@ Partial Class UserControlTransmitHeNan
         '
         Me.MaskedTextBoxConnCode.Location = New System.Drawing.Point(100, 285)
         Me.MaskedTextBoxConnCode.Mask = "99999999"
+        Me.MaskedTextBoxConnCode.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.MaskedTextBoxConnCode.Name = "MaskedTextBoxConnCode"
         Me.MaskedTextBoxConnCode.Size = New System.Drawing.Size(60, 21)
         Me.MaskedTextBoxConnCode.TabIndex = 23
@@ -295,6 +300,7 @@ Partial Class UserControlTransmitHeNan
         '
         Me.TextBoxClientID.Location = New System.Drawing.Point(100, 313)
         Me.TextBoxClientID.Mask = "99999999"
+        Me.TextBoxClientID.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxClientID.Name = "TextBoxClientID"
         Me.TextBoxClientID.Size = New System.Drawing.Size(60, 21)
         Me.TextBoxClientID.TabIndex = 24
