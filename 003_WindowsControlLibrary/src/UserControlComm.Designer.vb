@@ -23,8 +23,8 @@ Partial Class UserControlComm
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.GroupBoxMain = New WindowsControlLibrary.MyControls.YGroupBox()
-        Me.TextBoxDBPort = New System.Windows.Forms.MaskedTextBox()
-        Me.TextBoxCommPort = New System.Windows.Forms.MaskedTextBox()
+        Me.TextBoxDBPort = New System.Windows.Forms.MaskedTextBox() With {.Mask = "99999", .PromptChar = " "c} ' 掩码在挂接 TextChanged 之前设置；空格提示符 Trim 后即为数字
+        Me.TextBoxCommPort = New System.Windows.Forms.MaskedTextBox() With {.Mask = "99999", .PromptChar = " "c} ' 掩码在挂接 TextChanged 之前设置；空格提示符 Trim 后即为数字
         Me.ButtonModi = New System.Windows.Forms.Button()
         Me.TextBoxDBPass = New System.Windows.Forms.TextBox()
         Me.LabelDBPass = New System.Windows.Forms.Label()
@@ -65,8 +65,6 @@ Partial Class UserControlComm
         'TextBoxDBPort
         '
         Me.TextBoxDBPort.Location = New System.Drawing.Point(100, 165)
-        Me.TextBoxDBPort.Mask = "99999"
-        Me.TextBoxDBPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxDBPort.Name = "TextBoxDBPort"
         Me.TextBoxDBPort.Size = New System.Drawing.Size(39, 21)
         Me.TextBoxDBPort.TabIndex = 13
@@ -75,8 +73,6 @@ Partial Class UserControlComm
         'TextBoxCommPort
         '
         Me.TextBoxCommPort.Location = New System.Drawing.Point(100, 45)
-        Me.TextBoxCommPort.Mask = "99999"
-        Me.TextBoxCommPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxCommPort.Name = "TextBoxCommPort"
         Me.TextBoxCommPort.Size = New System.Drawing.Size(39, 21)
         Me.TextBoxCommPort.TabIndex = 13

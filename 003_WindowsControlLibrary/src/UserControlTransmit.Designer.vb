@@ -31,10 +31,10 @@ Partial Class UserControlTransmit
         Me.LabelTransmitServerTcp1 = New System.Windows.Forms.Label()
         Me.TextBoxTransmitServerIP = New System.Windows.Forms.TextBox()
         Me.LabelTransmitServerIP = New System.Windows.Forms.Label()
-        Me.MaskedTextBoxTransmitServerTCP2 = New System.Windows.Forms.MaskedTextBox()
-        Me.MaskedTextBoxTransmitServerTCP1 = New System.Windows.Forms.MaskedTextBox()
-        Me.TextBoxDBPort = New System.Windows.Forms.MaskedTextBox()
-        Me.TextBoxCommPort = New System.Windows.Forms.MaskedTextBox()
+        Me.MaskedTextBoxTransmitServerTCP2 = New System.Windows.Forms.MaskedTextBox() With {.Mask = "99999", .PromptChar = " "c} ' 掩码在挂接 TextChanged 之前设置；空格提示符 Trim 后即为数字
+        Me.MaskedTextBoxTransmitServerTCP1 = New System.Windows.Forms.MaskedTextBox() With {.Mask = "99999", .PromptChar = " "c} ' 掩码在挂接 TextChanged 之前设置；空格提示符 Trim 后即为数字
+        Me.TextBoxDBPort = New System.Windows.Forms.MaskedTextBox() With {.Mask = "99999", .PromptChar = " "c} ' 掩码在挂接 TextChanged 之前设置；空格提示符 Trim 后即为数字
+        Me.TextBoxCommPort = New System.Windows.Forms.MaskedTextBox() With {.Mask = "99999", .PromptChar = " "c} ' 掩码在挂接 TextChanged 之前设置；空格提示符 Trim 后即为数字
         Me.ButtonModi = New System.Windows.Forms.Button()
         Me.TextBoxDBPass = New System.Windows.Forms.TextBox()
         Me.LabelDBPass = New System.Windows.Forms.Label()
@@ -152,8 +152,6 @@ Partial Class UserControlTransmit
         'MaskedTextBoxTransmitServerTCP2
         '
         Me.MaskedTextBoxTransmitServerTCP2.Location = New System.Drawing.Point(100, 255)
-        Me.MaskedTextBoxTransmitServerTCP2.Mask = "99999"
-        Me.MaskedTextBoxTransmitServerTCP2.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.MaskedTextBoxTransmitServerTCP2.Name = "MaskedTextBoxTransmitServerTCP2"
         Me.MaskedTextBoxTransmitServerTCP2.Size = New System.Drawing.Size(39, 21)
         Me.MaskedTextBoxTransmitServerTCP2.TabIndex = 13
@@ -162,8 +160,6 @@ Partial Class UserControlTransmit
         'MaskedTextBoxTransmitServerTCP1
         '
         Me.MaskedTextBoxTransmitServerTCP1.Location = New System.Drawing.Point(100, 225)
-        Me.MaskedTextBoxTransmitServerTCP1.Mask = "99999"
-        Me.MaskedTextBoxTransmitServerTCP1.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.MaskedTextBoxTransmitServerTCP1.Name = "MaskedTextBoxTransmitServerTCP1"
         Me.MaskedTextBoxTransmitServerTCP1.Size = New System.Drawing.Size(39, 21)
         Me.MaskedTextBoxTransmitServerTCP1.TabIndex = 13
@@ -172,8 +168,6 @@ Partial Class UserControlTransmit
         'TextBoxDBPort
         '
         Me.TextBoxDBPort.Location = New System.Drawing.Point(100, 165)
-        Me.TextBoxDBPort.Mask = "99999"
-        Me.TextBoxDBPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxDBPort.Name = "TextBoxDBPort"
         Me.TextBoxDBPort.Size = New System.Drawing.Size(39, 21)
         Me.TextBoxDBPort.TabIndex = 13
@@ -182,8 +176,6 @@ Partial Class UserControlTransmit
         'TextBoxCommPort
         '
         Me.TextBoxCommPort.Location = New System.Drawing.Point(100, 45)
-        Me.TextBoxCommPort.Mask = "99999"
-        Me.TextBoxCommPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxCommPort.Name = "TextBoxCommPort"
         Me.TextBoxCommPort.Size = New System.Drawing.Size(39, 21)
         Me.TextBoxCommPort.TabIndex = 13

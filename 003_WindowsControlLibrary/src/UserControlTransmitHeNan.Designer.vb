@@ -30,10 +30,10 @@ Partial Class UserControlTransmitHeNan
         Me.LabelRemoteServerPort = New System.Windows.Forms.Label()
         Me.TextBoxRemoteServerIP = New System.Windows.Forms.TextBox()
         Me.LabelRemoteServerIP = New System.Windows.Forms.Label()
-        Me.MaskedTextBoxLocalServerPort = New System.Windows.Forms.MaskedTextBox()
-        Me.MaskedTextBoxRemoteServerTCP1 = New System.Windows.Forms.MaskedTextBox()
-        Me.TextBoxDBPort = New System.Windows.Forms.MaskedTextBox()
-        Me.TextBoxCommPort = New System.Windows.Forms.MaskedTextBox()
+        Me.MaskedTextBoxLocalServerPort = New System.Windows.Forms.MaskedTextBox() With {.Mask = "99999", .PromptChar = " "c} ' 掩码在挂接 TextChanged 之前设置；空格提示符 Trim 后即为数字
+        Me.MaskedTextBoxRemoteServerTCP1 = New System.Windows.Forms.MaskedTextBox() With {.Mask = "99999", .PromptChar = " "c} ' 掩码在挂接 TextChanged 之前设置；空格提示符 Trim 后即为数字
+        Me.TextBoxDBPort = New System.Windows.Forms.MaskedTextBox() With {.Mask = "99999", .PromptChar = " "c} ' 掩码在挂接 TextChanged 之前设置；空格提示符 Trim 后即为数字
+        Me.TextBoxCommPort = New System.Windows.Forms.MaskedTextBox() With {.Mask = "99999", .PromptChar = " "c} ' 掩码在挂接 TextChanged 之前设置；空格提示符 Trim 后即为数字
         Me.ButtonModi = New System.Windows.Forms.Button()
         Me.TextBoxDBPass = New System.Windows.Forms.TextBox()
         Me.LabelDBPass = New System.Windows.Forms.Label()
@@ -46,8 +46,8 @@ Partial Class UserControlTransmitHeNan
         Me.TextBoxCommAddr = New System.Windows.Forms.TextBox()
         Me.LabelCommAddr = New System.Windows.Forms.Label()
         Me.LabelConnCode = New System.Windows.Forms.Label()
-        Me.MaskedTextBoxConnCode = New System.Windows.Forms.MaskedTextBox()
-        Me.TextBoxClientID = New System.Windows.Forms.MaskedTextBox()
+        Me.MaskedTextBoxConnCode = New System.Windows.Forms.MaskedTextBox() With {.Mask = "99999999", .PromptChar = " "c} ' 掩码在挂接 TextChanged 之前设置；空格提示符 Trim 后即为数字
+        Me.TextBoxClientID = New System.Windows.Forms.MaskedTextBox() With {.Mask = "99999999", .PromptChar = " "c} ' 掩码在挂接 TextChanged 之前设置；空格提示符 Trim 后即为数字
         Me.GroupBoxMain.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -149,8 +149,6 @@ Partial Class UserControlTransmitHeNan
         'MaskedTextBoxLocalServerPort
         '
         Me.MaskedTextBoxLocalServerPort.Location = New System.Drawing.Point(100, 255)
-        Me.MaskedTextBoxLocalServerPort.Mask = "99999"
-        Me.MaskedTextBoxLocalServerPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.MaskedTextBoxLocalServerPort.Name = "MaskedTextBoxLocalServerPort"
         Me.MaskedTextBoxLocalServerPort.Size = New System.Drawing.Size(39, 21)
         Me.MaskedTextBoxLocalServerPort.TabIndex = 13
@@ -159,8 +157,6 @@ Partial Class UserControlTransmitHeNan
         'MaskedTextBoxRemoteServerTCP1
         '
         Me.MaskedTextBoxRemoteServerTCP1.Location = New System.Drawing.Point(100, 225)
-        Me.MaskedTextBoxRemoteServerTCP1.Mask = "99999"
-        Me.MaskedTextBoxRemoteServerTCP1.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.MaskedTextBoxRemoteServerTCP1.Name = "MaskedTextBoxRemoteServerTCP1"
         Me.MaskedTextBoxRemoteServerTCP1.Size = New System.Drawing.Size(39, 21)
         Me.MaskedTextBoxRemoteServerTCP1.TabIndex = 13
@@ -169,8 +165,6 @@ Partial Class UserControlTransmitHeNan
         'TextBoxDBPort
         '
         Me.TextBoxDBPort.Location = New System.Drawing.Point(100, 165)
-        Me.TextBoxDBPort.Mask = "99999"
-        Me.TextBoxDBPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxDBPort.Name = "TextBoxDBPort"
         Me.TextBoxDBPort.Size = New System.Drawing.Size(39, 21)
         Me.TextBoxDBPort.TabIndex = 13
@@ -179,8 +173,6 @@ Partial Class UserControlTransmitHeNan
         'TextBoxCommPort
         '
         Me.TextBoxCommPort.Location = New System.Drawing.Point(100, 45)
-        Me.TextBoxCommPort.Mask = "99999"
-        Me.TextBoxCommPort.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxCommPort.Name = "TextBoxCommPort"
         Me.TextBoxCommPort.Size = New System.Drawing.Size(39, 21)
         Me.TextBoxCommPort.TabIndex = 13
@@ -290,8 +282,6 @@ Partial Class UserControlTransmitHeNan
         'MaskedTextBoxConnCode
         '
         Me.MaskedTextBoxConnCode.Location = New System.Drawing.Point(100, 285)
-        Me.MaskedTextBoxConnCode.Mask = "99999999"
-        Me.MaskedTextBoxConnCode.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.MaskedTextBoxConnCode.Name = "MaskedTextBoxConnCode"
         Me.MaskedTextBoxConnCode.Size = New System.Drawing.Size(60, 21)
         Me.MaskedTextBoxConnCode.TabIndex = 23
@@ -299,8 +289,6 @@ Partial Class UserControlTransmitHeNan
         'TextBoxClientID
         '
         Me.TextBoxClientID.Location = New System.Drawing.Point(100, 313)
-        Me.TextBoxClientID.Mask = "99999999"
-        Me.TextBoxClientID.PromptChar = Global.Microsoft.VisualBasic.ChrW(32) ' 空格提示符：TextChanged 中 Trim 后即为数字
         Me.TextBoxClientID.Name = "TextBoxClientID"
         Me.TextBoxClientID.Size = New System.Drawing.Size(60, 21)
         Me.TextBoxClientID.TabIndex = 24
