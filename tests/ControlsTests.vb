@@ -24,7 +24,6 @@ Public Class ControlsTests
     End Sub
 
     Public Sub New()
-        WebApiStubFixture.SerialiseLibraryLog()
         SyncLock uiErrors
             uiErrors.Clear()
         End SyncLock

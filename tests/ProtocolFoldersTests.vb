@@ -10,10 +10,6 @@ Imports WindowsControlLibrary
 ''' </summary>
 Public Class ProtocolFoldersTests
 
-    Public Sub New()
-        WebApiStubFixture.SerialiseLibraryLog()
-    End Sub
-
 #Region "helpers"
     ''' <summary>A server-side TITCP joined to a loopback socket (peer) that the test reads.</summary>
     Private Shared Function Pair(ByRef peer As TcpClient) As TITCP
@@ -132,11 +128,7 @@ Public Class ProtocolFoldersTests
         Dim l As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
         Dim port = CType(l.Client.LocalEndPoint, IPEndPoint).Port
         l.Close()
-        ' The library's My.Application.Log is per thread: the receive thread's log is set up too.
-        AddHandler udp.DataArrival, Sub(s, st)
-                                        WebApiStubFixture.SerialiseLibraryLog()
-                                        server.BatchRec(CType(st.buffer.Clone(), Byte()), st)
-                                    End Sub
+        AddHandler udp.DataArrival, Sub(s, st) server.BatchRec(CType(st.buffer.Clone(), Byte()), st)
         AddHandler server.NeedSendToTerminal, Sub(s, ip, p, bytes) udp.Send(bytes, ip, p)
         udp.Bind(port, "127.0.0.1")
         ' A passenger's call 7 of company C1, offered to one driver and not yet taken.

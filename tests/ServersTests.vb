@@ -14,10 +14,6 @@ Public Class ServersTests
 
     Private Const WaitMs As Integer = 5000
 
-    Public Sub New()
-        WebApiStubFixture.SerialiseLibraryLog()
-    End Sub
-
     Private Shared Function FreeTcpPort() As Integer
         Dim l As New TcpListener(IPAddress.Loopback, 0)
         l.Start()

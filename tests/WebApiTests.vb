@@ -21,27 +21,7 @@ Public Class WebApiStubFixture
         Return p
     End Function
 
-    ''' <summary>
-    ''' Mono's FileLogTraceListener keeps its file open, and the library's My.Application.Log is one
-    ''' object per thread, so a second thread writing the log throws "Sharing violation" (inside
-    ''' Catch blocks). This swaps the calling thread's "FileLog" for a TextWriterTraceListener, which
-    ''' falls back to a file of its own when the shared one is taken. Call it on each thread that may
-    ''' make the library log.
-    ''' </summary>
-    Friend Shared Sub SerialiseLibraryLog()
-        Dim myProject = GetType(ClassBaiduAPI).Assembly.GetType("WindowsControlLibrary.My.MyProject")
-        Dim app = myProject.GetProperty("Application", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
-        Dim log As Microsoft.VisualBasic.Logging.Log = app.Log
-        With log.TraceSource.Listeners
-            If TypeOf .Item("FileLog") Is Microsoft.VisualBasic.Logging.FileLogTraceListener Then
-                .Remove("FileLog")
-                .Add(New TextWriterTraceListener(IO.Path.Combine(IO.Path.GetTempPath(), "WindowsControlLibrary-tests.log"), "FileLog"))
-            End If
-        End With
-    End Sub
-
     Public Sub New()
-        SerialiseLibraryLog()
         Server = StubServer.Start(FreePort(), FreePort())
         Dim b = Server.BaseUrl
         ClassBaiduAPI.BaseUrl = b
@@ -71,7 +51,6 @@ Public Class WebApiTests
 
     Public Sub New(f As WebApiStubFixture)
         stub = f.Server
-        WebApiStubFixture.SerialiseLibraryLog()
     End Sub
 
     ''' <summary>Runs start, then waits up to 15 s for the first event it reports through done.</summary>
@@ -226,7 +205,6 @@ Public Class WebApiTests
         Dim sender As Object = Nothing
         Dim details = Await(Of List(Of ClassHighWayBlockDetailInfo))(Sub(done)
                                                                          AddHandler hw.recHighWayTotalDetailInfo, Sub(o, l, js)
-                                                                                                                      WebApiStubFixture.SerialiseLibraryLog()   ' the insert after this event logs
                                                                                                                       sender = o
                                                                                                                       done(l)
                                                                                                                   End Sub

@@ -22,24 +22,6 @@ Public Class ZenriRenStubFixture
         Return p
     End Function
 
-    ''' <summary>
-    ''' The library's My.Application lives in the (non-logical) CallContext, so every thread-pool
-    ''' callback of the interfaces gets a new one, each with a Mono FileLogTraceListener on the same
-    ''' file: the second one to write throws "Sharing violation" inside the interfaces' Catch blocks.
-    ''' This puts the calling thread's My.Application, its log swapped by SerialiseLibraryLog, in the
-    ''' logical CallContext, which CallContext.GetData reads first and which flows into the
-    ''' callbacks started from this thread.
-    ''' </summary>
-    Public Shared Sub ShareLibraryLog()
-        WebApiStubFixture.SerialiseLibraryLog()
-        Const flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static
-        Dim myProject = GetType(ClassFiveData).Assembly.GetType("WindowsControlLibrary.My.MyProject")
-        Dim provider = myProject.GetField("m_AppObjectProvider", flags).GetValue(Nothing)
-        Dim context = provider.GetType().GetField("m_Context", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(provider)
-        Dim key = CStr(context.GetType().GetField("key", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(context))
-        Runtime.Remoting.Messaging.CallContext.LogicalSetData(key, myProject.GetProperty("Application", flags).GetValue(Nothing))
-    End Sub
-
     Public Sub New()
         Server = StubServer.Start(FreePort())
         ClassZenriRenWebApiAddress.FiveDataBaseUrl = Server.BaseUrl
@@ -62,7 +44,6 @@ Public Class ZenriRenTests
 
     Public Sub New(f As ZenriRenStubFixture)
         stub = f.Server
-        ZenriRenStubFixture.ShareLibraryLog()
     End Sub
 
     ''' <summary>Runs a blocking manager call, failing the test after 30 s instead of its 3 minutes.</summary>
