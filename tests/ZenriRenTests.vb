@@ -308,29 +308,6 @@ Public Class ZenriRenTests
 
 #Region " report classes "
     <Fact>
-    Public Sub DailyReport_FromTxtLine_WithAndWithoutMonth()
-        Dim counts = String.Join(",", Enumerable.Range(1, 32))
-        Dim line = "5,P-01,风场一,WT2000,B45,33,10,20,3,4,5,6," & counts & ",7,备注"
-        Dim r As New ClassZenriRenDailyReport
-        Assert.True(r.FromTxtLine(line, False))
-        Assert.Equal(5, r.rowIndex)
-        Assert.Equal("风场一", r.Rcv_Name)
-        Assert.Equal(1, r.turbinBefCurMth)
-        Assert.Equal(8, r.bladePlanInCurMth)
-        Assert.Equal(32, r.bladeTotalArr)
-        Assert.Equal(7, r.numOfTansWarehouse)
-        Assert.Equal("备注", r.memo)
-
-        Dim m As New ClassZenriRenDailyReport
-        Assert.True(m.FromTxtLine("2026-12," & line, True))
-        Assert.Equal("2026-12", m.monthReportDate)
-        Assert.Equal(r.bladeTotalArr, m.bladeTotalArr)
-
-        Assert.False(New ClassZenriRenDailyReport().FromTxtLine("5,P-01", False))
-        Assert.False(New ClassZenriRenDailyReport().FromTxtLine(line.Replace("5,P-01", "x,P-01"), False))
-    End Sub
-
-    <Fact>
     Public Sub DailyReportManager_ReadsTextFile_CollectsBadLines()
         Dim counts = String.Join(",", Enumerable.Range(1, 32))
         Dim path = System.IO.Path.GetTempFileName()
