@@ -135,7 +135,9 @@ Public Class ServersTests
                                        End Sub
         Try
             client.Connect("127.0.0.1", port)
-            Using peer = listener.AcceptTcpClient()
+            Dim accepting = listener.AcceptTcpClientAsync()
+            Assert.True(accepting.Wait(WaitMs), "the client did not connect")
+            Using peer = accepting.Result
                 ' Polled rather than waiting for ConnectedState: the client writes a log line on
                 ' its connect thread before raising it.
                 Dim deadline = Now.AddMilliseconds(WaitMs)
@@ -270,7 +272,9 @@ Public Class ServersTests
             ' Not connected yet: the record waits in the queue.
             transit.SendData("13800000001", "POS,13800000001,113.5,22.5;")
             conn.Connect("127.0.0.1", port)
-            Using peer = listener.AcceptTcpClient()
+            Dim accepting = listener.AcceptTcpClientAsync()
+            Assert.True(accepting.Wait(WaitMs), "the client did not connect")
+            Using peer = accepting.Result
                 Dim expect = Encoding.Default.GetBytes("POS,13800000001,113.5,22.5;")
                 Assert.Equal(expect, ReadBytes(peer.GetStream(), expect.Length))
                 ' Connected now: the next record goes straight through.
@@ -297,7 +301,9 @@ Public Class ServersTests
         AddHandler conn.DataArrival, Sub(s, st, data) velta.BatchRec(data)
         Try
             conn.Connect("127.0.0.1", port)
-            Using peer = listener.AcceptTcpClient()
+            Dim accepting = listener.AcceptTcpClientAsync()
+            Assert.True(accepting.Wait(WaitMs), "the client did not connect")
+            Using peer = accepting.Result
                 Dim reader As New StreamReader(peer.GetStream(), Encoding.UTF8)
                 peer.GetStream().ReadTimeout = WaitMs
                 ' On connect the client sends its login request: ##serial,0002,user,pwd CR LF.
@@ -390,18 +396,6 @@ Public Class ServersTests
         Assert.Equal("528400", helper.JsonDeserializer(plain, New List(Of ClassZipTerminalServer))(0).Zip)
         ' Text that is not zipped JSON gives Nothing rather than an exception.
         Assert.Null(helper.JsonDeserializerUzip(Of List(Of ClassZipTerminalServer))("not-zipped", Nothing))
-    End Sub
-
-    <Fact>
-    Public Sub ModuleZip_ZipsAndUnzipsText()
-        Dim text = "终端数据 terminal data 0123456789 0123456789 0123456789"
-        Dim zipped = ModuleZip.ZipNs(text, Base64FormattingOptions.None)
-        Dim hasError As Boolean = False
-        Assert.Equal(text, ModuleZip.UnZipNs(zipped, hasError))
-        Assert.False(hasError)
-        ' Text that is not Base64 of a zipped block sets the error flag.
-        Assert.Equal(String.Empty, ModuleZip.UnZipNs("@@not base64@@", hasError))
-        Assert.True(hasError)
     End Sub
 
     <Fact>

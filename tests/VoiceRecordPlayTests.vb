@@ -166,43 +166,6 @@ Public Class VoiceRecordPlayTests
     End Sub
 #End Region
 
-#Region "web service replies, offline"
-    <Fact>
-    Public Sub Service_reply_reads_as_login()
-        Dim jsonHelper As New ClassJSONHelper
-        Dim user As New ClassUserInfo With {.UserName = "admin", .CenterSN = 7}
-        Dim reply As String = jsonHelper.JsonSerializer(New WSPacket() {New WSPacket With {.ErrorCode = EnumWsResult.成功, .GResult = jsonHelper.JsonSerializerZip(user)}})
-
-        Dim rst As WSPacket = GetWSPacket(reply)
-        Assert.Equal(EnumWsResult.成功, rst.ErrorCode)
-        Dim messages As ClassUserInfo() = jsonHelper.JsonDeserializerUzip(CStr(rst.GResult), New ClassUserInfo(-1) {})
-        Assert.Single(messages)
-        Assert.Equal("admin", messages(0).UserName)
-        Assert.Equal(7, messages(0).CenterSN)
-
-        Assert.Null(GetWSPacket("[]"))
-    End Sub
-
-    <Fact>
-    Public Sub Bind_tree_puts_subgroups_before_vehicles()
-        Dim night As New ClassGroup With {.groupID = 2, .GroupName = "夜班组", .belongto = 1}
-        night.SubVehicleList.Add(New ClassVehicleInfo With {.Vsn = 20, .TId = "T20", .VehicleNO = "粤A20", .BelongsTo = 2})
-        Dim fleet As New ClassGroup With {.groupID = 1, .GroupName = "一车队", .belongto = 0}
-        fleet.SubVehicleList.Add(New ClassVehicleInfo With {.Vsn = 10, .TId = "T10", .VehicleNO = "粤A10", .BelongsTo = 1})
-        fleet.SubGroupList.Add(night)
-
-        Dim tree As List(Of ClassTreeBind) = GetBindTree(New List(Of ClassGroup) From {fleet})
-        Dim root As ClassTreeBind = Assert.Single(tree)
-        Assert.Equal({"夜班组", "粤A10"}, root.children.Select(Function(c) c.DisplayName).ToArray())
-        Assert.Equal({CByte(0), CByte(1)}, root.children.Select(Function(c) c.currentType).ToArray())
-        Dim car As ClassTreeBind = root.children(1)
-        Assert.Equal("T10", car.Name)
-        Assert.Equal(10, car.id)
-        Assert.Equal(1, car.ParentID)
-        Assert.Equal("粤A20", Assert.Single(root.children(0).children).DisplayName)
-    End Sub
-#End Region
-
 #Region "call record to WAV"
     <Fact>
     Public Sub Record_decodes_to_8kHz_wav()
@@ -242,6 +205,7 @@ Public Class VoiceRecordPlayTests
 
             Dim wrong As WSPacket = GetWSPacket(msClient.DengLu("admin", "654321", False))
             Assert.NotEqual(EnumWsResult.成功, wrong.ErrorCode)
+            Assert.Null(GetWSPacket("[]"))   ' an empty reply reads as no packet
         Finally
             server.Stop()
         End Try

@@ -7,13 +7,13 @@ Imports WebApiStub
 
 ''' <summary>
 ''' Starts the web API stand-in (stubs/WebApiStub) on 127.0.0.1 once and points every client's
-''' address setting at it.
+''' address setting at it (the ZenriRen five-data and weather ones too).
 ''' </summary>
 Public Class WebApiStubFixture
     Implements IDisposable
     Public ReadOnly Server As StubServer
 
-    Private Shared Function FreePort() As Integer
+    Public Shared Function FreePort() As Integer
         Dim l As New TcpListener(IPAddress.Loopback, 0)
         l.Start()
         Dim p = CType(l.LocalEndpoint, IPEndPoint).Port
@@ -38,6 +38,9 @@ Public Class WebApiStubFixture
         ClassHighWayBlockInfoManager.BaseUrl = b
         ClassMyAutoUpdate.FtpBase = Server.FtpBaseUrl
         ZJXL.ClassZJXLManager.Scheme = "http"
+        ZenriRen.ClassZenriRenWebApiAddress.FiveDataBaseUrl = b
+        ZenriRen.ClassZenriRenWebApiAddress.WeatherBaseUrl = b
+        ZenriRen.ClassZenriRenWebApiAddress.WeatherWarningBaseUrl = b
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -54,7 +57,7 @@ Public Class WebApiTests
     End Sub
 
     ''' <summary>Runs start, then waits up to 15 s for the first event it reports through done.</summary>
-    Private Shared Function Await(Of T)(start As Action(Of Action(Of T))) As T
+    Friend Shared Function Await(Of T)(start As Action(Of Action(Of T))) As T
         Dim got As T = Nothing
         Dim ev As New ManualResetEventSlim(False)
         start(Sub(v)

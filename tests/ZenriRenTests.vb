@@ -1,48 +1,19 @@
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Threading
 Imports Newtonsoft.Json
 Imports WindowsControlLibrary
 Imports WindowsControlLibrary.ZenriRen
 Imports WebApiStub
 
-''' <summary>
-''' Starts the web API stand-in (stubs/WebApiStub, ZenriRenRoutes) on 127.0.0.1 and points the
-''' five-data and weather address settings at it.
-''' </summary>
-Public Class ZenriRenStubFixture
-    Implements IDisposable
-    Public ReadOnly Server As StubServer
-
-    Public Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Dim p = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Return p
-    End Function
-
-    Public Sub New()
-        Server = StubServer.Start(FreePort())
-        ClassZenriRenWebApiAddress.FiveDataBaseUrl = Server.BaseUrl
-        ClassZenriRenWebApiAddress.WeatherBaseUrl = Server.BaseUrl
-        ClassZenriRenWebApiAddress.WeatherWarningBaseUrl = Server.BaseUrl
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Server.Stop()
-    End Sub
-End Class
-
 Public Class ZenriRenTests
-    Implements IClassFixture(Of ZenriRenStubFixture)
+    Implements IClassFixture(Of WebApiStubFixture)
 
     ''' <summary>No SQL Server here: nothing listens on port 1, so opening fails at once.</summary>
     Private Const NoSqlServer As String = "Data Source=127.0.0.1,1;Initial Catalog=zenriren;User ID=sa;Password=x;Connect Timeout=2"
 
     Private ReadOnly stub As StubServer
 
-    Public Sub New(f As ZenriRenStubFixture)
+    Public Sub New(f As WebApiStubFixture)
         stub = f.Server
     End Sub
 
@@ -53,28 +24,18 @@ Public Class ZenriRenTests
         Return task.Result
     End Function
 
-    ''' <summary>Runs start and waits up to 15 s for the first value it reports through done.</summary>
-    Private Shared Function Await(Of T)(start As Action(Of Action(Of T))) As T
-        Dim got As T = Nothing
-        Dim ev As New ManualResetEventSlim(False)
-        start(Sub(v)
-                  If Not ev.IsSet Then got = v : ev.Set()
-              End Sub)
-        Assert.True(ev.Wait(15000), "no event from the interface")
-        Return got
-    End Function
-
     Private Shared Function NewDoc() As String
         Return "ZR" & Guid.NewGuid().ToString("N").Substring(0, 10)
     End Function
 
     ''' <summary>A new document whose sheet has at least two lines, with those lines.</summary>
     Private Function NewDocLines(ByRef doc As String) As List(Of ClassFiveDetailData)
-        Do
+        For tries = 1 To 50
             doc = NewDoc()
             Dim lines = Sheet(doc).five_sheets_details
             If lines.Count >= 2 Then Return lines
-        Loop
+        Next
+        Throw New InvalidOperationException("no sheet with two lines in 50 tries")
     End Function
 
     ''' <summary>The sheet the stand-in holds for doc, read through the library's reply class.</summary>
@@ -86,7 +47,7 @@ Public Class ZenriRenTests
 
     Private Shared Function SignLine(lineId As Integer, headerId As String, oa As String) As String
         Dim si As New ClassFiveDataSignInterface
-        Return Await(Of String)(Sub(done)
+        Return WebApiTests.Await(Of String)(Sub(done)
                                     AddHandler si.recFiveData, Sub(o, recStr) done(recStr)
                                     si.BatchFiveDataSign(lineId.ToString(), headerId, oa, "ok", False, False)
                                 End Sub)
@@ -111,7 +72,7 @@ Public Class ZenriRenTests
     Public Sub SignTime_FetchedThenCarrierLookupNeedsSqlServer()
         Dim doc = NewDoc()
         Dim fi As New ClassFiveDataInterfaceWithSignStatus
-        Dim got = Await(Of Object())(Sub(done)
+        Dim got = WebApiTests.Await(Of Object())(Sub(done)
                                          AddHandler fi.recFiveData, Sub(o, fdf, recStr) done({fdf, recStr})
                                          fi.GetFiveData(doc, False, NoSqlServer, False)
                                      End Sub)
@@ -191,7 +152,7 @@ Public Class ZenriRenTests
     Public Sub FiveData_ServiceUnreachable_ManagerGivesFailedResult()
         Dim saved = ClassZenriRenWebApiAddress.FiveDataBaseUrl
         Try
-            ClassZenriRenWebApiAddress.FiveDataBaseUrl = "http://127.0.0.1:" & ZenriRenStubFixture.FreePort()
+            ClassZenriRenWebApiAddress.FiveDataBaseUrl = "http://127.0.0.1:" & WebApiStubFixture.FreePort()
             Dim r = Within(Function() New ClassSignedFailedFiveDataInterfaceManager().GetSignedFailedFiveData("oa", False, NoSqlServer, False))
             Assert.False(r.success)
             Dim s = Within(Function() New ClassFiveDataSignStatusInterfaceManager().GetFiveDataSignStatus("1", "1", "oa", False, False))

@@ -2,13 +2,12 @@
 
 Namespace My
     ''' <summary>
-    ''' WPF 项目的 My 扩展：My.Application、My.Computer、My.User、My.Log 与 My.Windows
+    ''' WPF 项目的 My 扩展：My.Application、My.Computer、My.Log 与 My.Windows
     ''' (My.Windows.MainWindow、My.Windows.login 各为一个默认实例)
     ''' </summary>
     <Global.Microsoft.VisualBasic.HideModuleName()> _
     Module MyWpfExtension
         Private s_Computer As New ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.Devices.Computer)
-        Private s_User As New ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.ApplicationServices.User)
         Private s_Windows As New ThreadSafeObjectProvider(Of MyWindows)
         Private s_Log As New ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.Logging.Log)
         ''' <summary>
@@ -27,12 +26,6 @@ Namespace My
         Friend ReadOnly Property Computer() As Global.Microsoft.VisualBasic.Devices.Computer
             Get
                 Return s_Computer.GetInstance()
-            End Get
-        End Property
-        <Global.System.Diagnostics.DebuggerHidden()> _
-        Friend ReadOnly Property User() As Global.Microsoft.VisualBasic.ApplicationServices.User
-            Get
-                Return s_User.GetInstance()
             End Get
         End Property
         ''' <summary>
@@ -101,14 +94,4 @@ Namespace My
         End Class
     End Module
 End Namespace
-Partial Class Application
-    Inherits Global.System.Windows.Application
-    <Global.System.Diagnostics.DebuggerHidden()> _
-    <Global.System.ComponentModel.EditorBrowsable(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-    Friend ReadOnly Property Info() As Global.Microsoft.VisualBasic.ApplicationServices.AssemblyInfo
-        Get
-            Return New Global.Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(Global.System.Reflection.Assembly.GetExecutingAssembly())
-        End Get
-    End Property
-End Class
 #End If

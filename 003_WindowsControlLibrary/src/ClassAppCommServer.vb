@@ -312,7 +312,7 @@ Public Class ClassAppCommServer
                     SendCommandCallMsgAckToTer(EnumAppUdpCmd.乘客叫车应答, ip, port, imei, clientType,
                     userType, EnumTaxiCallAckResult.系统服务失败, serialNo, "", 0)
 
-                Case EnumAppUdpCmd.转发数据转发应答, EnumAppUdpCmd.数据转发应答
+                Case EnumAppUdpCmd.数据转发下发Ack, EnumAppUdpCmd.数据转发应答
 
                 Case EnumAppUdpCmd.停运 '0x0d
                     BatchPosition(i, imei, entirePacket, ip, port)

@@ -72,7 +72,7 @@ Public Class ClassClientToVeltaRen
                     Case EnumConnectState.正在连接
                         sendHeartTimer.Stop()
                         isCanSendData = False
-                    Case EnumConnectState.无法连接
+                    Case EnumConnectState.正在监听
                         sendHeartTimer.Stop()
                         isCanSendData = False
 

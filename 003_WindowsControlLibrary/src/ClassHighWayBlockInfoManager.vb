@@ -148,8 +148,6 @@ Public Class ClassHighWayBlockInfoManager
             ' With an empty list no detail request is made, so that run raises no detail event and
             ' inserts nothing.
             If Me.hwList.Count > 0 Then
-                ' The counter moves on before the request goes out, so a fast reply never sees the
-                ' old value and asks for the same block twice.
                 Me.totalHighwayInfoCOunt += 1
                 BatchGetHighWayDetailInfo(Me.hwList.Item(Me.totalHighwayInfoCOunt - 1).block_id)
             End If

@@ -459,12 +459,11 @@ Public Class ClassIxveVioGpsTrans
                         Case EnumKMHGPSCmdCmdPacket.解除抢劫报警
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             RaiseEvent recRelieveAlarm(entirePacket, tid, itcp)
-                        ' VB Select Case does not fall through, so case 16 raises no event. Only
-                        ' 停止查询 itself reaches recStopPosition.
-                        ' 命令表(EnumKMHGPSCmdCmdPacket)中没有连续追踪命令，以下三项不参与编译:
-                        'Case EnumKMHGPSCmdCmdPacket.连续追踪On
-                        'Case EnumKMHGPSCmdCmdPacket.连续追踪Off
-                        'Case EnumKMHGPSCmdCmdPacket.连续追踪开关查询
+                        ' VB Select Case does not fall through, so these empty cases and case 16
+                        ' raise no event. Only 停止查询 itself reaches recStopPosition.
+                        Case EnumKMHGPSCmdCmdPacket.连续追踪On
+                        Case EnumKMHGPSCmdCmdPacket.连续追踪Off
+                        Case EnumKMHGPSCmdCmdPacket.连续追踪开关查询
                         Case EnumKMHGPSCmdCmdPacket.停止查询
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             RaiseEvent recStopPosition(entirePacket, tid, itcp)

@@ -422,7 +422,7 @@ Public Class ClassQJLedManager
                 ' Commands with empty arms are accepted and ignored.
                 Case EnumQJLEDCmd.LED平台申请登录回复
 
-                Case EnumQJLEDCmd.LED平台申请登录回复
+                Case EnumQJLEDCmd.GPS平台发送登录结果到LED平台的ACK
 
                 Case EnumQJLEDCmd.GPS平台返回在线车辆列表给LED平台
 

@@ -128,6 +128,7 @@ Public Enum EnumAppUdpCmd As Byte
     下发命令每日签到Ack = 39
     推送乘客叫车调度结果 = 40
     Ff55上传Ack = 41
+    数据转发下发Ack = 42
 
 End Enum
 

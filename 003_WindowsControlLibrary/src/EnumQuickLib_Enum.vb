@@ -351,6 +351,7 @@ Public Enum EnumConnectState As Integer
     正在断开 = 2
     已断开 = 3
     无法连接 = 4
+    正在监听 = 5
 End Enum
 
 Public Enum EnumConnectType As Byte
@@ -623,6 +624,10 @@ Public Enum EnumKMHGPSCmdCmdPacket As Integer
     读模拟电压 = &H10
     定时跟踪 = &H33
     定距跟踪 = &H34
+    '连续追踪命令：命令表未给出代码，取其后的值
+    连续追踪On
+    连续追踪Off
+    连续追踪开关查询
 End Enum
 
 '=================================================================
@@ -889,6 +894,8 @@ Public Enum EnumQJLEDCmd As Byte
     LED平台发送ACCON请求 = &H14
     LED平台发送ACCON请求的回复 = &H15
     GPS平台发送车辆ACC状态列表到LED平台 = &H16
+    '登录结果的 ACK：命令表未给出代码，取其后的值
+    GPS平台发送登录结果到LED平台的ACK
 End Enum
 
 Public Enum EnumQJLedGetOnline As Byte

@@ -684,7 +684,7 @@ Public Class GpsProtocolHandler
 
                             RaiseEvent recMingWenMsgPara(body, tid, seq, cmd, Subcmd2, MWPara, itcp)
 
-                        Case EnumXWRJCmdType.调度
+                        Case EnumXWRJCmdType.上传命令
 
                         Case EnumXWRJCmdType.参数设置与参数查询
 
@@ -717,9 +717,9 @@ Public Class GpsProtocolHandler
                             End Select
 
 
-                        Case EnumXWRJCmdType.安防
+                        Case EnumXWRJCmdType.终端控制
 
-                        Case EnumXWRJCmdType.参数设置与参数查询
+                        Case EnumXWRJCmdType.升级命令
 
                     End Select
 
@@ -729,15 +729,15 @@ Public Class GpsProtocolHandler
 
                         Case EnumXWRJCmdType.参数设置与参数查询
 
-                        Case EnumXWRJCmdType.调度
+                        Case EnumXWRJCmdType.上传命令
 
                         Case EnumXWRJCmdType.参数设置与参数查询
 
                         Case EnumXWRJCmdType.定位监控
 
-                        Case EnumXWRJCmdType.安防
+                        Case EnumXWRJCmdType.终端控制
 
-                        Case EnumXWRJCmdType.参数设置与参数查询
+                        Case EnumXWRJCmdType.升级命令
 
                     End Select
 

@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 ''' <summary>
 ''' 公用函数：数据库读值（DBNull 时给缺省值）、校验和、报警类型、地址与字符串转换
 ''' </summary>
@@ -22,10 +20,6 @@ Public Module ModuleFuctions
     ''' 字段为 DBNull 时返回空串
     ''' </summary>
     Public Function isStrDbNullReturnEmpty(ByVal r As IDataRecord, ByVal name As String) As String
-        If IsDBNull(r(name)) Then Return String.Empty
-        Return CStr(r(name))
-    End Function
-    Public Function isStrDbNullReturnEmpty(ByVal r As DataRow, ByVal name As String) As String
         If IsDBNull(r(name)) Then Return String.Empty
         Return CStr(r(name))
     End Function
@@ -97,10 +91,6 @@ Public Module ModuleFuctions
     End Function
 
     Public Function isDoubleDbNull(ByVal r As IDataRecord, ByVal name As String) As Double
-        If IsDBNull(r(name)) Then Return 0
-        Return CDbl(r(name))
-    End Function
-    Public Function isDoubleDbNull(ByVal r As DataRow, ByVal name As String) As Double
         If IsDBNull(r(name)) Then Return 0
         Return CDbl(r(name))
     End Function

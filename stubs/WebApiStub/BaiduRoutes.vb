@@ -76,7 +76,6 @@ Public Module BaiduRoutes
         Dim x = Math.Round(73 + (b(1) * 256 + b(2)) / 65536.0 * 62, 6)
         Dim y = Math.Round(18 + (b(0) * 256 + b(3)) / 65536.0 * 35, 6)
         Dim o As New JObject(
-            New JProperty("address", "CN|IP" & ipText),
             New JProperty("content", New JObject(
                 New JProperty("address", "IP" & ipText & "所在地"),
                 New JProperty("point", New JObject(New JProperty("x", Inv(x)), New JProperty("y", Inv(y)))))),
@@ -104,8 +103,7 @@ Public Module BaiduRoutes
     ''' the speech bytes) and answers with a line describing the audio it got; no speech is recognised.
     ''' </summary>
     Private Function SpeechRecognise(req As StubRequest) As StubReply
-        Dim sn = Hash(req.BodyText).ToString("x8")
-        Dim refuse = Function(no As Integer, msg As String) StubReply.JsonOf(New With {.err_no = no, .err_msg = msg, .sn = sn})
+        Dim refuse = Function(no As Integer, msg As String) StubReply.JsonOf(New With {.err_no = no, .err_msg = msg})
         Dim o As JObject
         Try
             o = JObject.Parse(req.BodyText)
@@ -128,6 +126,6 @@ Public Module BaiduRoutes
         If speech.Length = 0 OrElse o("len") Is Nothing OrElse CInt(o("len")) <> speech.Length Then Return refuse(3300, "param len invalid")
         Dim seconds = speech.Length / (rate * 2.0)
         Dim text = String.Format("{0}字节{1}音频{2}Hz约{3}秒", speech.Length, format, rate, seconds.ToString("0.0", Globalization.CultureInfo.InvariantCulture))
-        Return StubReply.JsonOf(New With {.err_no = 0, .err_msg = "success.", .corpus_no = Hash(sn).ToString, .sn = sn, .result = New String() {text & "，"}})
+        Return StubReply.JsonOf(New With {.err_no = 0, .err_msg = "success.", .result = New String() {text & "，"}})
     End Function
 End Module

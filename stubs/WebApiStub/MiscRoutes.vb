@@ -87,7 +87,7 @@ Public Module MiscRoutes
             New JProperty("block_way", 1), New JProperty("block_way_type", 1), New JProperty("block_type", "封闭"),
             New JProperty("unit_name", "路政"), New JProperty("province_id", "ZRJ"), New JProperty("recover_mark", 0),
             New JProperty("start_time", Date.Today.ToString("yyyy-MM-dd") & " 08:00:00"))
-        Dim result As New JObject(New JProperty("total", 1), New JProperty("currentPage", req.Q("currentPage")), New JProperty("result", New JArray(o)))
+        Dim result As New JObject(New JProperty("result", New JArray(o)))
         Return StubReply.Json(result.ToString(Newtonsoft.Json.Formatting.None))
     End Function
 

@@ -23,13 +23,10 @@ Imports System.Threading
 
     ''' <summary>One request as the routes see it.</summary>
     Public Class StubRequest
-        Public Property Method As String
         Public Property Path As String
         Public Property RawUrl As String
         Public Property Query As NameValueCollection
-        Public Property Headers As NameValueCollection
         Public Property Body As Byte()
-        Public Property ContentType As String
     Public Property RemoteIp As String
 
         Public ReadOnly Property BodyText As String
@@ -37,11 +34,6 @@ Imports System.Threading
                 Return Encoding.UTF8.GetString(If(Body, New Byte() {}))
             End Get
         End Property
-
-        ''' <summary>A form-encoded body (a=1&amp;b=2) as name/value pairs.</summary>
-        Public Function Form() As NameValueCollection
-            Return Web.HttpUtility.ParseQueryString(BodyText)
-        End Function
 
         ''' <summary>A query value, "" when absent.</summary>
         Public Function Q(name As String) As String
@@ -211,9 +203,9 @@ Imports System.Threading
                     If target.StartsWith("http://", StringComparison.OrdinalIgnoreCase) Then target = New Uri(target).PathAndQuery
                     Dim q = target.IndexOf("?"c)
                     Dim sr As New StubRequest With {
-                        .Method = parts(0), .Path = Uri.UnescapeDataString(If(q < 0, target, target.Substring(0, q))), .RawUrl = target,
-                        .Query = ParseQuery(If(q < 0, "", target.Substring(q + 1))), .Headers = headers, .Body = body,
-                        .ContentType = headers("Content-Type"), .RemoteIp = CType(c.Client.RemoteEndPoint, IPEndPoint).Address.ToString}
+                        .Path = Uri.UnescapeDataString(If(q < 0, target, target.Substring(0, q))), .RawUrl = target,
+                        .Query = ParseQuery(If(q < 0, "", target.Substring(q + 1))), .Body = body,
+                        .RemoteIp = CType(c.Client.RemoteEndPoint, IPEndPoint).Address.ToString}
                     Dim reply As StubReply
                     Try
                         Dim h = routes.Find(sr.Path)

@@ -9,7 +9,7 @@ Imports Newtonsoft.Json.Linq
 
 Public Module ZJXLRoutes
     ''' <summary>Same value as WindowsControlLibrary.ZJXL.ClassTransCode.PUBLICKEY.</summary>
-    Public Property DesKey As String = "YOURKEY1"
+    Private ReadOnly DesKey As String = "YOURKEY1"
     Private ReadOnly tokens As New ConcurrentDictionary(Of String, String)
 
     Public Sub RegisterRoutes(routes As RouteTable)
@@ -26,11 +26,11 @@ Public Module ZJXLRoutes
         End Using
     End Function
 
-    Public Function Encode(text As String) As String
+    Private Function Encode(text As String) As String
         Return BitConverter.ToString(Crypt(Encoding.UTF8.GetBytes(text), True)).Replace("-", "")
     End Function
 
-    Public Function Decode(hex As String) As String
+    Private Function Decode(hex As String) As String
         Dim b(hex.Length \ 2 - 1) As Byte
         For i = 0 To b.Length - 1
             b(i) = Convert.ToByte(hex.Substring(i * 2, 2), 16)

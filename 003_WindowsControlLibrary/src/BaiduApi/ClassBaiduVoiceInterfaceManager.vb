@@ -48,7 +48,7 @@ Public Class ClassBaiduVoiceInterfaceManager
     ''' <summary>
     ''' 同步获取token；失败时 success 为 False
     ''' </summary>
-    Public Function GetToken() As ClassBaiduVoiceTokenResult
+    Private Function GetToken() As ClassBaiduVoiceTokenResult
         Dim r As New ClassBaiduVoiceTokenResult
         Try
             Dim url As String = String.Format("{0}?grant_type=client_credentials&client_id={1}&client_secret={2}", TokenUrl, System.Web.HttpUtility.UrlEncode(apiKey), System.Web.HttpUtility.UrlEncode(secretKey))

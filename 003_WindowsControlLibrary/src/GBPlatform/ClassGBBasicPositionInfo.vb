@@ -82,9 +82,5 @@ Public Class ClassGBBasicPositionInfo
         End Try
         Return Nothing
     End Function
-
-    Public Overrides Function ToString() As String
-        Return Me.AlertFlag.ToString & "," & CUInt(Me.Angle) & "," & Me.DateBCD & "," & CUInt(Me.Elevation) & "," & Me.Lat & "," & Me.Lng & "," & Me.SimCard & "," & CUInt(Me.Speed) & "," & Me.Status.ToString
-    End Function
 End Class
 End Namespace

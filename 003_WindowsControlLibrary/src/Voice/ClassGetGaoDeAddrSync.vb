@@ -25,13 +25,12 @@ Public Class ClassGetGaoDeAddrSync
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassGetGaoDeAddrSync_GetAddr")
-            Return New GaoDeAddrResult With {.status = "0", .info = ex.Message, .regeocode = New regeocode}
+            Return New GaoDeAddrResult With {.info = ex.Message, .regeocode = New regeocode}
         End Try
     End Function
 End Class
 
 Public Class GaoDeAddrResult
-    Property status As String
     Property info As String
     Property regeocode As regeocode
 End Class
@@ -42,11 +41,9 @@ Public Class regeocode
 End Class
 
 Public Class road
-    Property id As String
     Property name As String
     Property direction As String
     Property distance As Double
-    Property location As String
     ''' <summary>
     ''' 路名、方向、距离连在一起，如 "长安街东120"
     ''' </summary>

@@ -83,7 +83,7 @@ Namespace XFGPSConvert
             With Me
                 Dim str As String = String.Empty
                 ' Enums join a string as their numbers. IMGDATA with IMGDECODERAW and value "abc"
-                ' gives "23~0~abc#", and every sub-command ends with "#".
+                ' gives "23~7~abc#", and every sub-command ends with "#".
                 str = Me.Cmd & "~"
                 For Each xs As ClassXFXmlSubCmd In Me.SubCmdList
                     str += xs.ToString() & "#"
@@ -191,7 +191,7 @@ Namespace XFGPSConvert
         ''' <remarks></remarks>
         Public Overrides Function ToString() As String
             ' This uses the same numeric form as the main command, so IMGDECODERAW with "abc"
-            ' gives "0~abc". FromStr splits on "~" and "#", so a value containing either does not
+            ' gives "7~abc". FromStr splits on "~" and "#", so a value containing either does not
             ' come back intact.
             Return Me.SubCmd & "~" & Me.CmdValue
         End Function
