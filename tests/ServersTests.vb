@@ -610,6 +610,38 @@ Public Class ServersTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub XwrjVersionQuery_GoesOutFramedWithItsCrc16()
+        Dim port = FreeTcpPort()
+        Dim server As New ClassTcpServer
+        Dim terminalItcp As TITCP = Nothing
+        Dim connected As New ManualResetEventSlim
+        AddHandler server.ConnectedState, Sub(s, st)
+                                              If st.SocketConnState = EnumConnectState.已连接 Then
+                                                  terminalItcp = st.Itcp
+                                                  connected.Set()
+                                              End If
+                                          End Sub
+        server.Listen(port)
+        Try
+            Using term As New TcpClient()
+                term.Connect(IPAddress.Loopback, port)
+                Assert.True(connected.Wait(WaitMs))
+                Call New GpsProtocolHandler().SendVer(terminalItcp, "013912345678")
+                ' 7E, message definition, 4-byte body length, then the 17-byte body ending in its CRC16.
+                Dim packet = ReadBytes(term.GetStream(), 6 + 17)
+                Assert.Equal(23, packet.Length)
+                Assert.Equal(New Byte() {&H7E, EnumXWRJMsgDefine.消息}, packet.Take(2).ToArray())
+                Dim body = packet.Skip(6).ToArray()
+                Assert.Equal(New Byte() {&H26, &H26, &H1, &H39, &H12, &H34, &H56, &H78, &H30}, body.Take(9).ToArray())
+                Assert.Equal(New Byte() {EnumXWRJCmdType.参数设置与参数查询, EnumXWRJCmdSubPARA.查询版本信息}, body.Skip(13).Take(2).ToArray())
+                Assert.Equal(GBPlatform.ModuleCRC16.CRC16(body.Take(15).ToArray()), body.Skip(15).ToArray())
+            End Using
+        Finally
+            server.Close()
+        End Try
+    End Sub
+
     Private Shared Function sender_Crc(s As String) As Integer
         Dim c As Integer = 0
         For Each ch In s

@@ -293,7 +293,7 @@ Public Class GpsProtocolHandler
 
             Dim Crctemp(packet.Length - 2 - 1) As Byte
 
-            Array.Copy(packet, 6, Crctemp, 0, Crctemp.Length)
+            Array.Copy(packet, 0, Crctemp, 0, Crctemp.Length)
 
             tmpCrc = GBPlatform.ModuleCRC16.CRC16(Crctemp)
 
