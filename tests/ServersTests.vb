@@ -580,38 +580,36 @@ Public Class ServersTests
 
     <Fact>
     Public Sub CrcSendString_SendsOneCommandAtATime_OverTheTerminalConnection()
-        Dim port = FreeTcpPort()
-        Dim server As New ClassTcpServer
-        Dim terminalItcp As TITCP = Nothing
-        Dim connected As New ManualResetEventSlim
-        AddHandler server.ConnectedState, Sub(s, st)
-                                              If st.SocketConnState = EnumConnectState.已连接 Then
-                                                  terminalItcp = st.Itcp
-                                                  connected.Set()
-                                              End If
-                                          End Sub
-        server.Listen(port)
-        Dim crcSender As New ClassCrcSendString(60000, 60000)
-        Try
-            Using term As New TcpClient()
-                term.Connect(IPAddress.Loopback, port)
-                Assert.True(connected.Wait(WaitMs))
-                crcSender.Add("SET,1", terminalItcp)
-                crcSender.Add("SET,2", terminalItcp)
-                Dim first = "crc,1,SET~1," & sender_Crc("SET,1") & ",1;"
-                Assert.Equal(first, Encoding.Default.GetString(ReadBytes(term.GetStream(), first.Length)))
-                ' The second waits for the terminal's acknowledgement of serial 1.
-                crcSender.Remove(1, terminalItcp)
-                Dim second = "crc,2,SET~2," & sender_Crc("SET,2") & ",1;"
-                Assert.Equal(second, Encoding.Default.GetString(ReadBytes(term.GetStream(), second.Length)))
-            End Using
-        Finally
-            server.Close()
-        End Try
+        WithTerminal(Sub(term, terminalItcp)
+                         Dim crcSender As New ClassCrcSendString(60000, 60000)
+                         crcSender.Add("SET,1", terminalItcp)
+                         crcSender.Add("SET,2", terminalItcp)
+                         Dim first = "crc,1,SET~1," & sender_Crc("SET,1") & ",1;"
+                         Assert.Equal(first, Encoding.Default.GetString(ReadBytes(term.GetStream(), first.Length)))
+                         ' The second waits for the terminal's acknowledgement of serial 1.
+                         crcSender.Remove(1, terminalItcp)
+                         Dim second = "crc,2,SET~2," & sender_Crc("SET,2") & ",1;"
+                         Assert.Equal(second, Encoding.Default.GetString(ReadBytes(term.GetStream(), second.Length)))
+                     End Sub)
     End Sub
 
     <Fact>
     Public Sub XwrjVersionQuery_GoesOutFramedWithItsCrc16()
+        WithTerminal(Sub(term, terminalItcp)
+                         Call New GpsProtocolHandler().SendVer(terminalItcp, "013912345678")
+                         ' 7E, message definition, 4-byte body length, then the 17-byte body ending in its CRC16.
+                         Dim packet = ReadBytes(term.GetStream(), 6 + 17)
+                         Assert.Equal(23, packet.Length)
+                         Assert.Equal(New Byte() {&H7E, EnumXWRJMsgDefine.消息}, packet.Take(2).ToArray())
+                         Dim body = packet.Skip(6).ToArray()
+                         Assert.Equal(New Byte() {&H26, &H26, &H1, &H39, &H12, &H34, &H56, &H78, &H30}, body.Take(9).ToArray())
+                         Assert.Equal(New Byte() {EnumXWRJCmdType.参数设置与参数查询, EnumXWRJCmdSubPARA.查询版本信息}, body.Skip(13).Take(2).ToArray())
+                         Assert.Equal(GBPlatform.ModuleCRC16.CRC16(body.Take(15).ToArray()), body.Skip(15).ToArray())
+                     End Sub)
+    End Sub
+
+    ''' <summary>A terminal connected to a ClassTcpServer on 127.0.0.1; body gets its socket and the server's TITCP for it.</summary>
+    Private Shared Sub WithTerminal(body As Action(Of TcpClient, TITCP))
         Dim port = FreeTcpPort()
         Dim server As New ClassTcpServer
         Dim terminalItcp As TITCP = Nothing
@@ -627,15 +625,7 @@ Public Class ServersTests
             Using term As New TcpClient()
                 term.Connect(IPAddress.Loopback, port)
                 Assert.True(connected.Wait(WaitMs))
-                Call New GpsProtocolHandler().SendVer(terminalItcp, "013912345678")
-                ' 7E, message definition, 4-byte body length, then the 17-byte body ending in its CRC16.
-                Dim packet = ReadBytes(term.GetStream(), 6 + 17)
-                Assert.Equal(23, packet.Length)
-                Assert.Equal(New Byte() {&H7E, EnumXWRJMsgDefine.消息}, packet.Take(2).ToArray())
-                Dim body = packet.Skip(6).ToArray()
-                Assert.Equal(New Byte() {&H26, &H26, &H1, &H39, &H12, &H34, &H56, &H78, &H30}, body.Take(9).ToArray())
-                Assert.Equal(New Byte() {EnumXWRJCmdType.参数设置与参数查询, EnumXWRJCmdSubPARA.查询版本信息}, body.Skip(13).Take(2).ToArray())
-                Assert.Equal(GBPlatform.ModuleCRC16.CRC16(body.Take(15).ToArray()), body.Skip(15).ToArray())
+                body(term, terminalItcp)
             End Using
         Finally
             server.Close()
