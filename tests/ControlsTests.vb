@@ -175,23 +175,31 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub ComList_ListsThePorts_AndReportsAPortItCannotOpen()
-        ' Mono opens a serial port only on a real serial device: on a pseudo terminal (socat) or
-        ' any other file its DTR/termios ioctl fails. /dev/null is such a file, so the button's
-        ' open attempt goes down the control's error path: RecError with the reason, the port
-        ' stays closed and the selectors stay editable.
+    Public Sub ComList_OpensAndClosesAListedPort_AndReportsOneItCannotOpen()
+        ' The first listed port is a real serial device (this machine's /dev/ttyS0): the button opens
+        ' and closes it. Mono opens only real serial devices: on /dev/null its termios ioctl fails,
+        ' so the open goes down the control's error path: RecError, the port stays closed.
         Dim ports As New UserControlComList
         Using f = Host(ports)
-            Assert.Equal(New Microsoft.VisualBasic.Devices.Ports().SerialPortNames.ToArray(), Find(Of ComboBox)(ports, "ComboBoxComList").Items.Cast(Of String)().ToArray())
+            Dim names = New Microsoft.VisualBasic.Devices.Ports().SerialPortNames.ToArray()
+            Assert.Equal(names, Find(Of ComboBox)(ports, "ComboBoxComList").Items.Cast(Of String)().ToArray())
             Dim errors As New List(Of String)
             Dim states As New List(Of Boolean)
             AddHandler ports.RecError, Sub(s, msg) errors.Add(msg)
             AddHandler ports.portStatusChanged, Sub(s, name, status, sp) states.Add(status)
-            ports.PortName = "/dev/null"
             Dim oc = Find(Of Button)(ports, "ButtonOC")
+            ports.PortName = names(0)
+            oc.PerformClick()
+            Assert.True(ports.Port().IsOpen)
+            Assert.False(Find(Of ComboBox)(ports, "ComboBoxBaudrate").Enabled)
+            oc.PerformClick()
+            Assert.Equal({True, False}, states.ToArray())
+            Assert.False(ports.Port().IsOpen)
+
+            ports.PortName = "/dev/null"
             oc.PerformClick()
             Assert.Single(errors)
-            Assert.Empty(states)
+            Assert.Equal(2, states.Count)
             Assert.False(ports.Port().IsOpen)
             Assert.Equal("打开", oc.Text)
             Assert.True(Find(Of ComboBox)(ports, "ComboBoxBaudrate").Enabled)
