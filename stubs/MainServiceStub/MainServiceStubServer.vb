@@ -1,3 +1,4 @@
+' Stand-in for the platform web service MainService (see Program.vb): the SOAP listener on 127.0.0.1.
 Imports System.Net
 Imports System.Threading
 
