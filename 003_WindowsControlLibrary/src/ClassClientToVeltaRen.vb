@@ -135,6 +135,7 @@ Public Class ClassClientToVeltaRen
                     If loginStr = "1" Then
                         isCanSendData = True
                         sendLoginRequestTimer.Stop()
+                        sendHeartTimer.Start()
                     Else
                         isCanSendData = False
                     End If
