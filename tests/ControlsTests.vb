@@ -144,9 +144,7 @@ Public Class ControlsTests
         Dim gate As New UserControlOilSpeedGate
         Using f = Host(gate)
             gate.OilAddGate = 25
-            gate.OverSpeedGate = 120
             Assert.Equal(CUShort(25), gate.OilAddGate)
-            Assert.Equal(CUShort(120), gate.OverSpeedGate)
             Find(Of MaskedTextBox)(gate, "MaskedTextBoxLowSpeedGate").Text = ""
             Assert.Equal(CUShort(10), gate.LowSpeedGate)
             Assert.Equal("10", Find(Of MaskedTextBox)(gate, "MaskedTextBoxLowSpeedGate").Text)

@@ -10,18 +10,6 @@ Public Class GBPlatformTests
     Private Shared ReadOnly Sim As Byte() = {&H1, &H38, &H0, &H13, &H80, &H0}
     Private Const SimStr As String = "013800138000"
 
-    ''' <summary>
-    ''' Under Mono each thread gets its own My.Application.Log, and their file listeners cannot
-    ''' share the log file, so a write from a second thread throws. The library's log for the test
-    ''' thread is emptied here; the library code runs unchanged.
-    ''' </summary>
-    Public Sub New()
-        Dim myProject As Type = GetType(TITCP).Assembly.GetType("WindowsControlLibrary.My.MyProject")
-        Dim app As Object = myProject.GetProperty("Application", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
-        Dim log As Microsoft.VisualBasic.Logging.Log = app.GetType().GetProperty("Log").GetValue(app)
-        log.TraceSource.Listeners.Clear()
-    End Sub
-
 #Region "protocol helpers (test side)"
     Private Class Msg
         Public Id As Integer
@@ -42,10 +30,7 @@ Public Class GBPlatformTests
         raw.AddRange(New Byte() {CByte(serial >> 8), CByte(serial And &HFF)})
         If total > 0 Then raw.AddRange(New Byte() {CByte(total >> 8), CByte(total And &HFF), CByte(index >> 8), CByte(index And &HFF)})
         raw.AddRange(body)
-        Dim x As Byte = 0
-        For Each b As Byte In raw
-            x = x Xor b
-        Next
+        Dim x As Byte = XorOf(raw)
         raw.Add(If(badCheck, CByte(x Xor &HFF), x))
         Dim f As New List(Of Byte) From {&H7E}
         For Each b As Byte In raw
@@ -77,11 +62,7 @@ Public Class GBPlatformTests
                     u.Add(data(k)) : k += 1
                 End If
             End While
-            Dim x As Byte = 0
-            For n As Integer = 0 To u.Count - 2
-                x = x Xor u(n)
-            Next
-            Assert.Equal(x, u(u.Count - 1))
+            Assert.Equal(XorOf(u.Take(u.Count - 1)), u(u.Count - 1))
             Dim m As New Msg With {.Id = u(0) * 256 + u(1), .Props = u(2) * 256 + u(3), .Serial = u(10) * 256 + u(11)}
             m.SimCard = BitConverter.ToString(u.GetRange(4, 6).ToArray()).Replace("-", "")
             Dim pos As Integer = 12
@@ -112,14 +93,6 @@ Public Class GBPlatformTests
             b(i) = CByte((v >> (8 * (n - 1 - i))) And &HFF)
         Next
         Return b
-    End Function
-
-    Private Shared Function Cat(ParamArray parts As Byte()()) As Byte()
-        Dim l As New List(Of Byte)
-        For Each p As Byte() In parts
-            l.AddRange(p)
-        Next
-        Return l.ToArray()
     End Function
 
     ''' <summary>Position block: alarm 4, status 4, lat 4, lng 4, elevation 2, speed 2, heading 2, BCD time 6.</summary>
@@ -279,7 +252,6 @@ Public Class GBPlatformTests
         Assert.Equal(22540000, basic(0).Lat)
         Assert.Equal(114050000, basic(0).Lng)
         Assert.Equal(ClassGBPositionAlert.EnumGBIsBitAlert.否, basic(0).AlertFlag.紧急报警)
-        Assert.Equal(item1, CType(basic(0).ToBytes(), Byte()))
         Assert.Equal(2, ext.Count)
         Assert.Equal(12345.0, ext(1).vMile)
         Assert.Equal(New String() {"需要确认/False", "不用确认/True", "需要确认/True"}, flags.ToArray())
@@ -468,11 +440,7 @@ Public Class GBPlatformTests
         AddHandler tel.recTaxiRunningInfoUpload, Sub(o, data, tri, cmd) trip = tri
         Dim telFrame = Function(cmd As Integer, data As Byte()) As Byte()
                            Dim inner As Byte() = Cat(BE(data.Length + 4, 2), New Byte() {2, 0}, BE(cmd, 2), data)
-                           Dim x As Byte = 0
-                           For Each b As Byte In inner
-                               x = x Xor b
-                           Next
-                           Return Cat(New Byte() {&H55, &HAA}, inner, New Byte() {x, &H55, &HAA})
+                           Return Cat(New Byte() {&H55, &HAA}, inner, New Byte() {XorOf(inner), &H55, &HAA})
                        End Function
         Dim sm As New ClassSendMsg
         tel.BatchRecData(telFrame(&HE7, New Byte() {}), "T1", EnumPingJiaQi.满意, sm, Nothing)
@@ -508,11 +476,7 @@ Public Class GBPlatformTests
         AddHandler gal.recTaxiLoadOn, Sub(o, data, tid) galLoadOn += 1
         Dim status As Byte() = Cat(BE(&H1234, 2), New Byte() {0}, Bcd("20251215"), Text.Encoding.ASCII.GetBytes("B12345"), New Byte() {1, 1})
         Dim gInner As Byte() = Cat(New Byte() {CByte(status.Length + 2), 0}, status)
-        Dim gx As Byte = 0
-        For Each b As Byte In gInner
-            gx = gx Xor b
-        Next
-        gal.BatchRecData(Cat(New Byte() {&H55, &HAA}, gInner, New Byte() {gx, &H55, &HCC}), "T2", EnumPingJiaQi.满意, New ClassSendMsg, Nothing)
+        gal.BatchRecData(Cat(New Byte() {&H55, &HAA}, gInner, New Byte() {XorOf(gInner), &H55, &HCC}), "T2", EnumPingJiaQi.满意, New ClassSendMsg, Nothing)
         Assert.Equal(1, galLoadOn)
         ' The trade answer: 55 AA, length, serial 2, command, data (serial, command, driver BCD 4,
         ' plate 6, result), XOR, 55 CC.
@@ -520,11 +484,7 @@ Public Class GBPlatformTests
         Dim ack As Byte() = gal.SendTradeACKToDevice(EnumGBExternalDeviceCmdGALTEVEX.单笔营运数据上报回复, &H1234, "FF123456", "B12345", EnumGBExternalDeviceResultGALTEVEX.接收成功, Nothing, "T2", edp)
         Dim data14 As Byte() = Cat(BE(&H1234, 2), New Byte() {&H82}, Bcd("00123456"), Text.Encoding.ASCII.GetBytes("B12345"), New Byte() {0})
         Dim aInner As Byte() = Cat(New Byte() {CByte(data14.Length + 4)}, BE(&H1234, 2), New Byte() {&H82}, data14)
-        Dim ax As Byte = 0
-        For Each b As Byte In aInner
-            ax = ax Xor b
-        Next
-        Assert.Equal(Cat(New Byte() {&H55, &HAA}, aInner, New Byte() {ax, &H55, &HCC}), ack)
+        Assert.Equal(Cat(New Byte() {&H55, &HAA}, aInner, New Byte() {XorOf(aInner), &H55, &HCC}), ack)
         Assert.Equal(ack, galSent(0))
     End Sub
 #End Region

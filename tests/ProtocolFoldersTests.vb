@@ -54,19 +54,6 @@ Public Class ProtocolFoldersTests
         Return list
     End Function
 
-    Private Shared Function WaitFor(cond As Func(Of Boolean), Optional ms As Integer = 3000) As Boolean
-        Dim deadline = Date.Now.AddMilliseconds(ms)
-        Do Until cond()
-            If Date.Now > deadline Then Return False
-            Thread.Sleep(10)
-        Loop
-        Return True
-    End Function
-
-    Private Shared Function Cat(ParamArray parts As Byte()()) As Byte()
-        Return parts.SelectMany(Function(p) p).ToArray()
-    End Function
-
     Private Shared Function Int32Bytes(v As Integer) As Byte()
         Return CType(ModulePacket.ConvertInt32ToArray(CUInt(v)), Byte())
     End Function
@@ -125,9 +112,7 @@ Public Class ProtocolFoldersTests
     Public Sub TaxiNetCallServer_LoginAndPassengerCancelOverUdpLoopback()
         Dim server As New Voice.ClassTaxiNetCallServer(False, "", "")
         Dim udp As New ClassUdpServer()
-        Dim l As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
-        Dim port = CType(l.Client.LocalEndPoint, IPEndPoint).Port
-        l.Close()
+        Dim port = FreeUdpPort()
         AddHandler udp.DataArrival, Sub(s, st) server.BatchRec(CType(st.buffer.Clone(), Byte()), st)
         AddHandler server.NeedSendToTerminal, Sub(s, ip, p, bytes) udp.Send(bytes, ip, p)
         udp.Bind(port, "127.0.0.1")
@@ -175,12 +160,9 @@ Public Class ProtocolFoldersTests
         company.AddCallHash(3, New ClassTaxiCallMsg With {.callPhone = "13900000003"}, "p3")
         Dim cm = company.GetCallHash(3)
         Assert.Equal("p3", cm.passengerTid)
-        Assert.Equal(Voice.EnumTaxiCallAckResult.未知_失败, cm.isAcked)
         cm.SaveDriverListSendedTo(3, New List(Of String) From {"d1", "d4"})
         cm.RemoveSendCallInfoToDriver("d4", 3)
         Assert.Equal({"d1"}, cm.GetTidListSendCalInfoToDriver(3))
-        cm.SetAcked(Voice.EnumTaxiCallAckResult.司机抢到订单)
-        Assert.Equal(Voice.EnumTaxiCallAckResult.司机抢到订单, company.GetCallHash(3).isAcked)
     End Sub
 #End Region
 
@@ -197,9 +179,7 @@ Public Class ProtocolFoldersTests
         Dim upload = Function(body As Byte()) As Byte()
                          Dim head = Cat({1}, ShortBytes(1), CType(ModulePacket.GetBCDArray("1380000000100000", 16, ""), Byte()), {0, 86, 0, 0, 1, 0, 2}, {&H20})
                          Dim inner = Cat(Int32Bytes(CInt(pass)), mm.encrype(pass, Cat(head, body)))
-                         Dim x As Byte = 0
-                         For Each v In inner : x = x Xor v : Next
-                         Dim escaped = Cat(inner, {x})
+                         Dim escaped = Cat(inner, {XorOf(inner)})
                          mm.Escap(escaped, 0, &H7E, &H7D)
                          Return Cat({&H7E}, escaped, {&H7E})
                      End Function

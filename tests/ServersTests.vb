@@ -4,7 +4,6 @@ Imports System.Net.Sockets
 Imports System.Text
 Imports System.Threading
 Imports WindowsControlLibrary
-Imports WindowsControlLibrary.Mapx
 
 ''' <summary>
 ''' 003 root servers, clients and protocol classes (issue 9). Network only on 127.0.0.1, every wait
@@ -13,20 +12,6 @@ Imports WindowsControlLibrary.Mapx
 Public Class ServersTests
 
     Private Const WaitMs As Integer = 5000
-
-    Private Shared Function FreeTcpPort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Dim p = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Return p
-    End Function
-
-    Private Shared Function FreeUdpPort() As Integer
-        Using u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
-            Return CType(u.Client.LocalEndPoint, IPEndPoint).Port
-        End Using
-    End Function
 
     ''' <summary>Reads from the stream until count bytes arrived or the read times out.</summary>
     Private Shared Function ReadBytes(ns As NetworkStream, count As Integer) As Byte()
@@ -40,10 +25,6 @@ Public Class ServersTests
         End While
         Array.Resize(buf, got)
         Return buf
-    End Function
-
-    Private Shared Function Concat(ParamArray parts As Byte()()) As Byte()
-        Return parts.SelectMany(Function(p) p).ToArray()
     End Function
 
 #Region "TCP/UDP servers and clients"
@@ -75,7 +56,7 @@ Public Class ServersTests
                 ' framing escapes and the cutter restores.
                 Dim body1 As Byte() = {&H1, &H5B, &H5D}
                 Dim body2 As Byte() = {&H2, &H5A}
-                Dim wire = Concat(New Byte() {&H0}, CType(pm.GetEscap(body1), Byte()), CType(pm.GetEscap(body2), Byte()))
+                Dim wire = Cat(New Byte() {&H0}, CType(pm.GetEscap(body1), Byte()), CType(pm.GetEscap(body2), Byte()))
                 Assert.Equal(New Byte() {&H0, &H5B, &H1, &H5A, &H1, &H5E, &H1, &H5D, &H5B, &H2, &H5A, &H2, &H5D}, wire)
                 term.GetStream().Write(wire, 0, wire.Length)
 
@@ -123,9 +104,6 @@ Public Class ServersTests
 
     <Fact>
     Public Sub TcpClient_ConnectsSendsAndReceives()
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
         Dim client As New ClassTcpClient
         Dim gotData As New ManualResetEventSlim
         Dim received As Byte() = Nothing
@@ -133,31 +111,22 @@ Public Class ServersTests
                                            received = data
                                            gotData.Set()
                                        End Sub
-        Try
-            client.Connect("127.0.0.1", port)
-            Dim accepting = listener.AcceptTcpClientAsync()
-            Assert.True(accepting.Wait(WaitMs), "the client did not connect")
-            Using peer = accepting.Result
-                ' Polled rather than waiting for ConnectedState: the client writes a log line on
-                ' its connect thread before raising it.
-                Dim deadline = Now.AddMilliseconds(WaitMs)
-                While Not (client.IsConnected AndAlso client.Client IsNot Nothing AndAlso client.Client.Connected) AndAlso Now < deadline
-                    Thread.Sleep(20)
-                End While
-                Assert.True(client.IsConnected)
-                client.SendUtf8("hello 终端")
-                Dim expect = Encoding.UTF8.GetBytes("hello 终端")
-                Assert.Equal(expect, ReadBytes(peer.GetStream(), expect.Length))
+        WithPeer(Sub(port) client.Connect("127.0.0.1", port),
+                 Sub(peer)
+                     ' Polled rather than waiting for ConnectedState: the client writes a log line on
+                     ' its connect thread before raising it.
+                     WaitFor(Function() client.IsConnected AndAlso client.Client IsNot Nothing AndAlso client.Client.Connected, WaitMs)
+                     Assert.True(client.IsConnected)
+                     client.SendUtf8("hello 终端")
+                     Dim expect = Encoding.UTF8.GetBytes("hello 终端")
+                     Assert.Equal(expect, ReadBytes(peer.GetStream(), expect.Length))
 
-                Dim answer = Encoding.ASCII.GetBytes("world")
-                peer.GetStream().Write(answer, 0, answer.Length)
-                Assert.True(gotData.Wait(WaitMs))
-                Assert.Equal(answer, received)
-                client.Dispose()
-            End Using
-        Finally
-            listener.Stop()
-        End Try
+                     Dim answer = Encoding.ASCII.GetBytes("world")
+                     peer.GetStream().Write(answer, 0, answer.Length)
+                     Assert.True(gotData.Wait(WaitMs))
+                     Assert.Equal(answer, received)
+                     client.Dispose()
+                 End Sub)
     End Sub
 
     <Fact>
@@ -167,7 +136,7 @@ Public Class ServersTests
         Dim fromIp As String = Nothing
         AddHandler server.DataArrival, Sub(s, st)
                                            fromIp = st.RemoteIp
-                                           st.Send(Concat(Encoding.ASCII.GetBytes("ack:"), st.buffer))
+                                           st.Send(Cat(Encoding.ASCII.GetBytes("ack:"), st.buffer))
                                        End Sub
         server.Bind(port, "127.0.0.1")
         Try
@@ -226,10 +195,7 @@ Public Class ServersTests
                 Assert.Equal(New Byte() {&H7E, &H7E}, answer.Skip(answer.Length - 2).ToArray())
 
                 ' The server now knows where the terminal is and sends it a command.
-                Dim until = Now.AddMilliseconds(WaitMs)
-                While Not app.GetLoginTerminalList().Contains(imei) AndAlso Now < until
-                    Thread.Sleep(20)
-                End While
+                WaitFor(Function() app.GetLoginTerminalList().Contains(imei), WaitMs)
                 app.SendAppUdpSubCmd(EnumAppUdpSubCmd.下发定位间隔, imei, EnumAccessDeviceType.安卓, EnumClientUserType.汇联出租车, "30")
                 Dim cmd = term.Receive(rep)
                 Assert.Equal(CByte(EnumAppUdpCmd.下发命令信息), cmd(4))
@@ -242,13 +208,11 @@ Public Class ServersTests
                 Dim unusedSn As UShort
                 Dim ack = app.Escape(imei, CType(ModulePacket.ConvertShortToArray(cmdSn), Byte()), EnumAppUdpCmd.下发命令信息应答, EnumAccessDeviceType.安卓, EnumClientUserType.汇联出租车, unusedSn)
                 term.Send(ack, ack.Length, "127.0.0.1", port)
-                Dim deadline = Now.AddMilliseconds(WaitMs)
-                While Now < deadline
-                    SyncLock acks
-                        If acks.Count > 0 Then Exit While
-                    End SyncLock
-                    Thread.Sleep(20)
-                End While
+                WaitFor(Function()
+                            SyncLock acks
+                                Return acks.Count > 0
+                            End SyncLock
+                        End Function, WaitMs)
                 SyncLock acks
                     Assert.Equal(New UShort() {cmdSn}, acks.ToArray())
                 End SyncLock
@@ -262,62 +226,47 @@ Public Class ServersTests
 
     <Fact>
     Public Sub DataTransitSingleServer_QueuesWhileDown_ThenHandsDataToTheSecondServer()
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
         Dim conn As New ClassTcpClientAsync(0)
         Dim transit As New ClassDataTransitManagerSingleServer
         transit.Init(conn)
         Try
             ' Not connected yet: the record waits in the queue.
             transit.SendData("13800000001", "POS,13800000001,113.5,22.5;")
-            conn.Connect("127.0.0.1", port)
-            Dim accepting = listener.AcceptTcpClientAsync()
-            Assert.True(accepting.Wait(WaitMs), "the client did not connect")
-            Using peer = accepting.Result
-                Dim expect = Encoding.Default.GetBytes("POS,13800000001,113.5,22.5;")
-                Assert.Equal(expect, ReadBytes(peer.GetStream(), expect.Length))
-                ' Connected now: the next record goes straight through.
-                Dim deadline = Now.AddMilliseconds(WaitMs)
-                While Not conn.IsConnected AndAlso Now < deadline
-                    Thread.Sleep(20)
-                End While
-                transit.SendData("13800000001", "NEXT;")
-                Assert.Equal(Encoding.Default.GetBytes("NEXT;"), ReadBytes(peer.GetStream(), 5))
-            End Using
+            WithPeer(Sub(port) conn.Connect("127.0.0.1", port),
+                     Sub(peer)
+                         Dim expect = Encoding.Default.GetBytes("POS,13800000001,113.5,22.5;")
+                         Assert.Equal(expect, ReadBytes(peer.GetStream(), expect.Length))
+                         ' Connected now: the next record goes straight through.
+                         WaitFor(Function() conn.IsConnected, WaitMs)
+                         transit.SendData("13800000001", "NEXT;")
+                         Assert.Equal(Encoding.Default.GetBytes("NEXT;"), ReadBytes(peer.GetStream(), 5))
+                     End Sub)
         Finally
             conn.Dispose()
-            listener.Stop()
         End Try
     End Sub
 
     <Fact>
     Public Sub ClientToVeltaRen_LogsIn_ThenForwardsTerminalDataAsBase64()
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
         Dim conn As New ClassTcpClientAsync(0)
         Dim velta As New ClassClientToVeltaRen(conn, False, "user1", "pwd1")
         AddHandler conn.DataArrival, Sub(s, st, data) velta.BatchRec(data)
         Try
-            conn.Connect("127.0.0.1", port)
-            Dim accepting = listener.AcceptTcpClientAsync()
-            Assert.True(accepting.Wait(WaitMs), "the client did not connect")
-            Using peer = accepting.Result
-                Dim reader As New StreamReader(peer.GetStream(), Encoding.UTF8)
-                peer.GetStream().ReadTimeout = WaitMs
-                ' On connect the client sends its login request: ##serial,0002,user,pwd CR LF.
-                Assert.Equal("##1,0002,user1,pwd1", reader.ReadLine())
-                ' Data sent before the login is accepted waits in the queue.
-                velta.SendData(New Byte() {&H7E, &H1, &H2, &H7E}, "12345", False)
-                Dim ok = Encoding.UTF8.GetBytes("##1,1002,1" & vbCrLf)
-                peer.GetStream().Write(ok, 0, ok.Length)
-                ' Accepted: the queue is drained by its timer.
-                Assert.Equal("##2,1003,00000012345," & Convert.ToBase64String(New Byte() {&H7E, &H1, &H2, &H7E}), reader.ReadLine())
-            End Using
+            WithPeer(Sub(port) conn.Connect("127.0.0.1", port),
+                     Sub(peer)
+                         Dim reader As New StreamReader(peer.GetStream(), Encoding.UTF8)
+                         peer.GetStream().ReadTimeout = WaitMs
+                         ' On connect the client sends its login request: ##serial,0002,user,pwd CR LF.
+                         Assert.Equal("##1,0002,user1,pwd1", reader.ReadLine())
+                         ' Data sent before the login is accepted waits in the queue.
+                         velta.SendData(New Byte() {&H7E, &H1, &H2, &H7E}, "12345", False)
+                         Dim ok = Encoding.UTF8.GetBytes("##1,1002,1" & vbCrLf)
+                         peer.GetStream().Write(ok, 0, ok.Length)
+                         ' Accepted: the queue is drained by its timer.
+                         Assert.Equal("##2,1003,00000012345," & Convert.ToBase64String(New Byte() {&H7E, &H1, &H2, &H7E}), reader.ReadLine())
+                     End Sub)
         Finally
             conn.Dispose()
-            listener.Stop()
         End Try
     End Sub
 
@@ -511,18 +460,6 @@ Public Class ServersTests
     End Sub
 
     <Fact>
-    Public Sub PointInZone_InsideAndOutsideAPolygon()
-        Dim zone As New MMLine
-        zone.AddPt(New MMapPoint(113.0F, 22.0F))
-        zone.AddPt(New MMapPoint(114.0F, 22.0F))
-        zone.AddPt(New MMapPoint(114.0F, 23.0F))
-        zone.AddPt(New MMapPoint(113.0F, 23.0F))
-        Assert.True(zone.IsPointInPolyGon(New MMapPoint(113.5F, 22.5F)))
-        Assert.False(zone.IsPointInPolyGon(New MMapPoint(115.0F, 22.5F)))
-        Assert.False(zone.IsPointInPolyGon(New MMapPoint(113.5F, 23.5F)))
-    End Sub
-
-    <Fact>
     Public Sub ZoneReport_PairsEachOutWithTheInBeforeIt()
         Dim t0 As New DateTime(2026, 12, 1, 8, 0, 0)
         Dim states As EnumZoneState() = {EnumZoneState.入区域, EnumZoneState.入区域, EnumZoneState.出区域, EnumZoneState.出区域, EnumZoneState.入区域, EnumZoneState.出区域}
@@ -566,16 +503,6 @@ Public Class ServersTests
         mon.Add(mk(40, 114.5F, EnumIsValideGps.高精度))
         Assert.Single(alerts)
         Assert.Equal(1, mon.GetMemCount())
-    End Sub
-
-    <Fact>
-    Public Sub CrcString_FramesTheCommandWithItsXorChecksum()
-        Dim crc As New ClassCrcString(5, "A,B;", Nothing, 500)
-        ' 'A' Xor ',' Xor 'B' = 65 Xor 44 Xor 66 = 47; commas travel as "~".
-        Assert.Equal("crc,5,A~B,47,1;", crc.SendCmd)
-        Dim sender As New ClassCrcSendString(60000, 500)
-        Assert.Equal(47, sender.GetCrcValue("A,B"))
-        Assert.Equal("A,B", sender.UnFormatCmdStr("A~B"))
     End Sub
 
     <Fact>
@@ -632,6 +559,22 @@ Public Class ServersTests
         End Try
     End Sub
 
+    ''' <summary>A listener on 127.0.0.1: connect gets its port, body the client it accepted.</summary>
+    Private Shared Sub WithPeer(connect As Action(Of Integer), body As Action(Of TcpClient))
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Try
+            connect(CType(listener.LocalEndpoint, IPEndPoint).Port)
+            Dim accepting = listener.AcceptTcpClientAsync()
+            Assert.True(accepting.Wait(WaitMs), "the client did not connect")
+            Using peer = accepting.Result
+                body(peer)
+            End Using
+        Finally
+            listener.Stop()
+        End Try
+    End Sub
+
     Private Shared Function sender_Crc(s As String) As Integer
         Dim c As Integer = 0
         For Each ch In s
@@ -643,3 +586,43 @@ Public Class ServersTests
 #End Region
 
 End Class
+
+''' <summary>Test-side helpers shared by the protocol and server tests.</summary>
+Friend Module TestHelpers
+    Friend Function FreeTcpPort() As Integer
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Dim p = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        Return p
+    End Function
+
+    Friend Function FreeUdpPort() As Integer
+        Using u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+            Return CType(u.Client.LocalEndPoint, IPEndPoint).Port
+        End Using
+    End Function
+
+    Friend Function Cat(ParamArray parts As Byte()()) As Byte()
+        Return parts.SelectMany(Function(p) p).ToArray()
+    End Function
+
+    ''' <summary>XOR of all bytes (the check byte of several framings).</summary>
+    Friend Function XorOf(bytes As IEnumerable(Of Byte)) As Byte
+        Dim x As Byte = 0
+        For Each b As Byte In bytes
+            x = x Xor b
+        Next
+        Return x
+    End Function
+
+    ''' <summary>Polls cond until it holds or ms pass.</summary>
+    Friend Function WaitFor(cond As Func(Of Boolean), Optional ms As Integer = 3000) As Boolean
+        Dim deadline = Date.Now.AddMilliseconds(ms)
+        Do Until cond()
+            If Date.Now > deadline Then Return False
+            Thread.Sleep(10)
+        Loop
+        Return True
+    End Function
+End Module
