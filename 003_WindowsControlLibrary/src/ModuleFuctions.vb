@@ -23,6 +23,10 @@ Public Module ModuleFuctions
         If IsDBNull(r(name)) Then Return String.Empty
         Return CStr(r(name))
     End Function
+    Public Function isStrDbNullReturnEmpty(ByVal r As DataRow, ByVal name As String) As String
+        If IsDBNull(r(name)) Then Return String.Empty
+        Return CStr(r(name))
+    End Function
 
     Public Function isIntDbNull(ByVal r As IDataRecord, ByVal name As String) As Integer
         If IsDBNull(r(name)) Then Return 0
