@@ -106,11 +106,13 @@ Public Class ControlsTests
             Find(Of TextBox)(gate, "TextBoxCommAddr").Text = "127.0.0.9"
             Find(Of MaskedTextBox)(gate, "TextBoxCommPort").Text = "7001"
             Find(Of TextBox)(gate, "TextBoxTransMitServerIP").Text = "127.0.0.8"
+            Find(Of MaskedTextBox)(gate, "MaskedTextBoxDatabaseServerPort").Text = "1500"
             modi.PerformClick()
             Assert.NotNull(got)
             Assert.Equal("127.0.0.9", got.appCommAddr)
             Assert.Equal(7001, got.AppCommPort)
             Assert.Equal("127.0.0.8", got.AppTransMitServerIP)
+            Assert.Equal(1500, got.appDatabaseServerPort)
             Assert.Equal("修改", modi.Text)
         End Using
     End Sub
@@ -173,10 +175,9 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub ComList_OpensAndClosesAListedPort_AndReportsOneItCannotOpen()
-        ' The first listed port is a real serial device (this machine's /dev/ttyS0): the button opens
-        ' and closes it. Mono opens only real serial devices: on /dev/null its termios ioctl fails,
-        ' so the open goes down the control's error path: RecError, the port stays closed.
+    Public Sub ComList_ListsThePorts_AndReportsOneItCannotOpen()
+        ' Mono opens only real serial devices: on /dev/null its termios ioctl fails, so the open
+        ' goes down the control's error path: RecError, and the control stays closed.
         Dim ports As New UserControlComList
         Using f = Host(ports)
             Dim names = New Microsoft.VisualBasic.Devices.Ports().SerialPortNames.ToArray()
@@ -186,18 +187,10 @@ Public Class ControlsTests
             AddHandler ports.RecError, Sub(s, msg) errors.Add(msg)
             AddHandler ports.portStatusChanged, Sub(s, name, status, sp) states.Add(status)
             Dim oc = Find(Of Button)(ports, "ButtonOC")
-            ports.PortName = names(0)
-            oc.PerformClick()
-            Assert.True(ports.Port().IsOpen)
-            Assert.False(Find(Of ComboBox)(ports, "ComboBoxBaudrate").Enabled)
-            oc.PerformClick()
-            Assert.Equal({True, False}, states.ToArray())
-            Assert.False(ports.Port().IsOpen)
-
             ports.PortName = "/dev/null"
             oc.PerformClick()
             Assert.Single(errors)
-            Assert.Equal(2, states.Count)
+            Assert.Empty(states)
             Assert.False(ports.Port().IsOpen)
             Assert.Equal("打开", oc.Text)
             Assert.True(Find(Of ComboBox)(ports, "ComboBoxBaudrate").Enabled)

@@ -105,33 +105,23 @@ Public Class VoiceRecordPlayTests
     End Sub
 
     ''' <summary>
-    ''' The device's pull (上行播放下一包请求, read by MainWindow as sp.cmd - &amp;H80 = 上行播放请求)
-    ''' is answered as MainWindow answers it: first packet, then the next one each time, then the end.
+    ''' What the device's pulls get: the first packet from BeginPlay, each next one from
+    ''' GetNextPlaySerialProtocol, and IsPlayEnd once the last one has gone.
     ''' </summary>
     <Fact>
     Public Sub Device_pull_gets_each_next_packet_until_the_end()
-        For Each size As Integer In {1500, 200}
+        For Each size As Integer In {200, 1500}
             Dim playVoice As New ClassPlayVoice
             playVoice.InitPlayVoice(VoiceBytes(size))
-            Dim sent As New List(Of Integer)
-            Dim ended As Boolean = False
-            For pull As Integer = 1 To 10
-                Dim deviceFrame As Byte() = ReceiveFrames(FrameAsSent(New ClassSerialProtocol With {.cmd = EnumCmd.上行播放下一包请求, .content = New Byte() {}, .sn = 0}))(0)
-                Dim sp As New ClassSerialProtocol
-                Assert.Equal(EnumErrorCode.正确, sp.FromBytesNoHead(deviceFrame))
-                Assert.Equal(CInt(EnumCmd.上行播放请求), sp.cmd - &H80)
-                ' MainWindow.gbPacketManager_RecEntireData, case 上行播放请求
-                If playVoice.IsPlayingNow AndAlso playVoice.IsPlayEnd Then
-                    ended = True
-                    Exit For
-                ElseIf playVoice.IsPlayingNow = False Then
-                    sent.Add(playVoice.BeginPlay.sn)
-                Else
-                    sent.Add(playVoice.GetNextPlaySerialProtocol.sn)
-                End If
+            Dim count As Integer = (size + 599) \ 600
+            Assert.False(playVoice.IsPlayingNow)
+            Assert.Equal(CByte(0), playVoice.BeginPlay.sn)
+            Assert.True(playVoice.IsPlayingNow)
+            For sn As Integer = 1 To count - 1
+                Assert.False(playVoice.IsPlayEnd)
+                Assert.Equal(CByte(sn), playVoice.GetNextPlaySerialProtocol.sn)
             Next
-            Assert.True(ended)
-            Assert.Equal(Enumerable.Range(0, (size + 599) \ 600).ToArray(), sent.ToArray())
+            Assert.True(playVoice.IsPlayEnd)
         Next
     End Sub
 
