@@ -40,6 +40,13 @@ Public Class DataManagersTests
         Assert.Equal(3.0, trip.TotalDistance)
         Assert.Null(m.liuLiangJiOrphantReportList(0).EndLiuLiangJi)
         Assert.Null(m.liuLiangJiOrphantReportList(1).PreLiuLiangJi)
+
+        ' The meter's text records: fields 0 to 15 as ClassSendMsg reads them (1 the vehicle, 13
+        ' the ignition), then oils A to D.
+        m.BatchRecLiuLiangJi("0*7*127.0.0.1*13800001111*1*2026-03-01 08:00:00*116.1*39.9*30*90*1*60*0*1*5000*25.5*100*0*0*0")
+        m.BatchRecLiuLiangJi("0*7*127.0.0.1*13800001111*2*2026-03-01 08:10:00*116.1*39.9*30*90*1*60*0*0*5000*25.5*110*2*0*0")
+        m.BatchLiuLiangJi(7)
+        Assert.Equal(8.0, Assert.Single(m.liuLiangJiReportList).InTimeOil)
     End Sub
 
     <Fact>
@@ -111,6 +118,8 @@ Public Class DataManagersTests
                 Assert.Equal("运输线路明细报表从2026-03-02到2026-03-03", sh.Cell(1, 1).GetString())
                 Assert.Equal("粤A12345", sh.Cell(4, 3).GetString())
                 Assert.Equal("库区", sh.Cell(4, 5).GetString())
+                Assert.Equal("0小时15分0秒", sh.Cell(4, 8).GetString())     ' stay at the start
+                Assert.Equal("0小时15分0秒", sh.Cell(4, 12).GetString())    ' stay at the destination
                 Assert.Equal("工地", sh.Cell(5, 5).GetString())
                 Assert.Equal(12.5, sh.Cell(4, 15).GetDouble())
                 Assert.Equal("25", sh.Cell(4, 21).GetString())

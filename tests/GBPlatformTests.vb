@@ -425,6 +425,15 @@ Public Class GBPlatformTests
             Assert.Equal(3, got.Count)
             Assert.Equal(ClassGBMsgDefineUpPlatForm.DataType.DOWN_CONNECT_RSP, got(2).MsgID)
             Assert.Equal(New Byte() {0}, CType(got(2).Msgbody, Byte()))
+
+            ' History locations: plate, colour, sub type 0x1203, then the count and one 36-byte record.
+            upf.Batch_Send_up_exg_msg_history_location("粤A12345", EnumCarColor.蓝色, link.Itcp,
+                New List(Of ClassGNSSData) From {New ClassGNSSData With {.RecDate = New Date(2026, 3, 1, 8, 0, 0), .lng = 113.5F, .Lat = 22.5F}})
+            reader.BatchRecEntirePacket(link.ReadUntil(&H5D, 1).ToArray(), remain, link.Itcp)
+            Assert.Equal(ClassGBMsgDefineUpPlatForm.DataType.UP_EXG_MSG, got(3).MsgID)
+            body = CType(got(3).Msgbody, Byte())
+            Assert.Equal(Cat(BE(ClassGBMsgDefineUpPlatForm.SubDataType.UP_EXG_MSG_HISTORY_LOCATION, 2), BE(37, 4)), body.Skip(22).Take(6).ToArray())
+            Assert.Equal(CByte(1), body(28))
         End Using
     End Sub
 

@@ -421,6 +421,7 @@ Public Class ServersTests
         Dim wav = conv.Escape(pcm)
         Assert.Equal(16044, wav.Length)
         Assert.Equal("RIFF", Encoding.ASCII.GetString(wav, 0, 4))
+        Assert.Equal(16036, BitConverter.ToInt32(wav, 4))    ' RIFF size: the file less 8
         Assert.Equal("WAVEfmt ", Encoding.ASCII.GetString(wav, 8, 8))
         Assert.Equal(16, BitConverter.ToInt32(wav, 16))
         Assert.Equal(1, BitConverter.ToInt16(wav, 20))       ' PCM

@@ -28,6 +28,7 @@ Public Class WebApiStubFixture
         ClassBaiduVoiceInterfaceManager.TokenUrl = b & "/oauth/2.0/token"
         ClassBaiduVoiceInterfaceManager.VoiceUrl = b & "/server_api"
         Mapabc.ClassMapAbcApi.MapAbcBaseUrl = b
+        GaoDe.ClassGetGaoDeAddrSync.GaoDeBaseUrl = b
         Sogou.ClassSogouApi.BaseUrl = b
         QQApi.ClassQQApi.BaseUrl = b
         ClassGoogleAddrManager.GoogleApisBaseUrl = b
@@ -144,6 +145,14 @@ Public Class WebApiTests
         Assert.Equal(0, CType(q(0), QQApi.qqAddrResult).status)
         Assert.Contains("千米", CStr(q(1)))
         Assert.Contains(" 离点", CStr(q(1)))
+    End Sub
+
+    <Fact>
+    Public Sub GaoDe_ReverseGeocode_GivesTheAddressAndNearestRoad()
+        Dim r = New GaoDe.ClassGetGaoDeAddrSync().GetAddr("key", 120.15, 30.28, 0)
+        Assert.Equal("OK", r.info)
+        Assert.StartsWith("省12市120区", r.regeocode.formatted_address)
+        Assert.StartsWith("路302东", r.regeocode.roads(0).ToString)
     End Sub
 
     <Fact>

@@ -299,7 +299,6 @@ Partial Public Class MainWindow
     End Sub
     Private Sub ButtonSpkVoiceCirclePlay_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles ButtonSpkVoiceCirclePlay.Click
         Try
-            isCirclePlay = True
             If dgSpkVoiceList.Items.Count = 0 Then
                 MsgBox("请先下载语音数据", MsgBoxStyle.Critical)
                 Exit Sub
@@ -308,6 +307,7 @@ Partial Public Class MainWindow
                 MsgBox("已在播放，请先停止", MsgBoxStyle.Critical)
                 Exit Sub
             End If
+            isCirclePlay = True
             ' A selected row sets where the loop starts. With none selected, the loop resumes at
             ' circlePlayCount, which is 0 after Stop.
             If dgSpkVoiceList.SelectedItem IsNot Nothing Then

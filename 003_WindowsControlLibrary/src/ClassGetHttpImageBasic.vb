@@ -39,8 +39,10 @@ End Class
             Dim gaoDeReqWeb As Net.HttpWebRequest = ir.AsyncState(0)
             Dim str As String = ir.AsyncState(1)
             With gaoDeReqWeb
-                Dim img As Image = Image.FromStream(.GetResponse.GetResponseStream)
-                RaiseEvent recGaoDeTips(ir, img)
+                Using resp As Net.WebResponse = .GetResponse
+                    Dim img As Image = Image.FromStream(resp.GetResponseStream)
+                    RaiseEvent recGaoDeTips(ir, img)
+                End Using
             End With
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetHttpImage1")

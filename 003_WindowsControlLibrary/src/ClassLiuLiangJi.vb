@@ -62,7 +62,7 @@ Public Class ClassLiuLiangJi
             End If
             Dim index As Integer = 0
 
-            Me.FromStr(recEntireStr)
+            Me.FromStr(strArray)
             index += 16
 
             ' CSng parses with the current culture, so the decimal separator must match the

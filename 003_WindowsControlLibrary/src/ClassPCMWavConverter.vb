@@ -100,7 +100,7 @@ Public Class ClassPCMWavConverter
             Array.Copy(pcmData, 0, dataBuff, 44, pcmData.Length)
             With Me
                 .riff = System.Text.Encoding.ASCII.GetBytes("RIFF")
-                .file_len = dataBuff.Length
+                .file_len = dataBuff.Length - 8
                 .wave = System.Text.Encoding.ASCII.GetBytes("WAVE")
                 .fmt = System.Text.Encoding.ASCII.GetBytes("fmt ")
                 ' Size of the fmt chunk body for plain PCM.

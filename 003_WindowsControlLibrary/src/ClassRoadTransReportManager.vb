@@ -203,7 +203,7 @@ Public Class ClassRoadTransReportManager
                         End If
                         nowIdx += 1
                         sheet.Cell(nowLine, nowIdx).DataType = XLDataType.Text
-                        sheet.Cell(nowLine, nowIdx).Value = ConvertSecondToHourStrChinese(CInt(CLng(pt.DstRegion.StayTime) \ 60))
+                        sheet.Cell(nowLine, nowIdx).Value = ConvertSecondToHourStrChinese(CInt(pt.DstRegion.StayTime))
                         If pt.DstRegion.LastIsInZone Then
                             sheet.Cell(nowLine, nowIdx).Value = ""
                         End If

@@ -410,7 +410,7 @@ Public Class UserControlGateGB
     End Property
     Private AppDatabaseServerAddrValue As String
     '================================================================
-    Private Sub MaskedTextBoxDatabaseServerPort_MaskInputRejected(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MaskInputRejectedEventArgs) Handles MaskedTextBoxDatabaseServerPort.MaskInputRejected
+    Private Sub MaskedTextBoxDatabaseServerPort_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MaskedTextBoxDatabaseServerPort.TextChanged
         Try
             ' Unconvertible text is swallowed here, leaving the previous port in place.
             Me.AppDatabaseServerPort = Trim(Me.MaskedTextBoxDatabaseServerPort.Text)

@@ -1,4 +1,4 @@
-' Geocoder stand-ins: Mapabc, Sogou, QQ, Google and cell-ID. None looks anything up: each address
+' Geocoder stand-ins: Mapabc, GaoDe (Amap), Sogou, QQ, Google and cell-ID. None looks anything up: each address
 ' or position is made from the coordinates, names or cell numbers in the request.
 Imports System.Xml.Linq
 Imports Newtonsoft.Json.Linq
@@ -6,6 +6,7 @@ Imports Newtonsoft.Json.Linq
 Public Module GeoRoutes
     Public Sub RegisterRoutes(routes As RouteTable)
         routes.Add("/rgeocode/simple", AddressOf MapAbc)
+        routes.Add("/v3/geocode/regeo", AddressOf GaoDe)
         routes.Add("/engine/api/regeocoder/json", AddressOf Sogou)
         routes.Add("/ws/geocoder/v1/", AddressOf QQ)
         routes.Add("/ws/geocoder/v1", AddressOf QQ)
@@ -47,6 +48,18 @@ Public Module GeoRoutes
                 New JProperty("crosslist", New JArray))))
         End If
         Return StubReply.Text("(" & o.ToString(Newtonsoft.Json.Formatting.None) & ")", "text/javascript; charset=utf-8")
+    End Function
+
+    ''' <summary>GaoDe: location=lng,lat; the address and the nearest road made from it.</summary>
+    Private Function GaoDe(req As StubRequest) As StubReply
+        Dim lng, lat As Double
+        If req.Q("key").Length = 0 Then Return StubReply.JsonOf(New With {.status = "0", .info = "INVALID_USER_KEY", .infocode = "10001"})
+        If Not Pair(req.Q("location"), lng, lat) Then Return StubReply.JsonOf(New With {.status = "0", .info = "INVALID_PARAMS", .infocode = "20000"})
+        Dim n = Names(lng, lat)
+        Dim road As New JObject(New JProperty("id", Hash(n(3)).ToString("x8")), New JProperty("name", n(3)), New JProperty("direction", "东"),
+                                New JProperty("distance", Inv(Math.Round(Between(req.Q("location"), 10, 500), 1))), New JProperty("location", req.Q("location")))
+        Dim regeocode As New JObject(New JProperty("formatted_address", n(0) & n(1) & n(2) & n(3) & n(4)), New JProperty("roads", New JArray(road)))
+        Return StubReply.Json(New JObject(New JProperty("status", "1"), New JProperty("info", "OK"), New JProperty("infocode", "10000"), New JProperty("regeocode", regeocode)).ToString())
     End Function
 
     ''' <summary>Sogou: points=lng,lat; the reply is GBK-encoded as the client reads it.</summary>

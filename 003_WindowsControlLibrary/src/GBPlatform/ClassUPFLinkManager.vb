@@ -530,7 +530,7 @@ Public Class ClassUPFLinkManager
                 Array.Copy(tmparray, 0, msgBody, idx, tmparray.Length)
                 idx += tmparray.Length
             Next
-            Batch_Send_Up_EXG_Msg(vno, carColor, SubDataType.UP_EXG_MSG_REAL_LOCATION, msgBody, itcp)
+            Batch_Send_Up_EXG_Msg(vno, carColor, SubDataType.UP_EXG_MSG_HISTORY_LOCATION, msgBody, itcp)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "Batch_Send_up_exg_msg_history_location")
         End Try
