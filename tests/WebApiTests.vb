@@ -240,9 +240,12 @@ Public Class WebApiTests
 
     <Fact>
     Public Sub HttpImage_FetchedThroughSyncWrapper()
-        Dim img = New ClassGetHttpImageSync().GetTips(stub.BaseUrl & "/image/tips.png?w=40&h=20")
-        Assert.NotNull(img)
-        Assert.Equal(New Drawing.Size(40, 20), img.Size)
+        ' Three in a row: each response must be closed, or the third waits for a free connection.
+        For k As Integer = 1 To 3
+            Dim img = New ClassGetHttpImageSync().GetTips(stub.BaseUrl & "/image/tips.png?w=40&h=20")
+            Assert.NotNull(img)
+            Assert.Equal(New Drawing.Size(40, 20), img.Size)
+        Next
     End Sub
 
     <Fact>
