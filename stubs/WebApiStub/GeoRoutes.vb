@@ -53,13 +53,13 @@ Public Module GeoRoutes
     ''' <summary>GaoDe: location=lng,lat; the address and the nearest road made from it.</summary>
     Private Function GaoDe(req As StubRequest) As StubReply
         Dim lng, lat As Double
-        If req.Q("key").Length = 0 Then Return StubReply.JsonOf(New With {.status = "0", .info = "INVALID_USER_KEY", .infocode = "10001"})
-        If Not Pair(req.Q("location"), lng, lat) Then Return StubReply.JsonOf(New With {.status = "0", .info = "INVALID_PARAMS", .infocode = "20000"})
+        If req.Q("key").Length = 0 Then Return StubReply.JsonOf(New With {.status = "0", .info = "INVALID_USER_KEY"})
+        If Not Pair(req.Q("location"), lng, lat) Then Return StubReply.JsonOf(New With {.status = "0", .info = "INVALID_PARAMS"})
         Dim n = Names(lng, lat)
-        Dim road As New JObject(New JProperty("id", Hash(n(3)).ToString("x8")), New JProperty("name", n(3)), New JProperty("direction", "东"),
-                                New JProperty("distance", Inv(Math.Round(Between(req.Q("location"), 10, 500), 1))), New JProperty("location", req.Q("location")))
+        Dim road As New JObject(New JProperty("name", n(3)), New JProperty("direction", "东"),
+                                New JProperty("distance", Inv(Math.Round(Between(req.Q("location"), 10, 500), 1))))
         Dim regeocode As New JObject(New JProperty("formatted_address", n(0) & n(1) & n(2) & n(3) & n(4)), New JProperty("roads", New JArray(road)))
-        Return StubReply.Json(New JObject(New JProperty("status", "1"), New JProperty("info", "OK"), New JProperty("infocode", "10000"), New JProperty("regeocode", regeocode)).ToString())
+        Return StubReply.Json(New JObject(New JProperty("status", "1"), New JProperty("info", "OK"), New JProperty("regeocode", regeocode)).ToString())
     End Function
 
     ''' <summary>Sogou: points=lng,lat; the reply is GBK-encoded as the client reads it.</summary>
