@@ -125,8 +125,8 @@ Public Class ClassPlayVoice
                         With tmpSp
                             .cmd = EnumCmd.下行播放数据
                             .content = subdata
-                            ' Sequence numbers start at 0 and follow list order.
-                            .sn = tmpSn
+                            ' Sequence numbers start at 0 and follow list order, wrapping after 255.
+                            .sn = CByte(tmpSn Mod 256)
                         End With
                         playVoiceList.Add(tmpSp)
                         tmpSn = tmpSn + 1
