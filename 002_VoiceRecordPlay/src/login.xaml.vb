@@ -34,9 +34,10 @@ Partial Public Class login
 
             End If
         Catch ex As Exception
-            ' Exceptions are only written to the console, and the dialog stays open for another
-            ' try.
+            ' Exceptions are written to the console and reported to the user, and the dialog
+            ' stays open for another try.
             Console.WriteLine(ex.Message)
+            MsgBox("登陆失败", MsgBoxStyle.DefaultButton1 + MsgBoxStyle.OkOnly + MsgBoxStyle.Critical)
         End Try
         
     End Sub
