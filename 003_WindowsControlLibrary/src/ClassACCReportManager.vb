@@ -36,15 +36,15 @@
 
     Public Function SaveMemFileLastState(fn As String) As Boolean
         ' FileMode.Create is passed, so an existing file of that name is replaced.
-        SaveMemFileFromHashtable(fn, lastStateHash, "SaveMemFileLastState", IO.FileMode.Create)
+        Return SaveMemFileFromHashtable(fn, lastStateHash, "SaveMemFileLastState", IO.FileMode.Create)
     End Function
 
     Public Function SaveWorkStateFile(fn As String) As Boolean
-        SaveMemFileFromHashtable(fn, workStateHash, "SaveWorkStateFile", IO.FileMode.Create)
+        Return SaveMemFileFromHashtable(fn, workStateHash, "SaveWorkStateFile", IO.FileMode.Create)
     End Function
 
     Public Function SaveMemFileTodayFirst(fn As String) As Boolean
-        SaveMemFileFromHashtable(fn, todayFirstSmHash, "SaveMemFileTodayFirst", IO.FileMode.Create)
+        Return SaveMemFileFromHashtable(fn, todayFirstSmHash, "SaveMemFileTodayFirst", IO.FileMode.Create)
     End Function
 
     Public Function ReadMemFileLastState(fn As String) As Boolean
@@ -69,6 +69,7 @@
         If tfs IsNot Nothing Then
             todayFirstSmHash = tfs
         End If
+        Return True
     End Function
 
     Public Function GetMemCount() As String
@@ -138,9 +139,9 @@
                             todayFirstSmHash.Item(ex2.MyTerminalID) = ex2
                         End If
                     End If
-                    ' Only the day-of-month number is compared. A new record becomes the day start
-                    ' when that number differs from the stored one.
-                    If lastFirstSm.MyRecDate.Day <> ex2.MyRecDate.Day Then
+                    ' The whole date is compared. A new record becomes the day start when its day
+                    ' differs from the stored one.
+                    If lastFirstSm.MyRecDate.Date <> ex2.MyRecDate.Date Then
                         '更新定位
                         todayFirstSmHash.Item(ex2.MyTerminalID) = ex2
                     End If
@@ -286,7 +287,7 @@
             With arg
                 .PreExtendInfo = preEI
                 .CurExtendInfo = curEI
-                .CurExtendInfo.AccPowerOnCount = preEI.AccPowerOnCount
+                .CurExtendInfo.AccPowerOnCount = preEI.AccPowerOnCount + 1
                 .CurExtendInfo.AccPowerOffCount = preEI.AccPowerOffCount
                 ' Sn is the on-count of the record that started the ended period. Tag is the batch
                 ' position i, which is 0 outside batches.
@@ -313,7 +314,7 @@
                 .PreExtendInfo = preEI
                 .CurExtendInfo = curEI
                 .CurExtendInfo.AccPowerOnCount = preEI.AccPowerOnCount
-                .CurExtendInfo.AccPowerOffCount = preEI.AccPowerOffCount
+                .CurExtendInfo.AccPowerOffCount = preEI.AccPowerOffCount + 1
                 .Sn = preEI.AccPowerOffCount
                 .Tag = i
             End With
@@ -515,7 +516,7 @@
                         End If
                         If tmpPreSm IsNot Nothing Then
                             '昨天有定位，当天有第一个定位
-                            If tmpPreSm.MyRecDate.Day = Now.Day Then
+                            If tmpPreSm.MyRecDate.Date = Now.Date Then
                                 '应对全部更新情况使得定位刷新,这个是防止跨越密度刷新
                                 BatchDailyReport(tmpCurSm, tmpPreSm)
                             Else
