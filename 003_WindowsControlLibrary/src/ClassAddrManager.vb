@@ -49,7 +49,7 @@ Public Class ClassAddrManager
 
             Dim lat1 As Decimal = lat - x1
             Dim lat2 As Decimal = lat + x1
-            Dim sqlstr As String = "select * from location where lng>=" & lng1 & " and lng<=" & lng2 & " and lat>=" & lat1 & " and lat<=" & lat2
+            Dim sqlstr As String = "select * from location where lng>=" & lng1.ToString(System.Globalization.CultureInfo.InvariantCulture) & " and lng<=" & lng2.ToString(System.Globalization.CultureInfo.InvariantCulture) & " and lat>=" & lat1.ToString(System.Globalization.CultureInfo.InvariantCulture) & " and lat<=" & lat2.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
             Using r As SqlDataReader = ModuleSql.SqlGetReader(myConn, sqlstr, "")
                 If r Is Nothing Then
@@ -62,7 +62,7 @@ Public Class ClassAddrManager
                         ' row's own coordinates.
                         Dim key = New KeyValuePair(Of Decimal, Decimal)(lng, lat)
                         If Not addrHash.ContainsKey(key) Then
-                            addrHash.Add(key, addr)
+                            addrHash(key) = addr
                         End If
                         Return addr
                     End If
@@ -96,6 +96,16 @@ Public Class ClassAddrManager
                     End If
                     Dim key2 = New KeyValuePair(Of Decimal, Decimal)(lng - x, lat - y)
                     addr = addrHash(key2)
+                    If Not addr Is Nothing Then
+                        Return addr
+                    End If
+                    Dim key3 = New KeyValuePair(Of Decimal, Decimal)(lng + x, lat - y)
+                    addr = addrHash(key3)
+                    If Not addr Is Nothing Then
+                        Return addr
+                    End If
+                    Dim key4 = New KeyValuePair(Of Decimal, Decimal)(lng - x, lat + y)
+                    addr = addrHash(key4)
                     If Not addr Is Nothing Then
                         Return addr
                     End If
@@ -155,7 +165,7 @@ Public Class ClassAddrManager
                             addr = GetAddrFromReader(r)
                             If Not addr Is Nothing Then
                                 If Not addrHash.ContainsKey(key) Then
-                                    addrHash.Add(key, addr)
+                                    addrHash(key) = addr
                                 End If
                                 Return addr
                             End If
