@@ -159,11 +159,9 @@ Imports System.Text
             Me.VehicleNo = Encoding.UTF8.GetString(bs1)
             index += vehicleNoByteCount
         End If
-        If addrReq.Length < 1 + 1 + 4 + 4 + 4 + 4 + 1 + vehicleNoByteCount - 1 Then
+        If addrReq.Length < 1 + 1 + 4 + 4 + 4 + 4 + 1 + vehicleNoByteCount Then
             Return False
         End If
-        ' Reads past the end of a short buffer throw; the exception is logged and False returned,
-        ' with fields read so far left set.
         Me.Lng = BitConverter.ToSingle(addrReq, index)
         index += 4
 
