@@ -162,8 +162,8 @@ Public Class ClassAlertMsg
                 .WhoBatch = myRecStr(myStartIndex)
                 myStartIndex += 1
                 .MsgContent = myRecStr(myStartIndex)
+                myStartIndex += 1
                 If myStartIndex < myRecStr.Length Then
-                    myStartIndex += 1
                     .Longtitude = CSng(myRecStr(myStartIndex))
                     myStartIndex += 1
                     .Latitude = myRecStr(myStartIndex)
