@@ -220,14 +220,15 @@ Imports Newtonsoft.Json
             .seconds = CByte(d.Second)
             .milliseconds = CShort(d.Millisecond)
 
-            ' The UTC parts are taken from the same parts of d, with no offset applied.
-            .fullYearUTC = CShort(d.Year)
-            .monthUTC = CByte(d.Month)
-            .dateUTC = CByte(d.Day)
-            .hoursUTC = CByte(d.Hour)
-            .minutesUTC = CByte(d.Minute)
-            .secondsUTC = CByte(d.Second)
-            .millisecondsUTC = CShort(d.Millisecond)
+            ' The UTC parts are taken from d converted to universal time.
+            Dim u As DateTime = d.ToUniversalTime()
+            .fullYearUTC = CShort(u.Year)
+            .monthUTC = CByte(u.Month)
+            .dateUTC = CByte(u.Day)
+            .hoursUTC = CByte(u.Hour)
+            .minutesUTC = CByte(u.Minute)
+            .secondsUTC = CByte(u.Second)
+            .millisecondsUTC = CShort(u.Millisecond)
         End With
     End Sub
 
