@@ -322,6 +322,6 @@ Public Structure StruLedTransInfo
     Public Overrides Function ToString() As String
         ' BitConverter.ToString writes data as dash-separated hex, such as 01-2C; itcp, cmdSn,
         ' tryCount and cmdName are left out.
-        Return tid & "," & vsn & "," & command & "," & subCmd & "," & BitConverter.ToString(data)
+        Return tid & "," & vsn & "," & command & "," & subCmd & "," & If(data Is Nothing, "", BitConverter.ToString(data))
     End Function
 End Structure
