@@ -111,9 +111,9 @@ Public Class ClassBatchUdpLocinfo
                         BatchEntirePacket(entirePacket, ip, port)
 
                         Dim subRecBytes(recBytes.Length - entirePacket.Length - 1) As Byte
-                        Array.Copy(recBytes, entirePacketLength, subRecBytes, 0, subRecBytes.Length)
+                        Array.Copy(recBytes, entirePacket.Length, subRecBytes, 0, subRecBytes.Length)
                         ' Bytes left after this packet are parsed as another datagram.
-                        BatchUdpLocInfo(subRecBytes, ip, port)
+                        If subRecBytes.Length > 0 Then BatchUdpLocInfo(subRecBytes, ip, port)
                     Case &H2
                         ' Request layout: byte 2 type, bytes 3-4, byte 5 channel, bytes 6-7 sub,
                         ' bytes 8-9 cell. A datagram shorter than 10 bytes throws and is only
