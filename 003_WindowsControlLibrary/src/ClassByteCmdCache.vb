@@ -158,14 +158,16 @@ Public Class ClassByteCmdCache
             End If
 
             With Me.sendCmdCache
-                If .ContainsKey(terminalId) Then
-                    Dim lhQue As LhCmdQueue = CType(Me.sendCmdCache(terminalId), LhCmdQueue)
-                    lhQue.AddCmd(cmd, cmdStr)
-                Else
-                    Dim lhQue As New LhCmdQueue()
-                    lhQue.AddCmd(cmd, cmdStr)
-                    .Add(terminalId, lhQue)
-                End If
+                SyncLock .SyncRoot
+                    If .ContainsKey(terminalId) Then
+                        Dim lhQue As LhCmdQueue = CType(Me.sendCmdCache(terminalId), LhCmdQueue)
+                        lhQue.AddCmd(cmd, cmdStr)
+                    Else
+                        Dim lhQue As New LhCmdQueue()
+                        lhQue.AddCmd(cmd, cmdStr)
+                        .Add(terminalId, lhQue)
+                    End If
+                End SyncLock
 
             End With
         Catch ex As Exception
