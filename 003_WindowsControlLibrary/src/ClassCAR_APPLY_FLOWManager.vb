@@ -56,6 +56,7 @@ Public Class ClassCAR_APPLY_FLOWManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassCAR_APPLY_FLOWManager_DeleteByFLOW_ID")
         End Try
+        Return -1
     End Function
 
     Public Function DeleteByFLOW_ID(ByVal sqlConn As SqlClient.SqlConnection, _
@@ -71,6 +72,7 @@ Public Class ClassCAR_APPLY_FLOWManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassCAR_APPLY_FLOWManager_DeleteByFLOW_ID")
         End Try
+        Return -1
 
     End Function
 
