@@ -303,7 +303,7 @@ Public Class ClassCAR_BUSINESS_INFOManager
                     cmd.Parameters.AddWithValue("@STATE", CByte(.STATE))
                     ' BIZ_ID is only the match key and is never changed. Nothing becomes "", which
                     ' matches only a row stored with an empty key.
-                    cmd.Parameters.AddWithValue("@BIZ_ID", If(t.BIZ_ID, ""))
+                    cmd.Parameters.AddWithValue("@BIZ_ID", Trim(t.BIZ_ID))
                     ' Returns 0 when no row has this BIZ_ID. Update never inserts a missing row.
                     Return cmd.ExecuteNonQuery()
                 End Using
