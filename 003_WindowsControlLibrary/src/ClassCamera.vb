@@ -183,11 +183,11 @@ Public Class ClassCamera
     Public Sub BathPhotoPack(ByVal photoNum As Int32, ByVal photo As ClassPhoto)
 
         ' A second packet with the same number replaces the first. A missing key reads as Nothing,
-        ' and Hashtable.Add would throw on a duplicate key, hence the lookup first.
+        ' and the indexer adds or replaces, so a duplicate key never throws.
         If photoListValue IsNot Nothing Then
             Dim p As ClassPhoto = CType(photoListValue(photoNum), ClassPhoto)
             If p Is Nothing Then
-                photoListValue.Add(photoNum, photo)
+                photoListValue(photoNum) = photo
             Else
                 photoListValue(photoNum) = photo
             End If
