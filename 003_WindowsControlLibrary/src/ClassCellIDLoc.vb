@@ -20,7 +20,11 @@ Public Class ClassCellIDLoc
             Dim lacCell As KeyValuePair(Of String, String) = New KeyValuePair(Of String, String)(lac, cell)
 
             ' Only misses are cached. A pair that was found is queried again on every call.
-            If Not notFoundList.Contains(lacCell) Then
+            Dim alreadyMissed As Boolean
+            SyncLock notFoundList
+                alreadyMissed = notFoundList.Contains(lacCell)
+            End SyncLock
+            If Not alreadyMissed Then
                 Dim url As String = String.Format(BaseUrl & "/cellid.php?lac={0}&cell_id={1}&token={2}", lac, cell, token)
                 Dim request As HttpWebRequest = DirectCast(WebRequest.Create(url), HttpWebRequest)
                 With request
@@ -42,7 +46,7 @@ Public Class ClassCellIDLoc
         Dim cell As String = CStr(ir.AsyncState(2))
         Try
             With request
-                Using reader As StreamReader = New StreamReader(.GetResponse().GetResponseStream())
+                Using reader As StreamReader = New StreamReader(.EndGetResponse(ir).GetResponseStream())
                     Dim setting As Newtonsoft.Json.JsonSerializerSettings = New Newtonsoft.Json.JsonSerializerSettings
                     setting.NullValueHandling = Newtonsoft.Json.NullValueHandling.Ignore
                     Dim recStr As String = reader.ReadToEnd()
@@ -58,7 +62,9 @@ Public Class ClassCellIDLoc
                             ' event and are queried again next time.
                             If lacCellJson.SrvError = EnumClassCellIdLoc.未查询到结果 Then
                                 Dim lacCell As KeyValuePair(Of String, String) = New KeyValuePair(Of String, String)(lac, cell)
-                                notFoundList.Add(lacCell)
+                                SyncLock notFoundList
+                                    notFoundList.Add(lacCell)
+                                End SyncLock
                             End If
 
                             ' This is raised from the response callback, so handlers may run on a
@@ -77,7 +83,9 @@ Public Class ClassCellIDLoc
             Dim json As New ClassCellIDLocJson()
             json.SrvError = EnumClassCellIdLoc.未查询到结果
             Dim lacCell As KeyValuePair(Of String, String) = New KeyValuePair(Of String, String)(lac, cell)
-            notFoundList.Add(lacCell)
+            SyncLock notFoundList
+                notFoundList.Add(lacCell)
+            End SyncLock
             RaiseEvent RecLacCell("", json)
         End Try
     End Sub
