@@ -228,15 +228,17 @@ Public Class ClassClientManager
             With client
                 .RemoveVInfo(tid)
             End With
-            If tidClientList.ContainsKey(tid) Then
-                Dim list As Dictionary(Of Integer, KeyValuePair(Of Integer, TITCP)) = _
-                    DirectCast(tidClientList(tid), Dictionary(Of Integer, KeyValuePair(Of Integer, TITCP)))
-                If list.ContainsKey(client.centerSN) Then
-                    list.Remove(client.centerSN)
+            SyncLock tidClientList.SyncRoot
+                If tidClientList.ContainsKey(tid) Then
+                    Dim list As Dictionary(Of Integer, KeyValuePair(Of Integer, TITCP)) = _
+                        DirectCast(tidClientList(tid), Dictionary(Of Integer, KeyValuePair(Of Integer, TITCP)))
+                    If list.ContainsKey(client.centerSN) Then
+                        list.Remove(client.centerSN)
+                    End If
                 End If
-            End If
+            End SyncLock
         Catch ex As Exception
-
+            My.Application.Log.WriteException(ex, TraceEventType.Critical, "RemoveVInfo")
         End Try
     End Sub
 
@@ -248,6 +250,7 @@ Public Class ClassClientManager
         Try
             client.AddVInfo(tid, vi)
             With tidClientList
+                SyncLock .SyncRoot
                 If .ContainsKey(tid) Then
                     Dim clientDict As Dictionary(Of Integer, KeyValuePair(Of Integer, TITCP)) = _
                         DirectCast(tidClientList(tid), Dictionary(Of Integer, KeyValuePair(Of Integer, TITCP)))
@@ -264,6 +267,7 @@ Public Class ClassClientManager
                     list.Add(client.centerSN, clientKp)
                     .Add(tid, list)
                 End If
+                End SyncLock
             End With
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "AddVInfo")
