@@ -26,7 +26,8 @@ Public Class ClassClientToVeltaRen
     Private isWriteLog As Boolean
     Private servUserName As String
     Private servPwd As String
-    Private sendQueue As New Queue
+    Private sendQueue As Queue = Queue.Synchronized(New Queue)
+    Private ReadOnly serialLock As New Object
 
     Private WithEvents sendLoginRequestTimer As New Timers.Timer
     ''' <summary>
@@ -136,6 +137,7 @@ Public Class ClassClientToVeltaRen
                         isCanSendData = True
                         sendLoginRequestTimer.Stop()
                         sendHeartTimer.Start()
+                        sendQueueTimer.Enabled = True
                     Else
                         isCanSendData = False
                     End If
@@ -186,11 +188,13 @@ Public Class ClassClientToVeltaRen
     Private Function GetSerialNo() As UInt16
         ' The counter resets before it increments, so values run 1 to 65531 and then restart at 1.
         ' The result always fits in UInt16.
-        If serialNo > 65530 Then
-            serialNo = 0
-        End If
-        Threading.Interlocked.Add(serialNo, 1)
-        Return CUShort(serialNo)
+        SyncLock serialLock
+            If serialNo > 65530 Then
+                serialNo = 0
+            End If
+            Threading.Interlocked.Add(serialNo, 1)
+            Return CUShort(serialNo)
+        End SyncLock
     End Function
 
     '基础添加##头 \r\n结尾 并发送
@@ -254,7 +258,7 @@ Public Class ClassClientToVeltaRen
         If dq IsNot Nothing Then
             ' The queue is replaced as a whole, so items queued before the read are discarded. If
             ' Nothing is returned, the current queue is kept. The drain timer is not started here.
-            sendQueue = dq
+            sendQueue = Queue.Synchronized(dq)
 
             My.Application.Log.WriteEntry(String.Format("读取缓存中数据成功，共计:{0}条", sendQueue.Count))
         End If
@@ -267,8 +271,8 @@ Public Class ClassClientToVeltaRen
         Try
 
             ' Sends one frame per tick, about one per second. The timer switches itself off when
-            ' the queue is empty or sending is not allowed. Only the next queued frame enables it
-            ' again.
+            ' the queue is empty or sending is not allowed. The next queued frame or an accepted
+            ' login enables it again.
             If sendQueue.Count > 0 And isCanSendData And tcpClient.IsConnected Then
                 '从缓存中取数据，再次发送
                 Dim mys As String = CStr(sendQueue.Dequeue)
