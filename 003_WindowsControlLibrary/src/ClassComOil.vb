@@ -95,10 +95,11 @@ Public Class ClassComOil
     Public Overrides Function ToString() As String
         Dim oilStr As String = ""
         ' Field order is Vsn, isEnable, isRoll, fullOil, oilBoxHeight, oilSensorLen, ComType, with
-        ' booleans written as bytes. Numbers are formatted with the current culture, and FromStr
-        ' parses them the same way.
+        ' booleans written as bytes. Fractional numbers are formatted with the invariant culture,
+        ' and FromStr parses them the same way.
         oilStr = Vsn & "," & ConvertBooleanToByte(isEnable) & "," & ConvertBooleanToByte(isRoll) & "," & _
-          fullOil & "," & oilBoxHeight & "," & oilSensorLen & "," & ComType
+          fullOil & "," & oilBoxHeight.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
+          oilSensorLen.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & ComType
         Return oilStr
     End Function
     Function FromStr(ByVal recStr As String, Optional ByVal j As Integer = 3) As Boolean
@@ -124,8 +125,8 @@ Public Class ClassComOil
                 .isEnable = ConvertByteToBoolean(CByte(myStr(j))) : j += 1
                 .isRoll = ConvertByteToBoolean(CByte(myStr(j))) : j += 1
                 .fullOil = CInt(myStr(j)) : j += 1
-                .oilBoxHeight = CSng(myStr(j)) : j += 1
-                .oilSensorLen = CSng(myStr(j)) : j += 1
+                .oilBoxHeight = Single.Parse(myStr(j), System.Globalization.CultureInfo.InvariantCulture) : j += 1
+                .oilSensorLen = Single.Parse(myStr(j), System.Globalization.CultureInfo.InvariantCulture) : j += 1
                 .ComType = CInt(myStr(j))
             End With
             Return True
