@@ -57,16 +57,19 @@ Public Class ClassCrcSendString
     Public Sub Add(ByVal cmd As String, ByVal TITCP As TITCP)
         Try
             Dim isNew As Boolean = False
-            If Not centerCrcList.ContainsKey(TITCP.socketHandle) Then
-                Dim ccc As New ClassCenterCrcStringManager(resendTime)
-                centerCrcList.Add(TITCP.socketHandle, ccc)
-                isNew = True
-            Else
-
-            End If
-            Dim hash As ClassCenterCrcStringManager = centerCrcList(TITCP.socketHandle)
-            Dim crcString As ClassCrcString = hash.Add(cmd, TITCP)
-            ' Only the first command for a handle with no entry is sent at once. Later commands
+            Dim crcString As ClassCrcString = Nothing
+            SyncLock centerCrcList.SyncRoot
+                If Not centerCrcList.ContainsKey(TITCP.socketHandle) Then
+                    Dim ccc As New ClassCenterCrcStringManager(resendTime)
+                    centerCrcList.Add(TITCP.socketHandle, ccc)
+                    isNew = True
+                Else
+                    isNew = (CType(centerCrcList(TITCP.socketHandle), ClassCenterCrcStringManager).GetCrcCount = 0)
+                End If
+                Dim hash As ClassCenterCrcStringManager = centerCrcList(TITCP.socketHandle)
+                crcString = hash.Add(cmd, TITCP)
+            End SyncLock
+            ' Only the first command for a handle with no entry, or with an empty queue, is sent at once. Later commands
             ' wait in the queue until Remove acknowledges the previous serial and sends the next
             ' one.
             If isNew Then
@@ -353,7 +356,7 @@ Public Class ClassCrcString
     End Sub
 
     Public Sub Final()
-        Finalize()
+        Dispose()
     End Sub
 
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
