@@ -63,27 +63,26 @@ Public Class ClassDataTransitManager
                             ' b".
                             Dim tidList As List(Of String) = (From s In .tidList.Split(split, StringSplitOptions.RemoveEmptyEntries) Select (s)).ToList
                             If tidList.Count > 0 Then
-                                Dim conn As New ClassTcpClientAsync(5)
-                                ' Removing the handler first makes sure it is attached exactly
-                                ' once.
-                                RemoveHandler conn.ConnectedState, AddressOf TcpClientConnectedState
-                                AddHandler conn.ConnectedState, AddressOf TcpClientConnectedState
-                                ' The state handler looks the endpoint up in ipPortHash. If
-                                ' Connected is reported before the Add below runs, no tids are
-                                ' mapped for this link.
-                                conn.Connect(.ip, .port, True)
                                 ' Hashtable matches this struct key by value, so the key built
                                 ' later in TcpClientConnectedState from RemoteIp and RemotePort
                                 ' only finds this row if the stored ip is the same text that
                                 ' RemoteIp reports.
                                 Dim CoupleIpPort As New KeyValuePair(Of String, Integer)(.ip, .port)
                                 ' Only the first enabled row for an ip:port pair is stored, and
-                                ' only that row gets tidListArr. The tids of later rows with the
-                                ' same endpoint still reach transitTidList below but are never
-                                ' mapped to a socket, so their messages stay queued.
+                                ' only that row gets tidListArr and opens a link. The tids of later
+                                ' rows with the same endpoint still reach transitTidList below but
+                                ' are never mapped to a socket, so their messages stay queued.
                                 If ipPortHash.ContainsKey(CoupleIpPort) = False Then
                                     .tidListArr = tidList
                                     ipPortHash.Add(CoupleIpPort, dt)
+                                    Dim conn As New ClassTcpClientAsync(5)
+                                    ' Removing the handler first makes sure it is attached exactly
+                                    ' once.
+                                    RemoveHandler conn.ConnectedState, AddressOf TcpClientConnectedState
+                                    AddHandler conn.ConnectedState, AddressOf TcpClientConnectedState
+                                    ' The state handler looks the endpoint up in ipPortHash, which
+                                    ' already holds this row when the link starts.
+                                    conn.Connect(.ip, .port, True)
                                 End If
 
                                 For Each tid In tidList
@@ -176,14 +175,18 @@ Public Class ClassDataTransitManager
 
     Sub SaveSendQueue()
         ' FileMode.Create replaces any earlier cache file completely.
-        ModulePublicFunction.SaveMemFileFromQueue(queueHashFile, sendQueqe, "SaveSendQueue", IO.FileMode.Create)
+        SyncLock sendQueueLock
+            ModulePublicFunction.SaveMemFileFromQueue(queueHashFile, sendQueqe, "SaveSendQueue", IO.FileMode.Create)
+        End SyncLock
     End Sub
 
     Sub ReadSendQueue()
         ' On a read failure the in-memory queue is kept unchanged.
         Dim q = ReadMemFile2QueueKeyValueString(queueHashFile)
         If q IsNot Nothing Then
-            sendQueqe = q
+            SyncLock sendQueueLock
+                sendQueqe = q
+            End SyncLock
             My.Application.Log.WriteEntry("读取缓存成功")
         Else
             My.Application.Log.WriteEntry("读取缓存失败")
@@ -196,19 +199,22 @@ Public Class ClassDataTransitManager
     ''' </summary>
     Dim WithEvents sendTimer As New Timers.Timer(1000)
     Dim sendQueqe As New Queue(Of KeyValuePair(Of String, String))
+    Private ReadOnly sendQueueLock As New Object
 
     Private Sub sendTimer_Elapsed(sender As Object, e As System.Timers.ElapsedEventArgs) Handles sendTimer.Elapsed
         Try
-            If sendQueqe.Count > 0 Then
-                ' Only one message goes out per tick. A message whose link is still down is
-                ' re-queued at the tail by SendData, so it keeps cycling and the timer keeps
-                ' running until every queued tid has a connected socket.
-                Dim q = sendQueqe.Dequeue
-                SendData(q.Key, q.Value)
-            Else
-                ' Once the queue is empty the timer stops, and only a Connected event restarts it.
-                sendTimer.Stop()
-            End If
+            SyncLock sendQueueLock
+                If sendQueqe.Count > 0 Then
+                    ' Only one message goes out per tick. A message whose link is still down is
+                    ' re-queued at the tail by SendData, so it keeps cycling and the timer keeps
+                    ' running until every queued tid has a connected socket.
+                    Dim q = sendQueqe.Dequeue
+                    SendData(q.Key, q.Value)
+                Else
+                    ' Once the queue is empty the timer stops, and only a Connected event restarts it.
+                    sendTimer.Stop()
+                End If
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassDataTransitManager_ sendTimer_Elapsed")
         End Try
@@ -231,12 +237,16 @@ Public Class ClassDataTransitManager
                         ' is dropped before the new one goes in, so the queue never holds more
                         ' than 100001. At a count of 100000 nothing is dropped and the count
                         ' becomes 100001.
-                        If sendQueqe.Count > 100000 Then sendQueqe.Dequeue()
-                        sendQueqe.Enqueue(New KeyValuePair(Of String, String)(tid, smStr))
+                        SyncLock sendQueueLock
+                            If sendQueqe.Count > 100000 Then sendQueqe.Dequeue()
+                            sendQueqe.Enqueue(New KeyValuePair(Of String, String)(tid, smStr))
+                        End SyncLock
                     End If
                 Else
-                    If sendQueqe.Count > 100000 Then sendQueqe.Dequeue()
-                    sendQueqe.Enqueue(New KeyValuePair(Of String, String)(tid, smStr))
+                    SyncLock sendQueueLock
+                        If sendQueqe.Count > 100000 Then sendQueqe.Dequeue()
+                        sendQueqe.Enqueue(New KeyValuePair(Of String, String)(tid, smStr))
+                    End SyncLock
                     My.Application.Log.WriteEntry(String.Format("{0}未发送", tid))
                 End If
             End If
