@@ -30,8 +30,9 @@ Public Class ClassDatagridDispRowManager
 		Try
 
 			If (rowListTid.ContainsKey(tid)) Then
+				Dim cdr As ClassDatagridDispRow = rowListTid(tid)
 				rowListTid.Remove(tid)
-				onlineCount -= 1
+				If cdr.isOnline = EnumIsVehicleOnline.在线 Then onlineCount -= 1
 
 			End If
 
@@ -89,7 +90,7 @@ Public Class ClassDatagridDispRowManager
 				If (rowListTid.ContainsKey(tid)) Then
 					Dim cdr As ClassDatagridDispRow = rowListTid(tid)
 					rowListTid.Remove(tid)
-					onlineCount -= 1
+					If cdr.isOnline = EnumIsVehicleOnline.在线 Then onlineCount -= 1
 
 					' Dispose clears the entry, so any caller still holding it sees RowNum 0 and
 					' Nothing for Tid and Vno.
@@ -113,7 +114,7 @@ Public Class ClassDatagridDispRowManager
 				If (rowListTid.ContainsKey(tid)) Then
 					Dim cdr As ClassDatagridDispRow = rowListTid(tid)
 					rowListTid.Remove(tid)
-					onlineCount -= 1
+					If cdr.isOnline = EnumIsVehicleOnline.在线 Then onlineCount -= 1
 
 					cdr.Dispose()
 					cdr = Nothing
