@@ -162,9 +162,9 @@ Public Class ClassDriver
     End Function
     Public Function FromString(recStr() As String) As Boolean
         Try
-            ' Twelve fields are always read below. Any shorter array ends in the Catch and returns
-            ' False, with the fields read so far already set.
-            If (recStr.Length < 10) Then Return False
+            ' Twelve fields are always read below. Any shorter array returns False before any
+            ' field is set.
+            If (recStr.Length < 12) Then Return False
             Dim idx As Integer = 0
             With Me
                 ' CenterSN, DriverID and VehicleSN are converted implicitly from text, so a
