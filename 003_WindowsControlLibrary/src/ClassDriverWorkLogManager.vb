@@ -85,8 +85,8 @@ Public Class ClassDriverWorkLogManager
 #Region "辅助函数"
     ''' <summary>
     ''' Returns 无车辆信息 when the terminal has no vehicle and 已存在 when the state repeats. It returns 成功
-    ''' after the insert call and 意外失败 on an exception. InsertDriverWorkLog catches its own errors
-    ''' and returns -1 either way, so 成功 means the insert was attempted.
+    ''' after the insert call and 意外失败 on an exception. InsertDriverWorkLog passes its errors on,
+    ''' so 成功 means the insert succeeded.
     ''' </summary>
     Public Function BatchRecDriverWorkLog(ByVal tid As String, ByVal lng As Double, ByVal lat As Double, ByVal driverCard As String, wd As EnumDriverWorkState, ByVal sqlConn As SqlConnection, ByVal driverManager As ClassDriverManager, ByVal endDate As Date, ByVal tag As String) As EnumDatabaseOprFaultResult
         Try
@@ -226,14 +226,13 @@ Public Class ClassDriverWorkLogManager
     End Function
 
     ''' <summary>
-    ''' endDate goes into the SQL as text in the thread culture's general date format, which carries
-    ''' no milliseconds. The server must read that format.
+    ''' endDate goes into the SQL as ISO 8601 text with milliseconds, whatever the thread culture.
     ''' </summary>
     Public Function GetDriverNextWorkLogByTidState(ByVal sqlConn As SqlConnection, ByVal tid As String, ByVal driverName As String, ByVal endDate As Date, ws As EnumDriverWorkState) As ClassDriverWorkLog
         Try
             Dim state As Byte = ws
             ' The >= and ascending order give the earliest matching record at or after endDate.
-            Dim sql As String = "select top 1 * from driverworklog where terminalid='" & SqlText(tid) & "' and  createDate>='" & endDate & "' and workState=" & state & " and driverName='" & SqlText(driverName) & "' order by createdate asc"
+            Dim sql As String = "select top 1 * from driverworklog where terminalid='" & SqlText(tid) & "' and  createDate>='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and workState=" & state & " and driverName='" & SqlText(driverName) & "' order by createdate asc"
             Using r As SqlDataReader = SqlGetReader(sqlConn, sql, "GetDriverNextWorkLogByTidState")
                 ' Return inside the loop yields the first row only. An empty result falls through
                 ' to Nothing.
@@ -267,7 +266,7 @@ Public Class ClassDriverWorkLogManager
         Try
             Dim state As Byte = ws
             ' The <= and descending order give the latest matching record at or before endDate.
-            Dim sql As String = "select top 1 * from driverworklog where terminalid='" & SqlText(tid) & "' and  createDate<='" & endDate & "' and workState=" & state & " and driverName='" & SqlText(driverName) & "' order by createdate desc"
+            Dim sql As String = "select top 1 * from driverworklog where terminalid='" & SqlText(tid) & "' and  createDate<='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and workState=" & state & " and driverName='" & SqlText(driverName) & "' order by createdate desc"
             Using r As SqlDataReader = SqlGetReader(sqlConn, sql, "GetDriverPreWorkLogByTidState")
                 While r.Read()
                     Return GetDriverWorkLogFromReader(r, False, False, "GetDriverPreWorkLogByTidState")
@@ -408,7 +407,7 @@ Public Class ClassDriverWorkLogManager
     Public Function GetDriverLastWorkLogByTid(ByVal sqlConn As SqlConnection, ByVal tid As String, ByVal endDate As Date) As ClassDriverWorkLog
         Try
             ' Inclusive of endDate, so a record written at exactly endDate counts as the last one.
-            Dim sql As String = "select top 1 * from driverworklog where terminalid='" & SqlText(tid) & "' and  createDate<='" & endDate & "' order by createdate desc"
+            Dim sql As String = "select top 1 * from driverworklog where terminalid='" & SqlText(tid) & "' and  createDate<='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' order by createdate desc"
             Using r As SqlDataReader = SqlGetReader(sqlConn, sql, "GetDriverLastWorkLogByTid")
                 While r.Read()
                     Return GetDriverWorkLogFromReader(r, False, False, "GetDriverLastWorkLogByTid")
@@ -468,13 +467,13 @@ Public Class ClassDriverWorkLogManager
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "InsertDriverWorkLog")
+            Throw
         End Try
         Return -1
     End Function
 
     ''' <summary>
-    ''' Always returns -1, on success and on failure. Exceptions are logged here and not passed to
-    ''' the caller.
+    ''' Returns -1 on success. Exceptions are logged here and then passed to the caller.
     ''' </summary>
     Public Function InsertDriverWorkLog(ByVal sqlConn As SqlConnection, ByVal drlog As ClassDriverWorkLog) As Integer
         Try
@@ -501,6 +500,7 @@ Public Class ClassDriverWorkLogManager
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "InsertDriverWorkLog1")
+            Throw
         End Try
         Return -1
     End Function
