@@ -184,6 +184,7 @@ Public Class ClassExliveDBManager
     End Function
     Public Sub InitVehicleInfo()
         Try
+            SyncLock vehicleList
             Using con As New SqlClient.SqlConnection(dataBaseConStr)
                 con.Open()
                 ' Only vehicles of this one type are loaded; other types never enter the list.
@@ -221,6 +222,7 @@ Public Class ClassExliveDBManager
                     End While
                 End Using
             End Using
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "InitVehicleInfo")
         End Try
