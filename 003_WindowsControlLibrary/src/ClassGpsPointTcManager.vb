@@ -15,6 +15,7 @@ Public Class ClassGpsPointTcManager
     Private gpsPointTcListForBatch As List(Of ClassGpsPointTcForBatch)
     Private WithEvents recConfigTimer As Timers.Timer
     Private databaseConnectStr As String
+    Private ReadOnly tcLock As New Object
 
     ''' <summary>
     ''' This returns the live list, which a reload empties and refills in place.
@@ -49,10 +50,12 @@ Public Class ClassGpsPointTcManager
         Try
             Dim s As New Text.StringBuilder
             ' "*" separates entries, so an entry's ToString must not contain "*".
-            For Each item As ClassGpsPointTcForBatch In gpsPointTcListForBatch
-                s.Append(item.ToString)
-                s.Append("*")
-            Next
+            SyncLock tcLock
+                For Each item As ClassGpsPointTcForBatch In gpsPointTcListForBatch
+                    s.Append(item.ToString)
+                    s.Append("*")
+                Next
+            End SyncLock
             With My.Computer.FileSystem
                 .WriteAllText(fileName, s.ToString, False)
             End With
@@ -196,6 +199,7 @@ Public Class ClassGpsPointTcManager
     End Function
     Public Sub BatchTc(ByVal sm As ClassSendMsg, ByVal dbStr As String)
         Try
+            SyncLock tcLock
             ' Fixes below EnumIsValideGps.高精度 are ignored entirely and do not change the state.
             If sm.IsValideGpsInfo <> EnumIsValideGps.高精度 Then Return
             Dim indexInGpsPointTcListForBatch As Integer = IsGpsPointTcListForBatchContainsTid(sm.MyTerminalID)
@@ -233,6 +237,7 @@ Public Class ClassGpsPointTcManager
                     JudgeForCurrentTc(gpsPointTcListForBatch(indexInGpsPointTcListForBatch), sm, dbStr)
                 End If
             End With
+            End SyncLock
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "BatchTc")
@@ -453,9 +458,10 @@ Public Class ClassGpsPointTcManager
                     End While
                 End With
             End Using
-            ' This clears every tracking entry, so call ReadCurrentStatus after loading when state
-            ' should be restored.
-            InitGpsPointTcForBatch(True)
+            ' This keeps existing tracking entries and their state, drops the entries of
+            ' terminals that have no config left, and adds entries for new terminals.
+            gpsPointTcListForBatch.RemoveAll(Function(b) Not gpsPointTcList.Exists(Function(t) t.TerminalID = b.Tid))
+            InitGpsPointTcForBatch(False)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "readGpsPointTc_Init")
         End Try
@@ -474,15 +480,16 @@ Public Class ClassGpsPointTcManager
                 With cmd
                     .CommandType = CommandType.StoredProcedure
                     .Parameters.AddWithValue("@csn", csn)
-                    Dim r As SqlClient.SqlDataReader = .ExecuteReader
-                    Dim gpsPointTcL1 As New List(Of ClassGpsPointTC)
-                    While r.Read
-                        Dim gpsPointTc As ClassGpsPointTC = GetGPSPointTcFromReader(r)
-                        If Not gpsPointTc Is Nothing Then
-                            gpsPointTcL1.Add(gpsPointTc)
-                        End If
-                    End While
-                    Return gpsPointTcL1
+                    Using r As SqlClient.SqlDataReader = .ExecuteReader
+                        Dim gpsPointTcL1 As New List(Of ClassGpsPointTC)
+                        While r.Read
+                            Dim gpsPointTc As ClassGpsPointTC = GetGPSPointTcFromReader(r)
+                            If Not gpsPointTc Is Nothing Then
+                                gpsPointTcL1.Add(gpsPointTc)
+                            End If
+                        End While
+                        Return gpsPointTcL1
+                    End Using
                 End With
             End Using
         Catch ex As Exception
@@ -520,14 +527,16 @@ Public Class ClassGpsPointTcManager
     End Function
 
     ''' <summary>
-    ''' System.Timers.Timer raises this on a thread-pool thread, so a reload can run while BatchTc
-    ''' is using the same lists.
+    ''' System.Timers.Timer raises this on a thread-pool thread, so the reload holds the same lock
+    ''' as BatchTc while it rebuilds the lists.
     ''' </summary>
     Private Sub recConfigTimer_Elapsed(sender As Object, e As System.Timers.ElapsedEventArgs) Handles recConfigTimer.Elapsed
         ' This relies on InitGpsPointTc(dbStr) having stored the connection string before the
         ' first tick.
-        InitGpsPointTc(databaseConnectStr)
-        InitGpsPointTcForBatch(False)
+        SyncLock tcLock
+            InitGpsPointTc(databaseConnectStr)
+            InitGpsPointTcForBatch(False)
+        End SyncLock
     End Sub
 
 End Class
