@@ -60,8 +60,8 @@ Public Class ClassGroup
     End Function
     ''' <summary>
     ''' Needs at least seven fields: ID, name, manager, address, phone, belongto, Centersn. IsShare
-    ''' and CreateDate are read only when an eighth field exists. On failure it returns False, and
-    ''' fields already assigned keep their new values.
+    ''' is read only when an eighth field exists, and CreateDate only when a ninth does. On failure
+    ''' it returns False, and fields already assigned keep their new values.
     ''' </summary>
     Public Overloads Function FromStr(ByVal myStr() As String, ByVal i As Integer) As Boolean
         Try
@@ -85,7 +85,7 @@ Public Class ClassGroup
                 If i < myStr.Length Then
                     .IsShare = ConvertByteToBoolean(CByte(myStr(i)))
                     i += 1
-                    .CreateDate = CStr(GetDateFromUtc(CLng(myStr(i))))
+                    If i < myStr.Length Then .CreateDate = CStr(GetDateFromUtc(CLng(myStr(i))))
                 End If
             End With
 
