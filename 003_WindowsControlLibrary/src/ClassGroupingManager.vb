@@ -58,8 +58,7 @@ Public Class ClassGroupingManager
     End Function
     ''' <summary>
     ''' Opens its own connection and disposes of it on return. If opening throws, the exception is
-    ''' logged and the function ends without a Return, so it yields 0, not the -1 of the other
-    ''' overload.
+    ''' logged and -1 is returned, as in the other overload.
     ''' </summary>
     Public Function InsertGrouping(ByVal vsn As Integer, ByVal centerSn As Integer, ByVal groupid As Integer, ByVal dbStr As String) As Integer
         Try
@@ -70,6 +69,7 @@ Public Class ClassGroupingManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "InsertGrouping")
         End Try
+        Return -1
     End Function
 
     ''' <summary>
