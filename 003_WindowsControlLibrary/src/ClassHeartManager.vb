@@ -50,14 +50,15 @@ Public Class ClassHeartManager
             ' ToBytes is taken once here, so later changes to ch are not sent.
             Me.heartBytes = ch.ToBytes
             With myHeartTimer
-                ' Interval is in milliseconds. A value of zero or less throws, the exception is
-                ' only logged, and the timer is never enabled.
+                ' Interval is in milliseconds. A value of zero or less throws, and the exception is
+                ' logged and passed on to the caller.
                 .Interval = time
                 .Enabled = True
             End With
             Me.isWriteLog = writeLog
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassHeartManager_New")
+            Throw
         End Try
     End Sub
     Public Sub New(ByVal clientTcp As TITCP, ByVal hb As Byte(), ByVal time As Integer, Optional ByVal writeLog As Boolean = False)
@@ -72,6 +73,7 @@ Public Class ClassHeartManager
             Me.isWriteLog = writeLog
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassHeartManager_New1")
+            Throw
         End Try
     End Sub
 
