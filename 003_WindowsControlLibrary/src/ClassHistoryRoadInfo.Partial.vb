@@ -62,7 +62,7 @@ Public Class ClassHistoryRoadInfo
               Dim y As Single = GetSingleFromArray(aryBuff, 4)
               ' Numbers are written and parsed with the current culture, so text must be read back
               ' under the same culture.
-              netSb.Append(String.Format("{0}//{1}*", x, y))
+              netSb.Append(String.Format("{0:R}//{1:R}*", x, y))
               i += 8
             Else
               Exit While
