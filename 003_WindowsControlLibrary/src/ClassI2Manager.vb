@@ -47,14 +47,18 @@ Public Class ClassI2Manager
             Dim firstindex As Integer
 
             Dim length As Integer
-            lastindex = recStr.LastIndexOf(",")
+            lastindex = -1
+            For n As Integer = 1 To 7
+                lastindex = recStr.IndexOf(",", lastindex + 1)
+                If lastindex < 0 Then Exit For
+            Next
             firstindex = GetPreSplitterIndex(recStr, lastindex) + 1
-            ' The length field is the text between the last two commas. Mid is 1-based, hence
-            ' firstindex + 1. For "...,3,abc" the length is 3 and the content is the 3 bytes after
-            ' the last comma. A non-numeric field fails the implicit Integer conversion and is
+            ' The length field is the text between the sixth and seventh commas. Mid is 1-based,
+            ' hence firstindex + 1. For "...,3,abc" the length is 3 and the content is the 3 bytes
+            ' after that comma. A non-numeric field fails the implicit Integer conversion and is
             ' logged.
             length = Mid(recStr, firstindex + 1, lastindex - firstindex)
-            ' A declared length larger than the bytes left after the last comma is rejected, so
+            ' A declared length larger than the bytes left after that comma is rejected, so
             ' Array.Copy never reads past recBytes.
             If length < 0 OrElse length > recBytes.Length - lastindex - 1 Then
                 Throw New ArgumentOutOfRangeException("length")
