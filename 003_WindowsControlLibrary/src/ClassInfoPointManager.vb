@@ -4,7 +4,7 @@ Public Class ClassInfoPointManager
     ''' <summary>
     ''' key=tid
     ''' </summary>
-    Private infoPointList As Hashtable = Hashtable.Synchronized(New Hashtable)
+    Private infoPointList As Hashtable = Hashtable.Synchronized(New Hashtable(StringComparer.OrdinalIgnoreCase))
 
     ''' <summary>
     ''' Groups points by guanWangNo and orders each network along its links: nextJings holds a
@@ -15,14 +15,17 @@ Public Class ClassInfoPointManager
     ''' </summary>
     Public Function GetGuanWangRoadListFromMemory(_ipList As ClassInfoPoint()) As SortedDictionary(Of String, List(Of ClassInfoPoint))
         Try
-            ' Sized to the cache count so CopyTo can fill it; when _ipList is given, this array is
-            ' discarded.
+            ' Sized to the cache count, and resized under the cache lock so CopyTo can fill it;
+            ' when _ipList is given, this array is discarded.
             Dim ipList(infoPointList.Count - 1) As ClassInfoPoint
 
             If _ipList IsNot Nothing Then
                 ipList = _ipList
             Else
-                infoPointList.Values.CopyTo(ipList, 0)
+                SyncLock infoPointList.SyncRoot
+                    ReDim ipList(infoPointList.Count - 1)
+                    infoPointList.Values.CopyTo(ipList, 0)
+                End SyncLock
             End If
 
             Dim allGuanWangNoArr As List(Of String) = (From ip In ipList Select ip.guanWangNo).Distinct.ToList
@@ -51,9 +54,9 @@ Public Class ClassInfoPointManager
                                         If sortedGw.Count = 0 Then sortedGw.Add(ip)
                                         ' Placement rule: a point goes right before its downstream
                                         ' neighbour and right after its upstream one. If neither
-                                        ' point of a pair is placed yet, only the downstream one
-                                        ' is appended here. The other is left for a later link to
-                                        ' place.
+                                        ' point of a pair is placed yet, the upstream one is
+                                        ' appended here and the downstream one goes right after
+                                        ' it.
                                         Dim index As Integer = Me.GetInfoPointIndexByJingBianHao(ip.jingBianHao, sortedGw)
                                         If index = -1 Then
                                             'not exist,insert to sortedgw
@@ -63,7 +66,7 @@ Public Class ClassInfoPointManager
                                                 sortedGw.Insert(index, ip)
                                             Else
 
-                                                sortedGw.Add(ipNext)
+                                                sortedGw.Add(ip)
                                             End If
 
                                         End If
@@ -148,7 +151,7 @@ Public Class ClassInfoPointManager
     End Function
 
     Private Function GetUpInfoPoint(jingBianHao As String, ipList As List(Of ClassInfoPoint)) As List(Of ClassInfoPoint)
-        Return (From ip In ipList Select ip Where ip.nextJings.Contains(jingBianHao)).ToList
+        Return (From ip In ipList Select ip Where ip.nextJings.Split(CChar(",")).Any(Function(s) Trim(s) = jingBianHao)).ToList
 
     End Function
 
@@ -159,6 +162,7 @@ Public Class ClassInfoPointManager
     ''' </summary>
     Public Function SelectInfoPointByTid(tid As String, dbStr As String, isForceDb As Boolean) As ClassInfoPoint
         Try
+            tid = Trim(tid)
             If infoPointList.ContainsKey(tid) Then
                 Return CType(infoPointList.Item(tid), ClassInfoPoint)
             Else
@@ -180,6 +184,7 @@ Public Class ClassInfoPointManager
     ''' </summary>
     Public Function SelectInfoPointByTid(tid As String, sqlConn As SqlClient.SqlConnection, isForceDb As Boolean) As ClassInfoPoint
         Try
+            tid = Trim(tid)
             If infoPointList.ContainsKey(tid) Then
                 Return CType(infoPointList.Item(tid), ClassInfoPoint)
             Else
@@ -217,6 +222,7 @@ Public Class ClassInfoPointManager
     ''' throws if that key is already present.
     ''' </summary>
     Public Sub UpdateInfoPoint(tid As String, ip As ClassInfoPoint)
+        tid = Trim(tid)
         If infoPointList.ContainsKey(tid) Then
             infoPointList.Item(tid) = ip
         Else
@@ -365,8 +371,8 @@ Public Class ClassInfoPointManager
                             If ipTmp IsNot Nothing Then
                                 ' The cache key comes from the TerminalID column, which
                                 ' GetInfoPointFromReader trims.
-                                If infoPointList.ContainsKey(tid) Then
-                                    infoPointList.Item(tid) = ipTmp
+                                If infoPointList.ContainsKey(ipTmp.TerminalID) Then
+                                    infoPointList.Item(ipTmp.TerminalID) = ipTmp
                                 Else
                                     infoPointList.Add(ipTmp.TerminalID, ipTmp)
                                 End If
