@@ -80,11 +80,11 @@ Public Class ClassIxveVioGpsTrans
             Select Case cmd
                 Case EnumKMHGPSCommand.SMS命令
                     ' SMS frames carry a 16-bit length, high byte first, at offsets 7 and 8. Bytes
-                    ' 0x01 0x02 give 258 and a buffer of 8 + 258 + 1 = 267 bytes.
+                    ' 0x01 0x02 give 258 and a buffer of 9 + 258 + 2 = 269 bytes.
                     dataPackLen = recBytes(phIndex + 4 + 1 + 1 + 1)
                     dataPackLen <<= 8
                     dataPackLen += recBytes(phIndex + 4 + 1 + 1 + 1 + 1)
-                    Array.Resize(entirePacket, 8 + dataPackLen + 2 - 1)
+                    Array.Resize(entirePacket, 9 + dataPackLen + 2)
                 Case Else
             End Select
             '不够一个包 :部分包
@@ -219,10 +219,10 @@ Public Class ClassIxveVioGpsTrans
         With sm
             Dim result As UInteger
             result = 0
-            ' Bit values are 128 for valid GPS, 64 for load 正转, 16 for power on, then 8, 4, 2 and
+            ' Bit values are 128 for valid GPS, 64 for load 正转, 32 for power on, then 8, 4, 2 and
             ' 1 from GetAlertState. GetAlertState depends only on sm, so the low four bits are set
-            ' or clear together. Valid, loaded, powered and alerting gives 128+64+16+15 = 223;
-            ' without an alert it is 208. The value 32 is never set.
+            ' or clear together. Valid, loaded, powered and alerting gives 128+64+32+15 = 239;
+            ' without an alert it is 224. The value 16 is never set.
             If .IsValideGpsInfo = EnumIsValideGps.高精度 Then
                 result += 128
             End If
@@ -230,7 +230,7 @@ Public Class ClassIxveVioGpsTrans
                 result += 64
             End If
             If .IsPowerOn = EnumIsPowerOn.点火 Then
-                result += 16
+                result += 32
             End If
             Dim alerton As Byte = GetAlertState(sm)
             '超速点火
@@ -352,6 +352,7 @@ Public Class ClassIxveVioGpsTrans
                     dataPackLen <<= 8
                     dataPackLen += entirePacket(8)
                     Array.Resize(entirePacketTemp, 8 + dataPackLen + 2 - 1)
+                    index += 1
                 Case Else
             End Select
             index += 1
