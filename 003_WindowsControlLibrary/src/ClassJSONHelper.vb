@@ -194,7 +194,7 @@ Public Class ClassJSONHelper
         ' The epoch also parses as Unspecified, so this counts milliseconds from 1970-01-01 UTC.
         ' At UTC+0, 1970-01-02 00:00:00 gives 86400000.
         Dim ts As TimeSpan = dt - DateTime.Parse("1970-01-01")
-        result = String.Format("///Date({0})///", ts.TotalMilliseconds)
+        result = String.Format("\/Date({0})\/", ts.TotalMilliseconds)
         Return result
     End Function
 End Class
