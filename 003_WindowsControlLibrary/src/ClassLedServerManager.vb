@@ -231,7 +231,7 @@ Public Class ClassLedServerManager
             For Each lsv As ClassLedServer In ledServerList
                 Dim tv As ClassVehicleInfo = lsv.GetTerminalByTid(tid)
                 If tv IsNot Nothing Then
-                    SendBytesToLedServer(ledServerList, ledXmlManager.CreateCHANGEOFSTATE_INFO(tv.TId, isOnLine), writeFile, tid)
+                    SendBytesToLedServer(New List(Of ClassLedServer)(New ClassLedServer() {lsv}), ledXmlManager.CreateCHANGEOFSTATE_INFO(tv.TId, isOnLine), writeFile, tid)
                 End If
             Next
         Catch ex As Exception
@@ -243,7 +243,7 @@ Public Class ClassLedServerManager
             For Each lsv As ClassLedServer In ledServerList
                 Dim tv As ClassVehicleInfo = lsv.GetTerminalByTid(tid)
                 If tv IsNot Nothing Then
-                    SendBytesToLedServer(ledServerList, ledXmlManager.CreateCHANGEOFSTATE_INFOEx(tv, isOnLine), writeFile, tid)
+                    SendBytesToLedServer(New List(Of ClassLedServer)(New ClassLedServer() {lsv}), ledXmlManager.CreateCHANGEOFSTATE_INFOEx(tv, isOnLine), writeFile, tid)
                 End If
             Next
         Catch ex As Exception
@@ -255,7 +255,7 @@ Public Class ClassLedServerManager
             For Each lsv As ClassLedServer In ledServerList
                 Dim tv As ClassVehicleInfo = lsv.GetTerminalByTid(tid)
                 If tv IsNot Nothing Then
-                    SendBytesToLedServer(ledServerList, ledXmlManager.CreateLedDownLoadDataToLedServer(tv.TId, b), writeFile, tid)
+                    SendBytesToLedServer(New List(Of ClassLedServer)(New ClassLedServer() {lsv}), ledXmlManager.CreateLedDownLoadDataToLedServer(tv.TId, b), writeFile, tid)
                 End If
             Next
         Catch ex As Exception
@@ -273,13 +273,17 @@ Public Class ClassLedServerManager
                     My.Application.Log.WriteEntry("准备send data to LED发布:" & BitConverter.ToString(b))
                 End If
                 Dim tv As ClassVehicleInfo = ls.GetTerminalByTid(tid)
-                ' Only servers that hold tid receive the bytes. A send failure ends the loop for
-                ' the remaining servers.
+                ' Only servers that hold tid receive the bytes. A send failure is logged and the
+                ' loop goes on with the remaining servers.
                 If tv IsNot Nothing Then
-                    ls.ItcpLed.Send(b)
-                    If writeLog Then
-                        My.Application.Log.WriteEntry("send data to LED发布:" & BitConverter.ToString(b))
-                    End If
+                    Try
+                        ls.ItcpLed.Send(b)
+                        If writeLog Then
+                            My.Application.Log.WriteEntry("send data to LED发布:" & BitConverter.ToString(b))
+                        End If
+                    Catch ex As Exception
+                        My.Application.Log.WriteException(ex, TraceEventType.Critical, "SendBytesToLedServer4")
+                    End Try
                 End If
             Next
         Catch ex As Exception
