@@ -248,16 +248,18 @@ Public Class ClassLedXml
     Public Sub GetLoginInfo(ByVal buf() As Byte, ByRef name As String, ByRef pass As String)
         Try
             Dim s As String = Encoding.GetEncoding("gb2312").GetString(buf)
-            s = s.Replace("UTF-8", "gb2312")
-            buf = Encoding.GetEncoding("gb2312").GetBytes(s)
+            If s.Contains("UTF-8") Then
+                s = s.Replace("UTF-8", "gb2312")
+                buf = Encoding.GetEncoding("gb2312").GetBytes(s)
+            End If
             Using ms As MemoryStream = New MemoryStream(buf)
                 Using reader As XmlReader = XmlReader.Create(ms)
                     While reader.Read()
                         If reader.Name = "UserID" Then
                             name = reader.ReadElementString("UserID")
                         End If
-                        If reader.Name = "UserPwd" Then
-                            pass = reader.ReadElementString("UserPwd")
+                        If reader.Name = "UserPwd" OrElse reader.Name = "UserPWD" Then
+                            pass = reader.ReadElementString()
                             pass = Encoding.UTF8.GetString(Convert.FromBase64String(pass))
                         End If
                     End While
