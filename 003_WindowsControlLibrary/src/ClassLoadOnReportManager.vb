@@ -19,6 +19,7 @@ Public Class ClassLoadOnReportManager
         If hash IsNot Nothing Then
             lastStateHash = hash
         End If
+        Return hash IsNot Nothing
     End Function
     Public Function SaveMemFile(ByVal fn As String) As Boolean
         ' FileMode.Create overwrites any existing file.
