@@ -36,9 +36,10 @@ Public Class ClassLocInfo
     Public Function ToBytes() As Array 'ILocSub(4)+ILocCell(4)+LNg(4)+Lat(4)+CurrentTime(8)+OperateType(1)+tidLen(1)+Tid(tidLen)+MCC(4)+MNC(1))
         Try
             Dim iPos As Int32 = 0
-            ' The buffer holds 31 + Tid.Length bytes: 26 fixed bytes before Tid plus 5 for MCC and
-            ' MNC. An 11-character Tid gives 42 bytes.
-            Dim bytes(25 + Tid.Length + 1 - 1 + 4 + 1 + 1 - 1) As Byte
+            ' The buffer holds 31 + the UTF-8 byte length of Tid: 26 fixed bytes before Tid plus 5 for MCC and
+            ' MNC. An 11-character ASCII Tid gives 42 bytes.
+            Dim tidBytes As Byte() = UTF8Encoding.UTF8.GetBytes(Tid)
+            Dim bytes(25 + tidBytes.Length + 1 - 1 + 4 + 1 + 1 - 1) As Byte
             ' BitConverter writes in the machine's byte order, so the reader must use the same
             ' byte order.
             Dim _bys As Byte() = BitConverter.GetBytes(ILocSub)
@@ -64,8 +65,8 @@ Public Class ClassLocInfo
 
             bytes(iPos) = LocOpr : iPos += 1
 
-            bytes(iPos) = Tid.Length : iPos += 1
-            _bys = UTF8Encoding.UTF8.GetBytes(Tid)
+            bytes(iPos) = tidBytes.Length : iPos += 1
+            _bys = tidBytes
             Array.Copy(_bys, 0, bytes, iPos, _bys.Length)
             iPos += _bys.Length
 
@@ -93,9 +94,8 @@ Public Class ClassLocInfo
         Try
             Dim iPos As Int32 = 0
 
-            ' This check uses the Tid already held by this instance, before the incoming Tid is
-            ' read.
-            If b.Length < 25 + Tid.Length Then Return False
+            ' This check uses the incoming Tid length, stored at offset 25 of the record.
+            If b.Length < 26 OrElse b.Length < 26 + b(25) Then Return False
             Dim loc, cell As UInt32
             loc = BitConverter.ToUInt32(b, iPos) : iPos += 4
             cell = BitConverter.ToUInt32(b, iPos)
