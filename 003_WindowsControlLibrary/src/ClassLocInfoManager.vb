@@ -163,8 +163,8 @@ Public Class ClassLocInfoManager
             ' CLng rounds to the nearest hundredth, and "\ 1" leaves the value unchanged. For
             ' example, 116.397 becomes 11639.7, then 11640, then 116.40, and the query window is
             ' 116.39 to 116.41.
-            lng = CLng(lng * 100) \ 1 / 100
-            lat = CLng(lat * 100) \ 1 / 100
+            lng = (CLng(lng * 100) \ 1) / 100
+            lat = (CLng(lat * 100) \ 1) / 100
 
             Using myconn As New SqlClient.SqlConnection(db)
                 myconn.Open()
