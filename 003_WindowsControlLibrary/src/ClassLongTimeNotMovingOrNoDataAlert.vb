@@ -29,7 +29,7 @@ Public Class ClassLongTimeNotMovingOrNoDataAlert
 
     Public Function SaveMemFileLastState(ByVal fn As String) As Boolean
         ' FileMode.Create overwrites any existing file.
-        SaveMemFileFromHashtable(fn, firstStopSmHash, "SaveMemFileLastState", IO.FileMode.Create)
+        Return SaveMemFileFromHashtable(fn, firstStopSmHash, "SaveMemFileLastState", IO.FileMode.Create)
     End Function
 #End Region
 
