@@ -58,7 +58,7 @@ Public Class ClassMonitor
     Public Function GetVehicleFromStr(ByVal myStr() As String, ByVal vehicleList As List(Of ClassVehicleInfo)) As Boolean
         Try
             ' Fields used: 2 host IP, 3 terminal ID, 5 date, 6 longitude, 7 latitude, 8 speed, 9
-            ' angle, 10 GPS valid, 11 interval, 12 power, 13 online, 14 port. Fewer than 15
+            ' angle, 10 GPS valid, 11 interval, 12 load state, 13 online, 14 port. Fewer than 15
             ' elements throws, which is caught and returns False.
             Dim vi As ClassVehicleInfo = GetVehicleInfoByTId(myStr(3), vehicleList)
             If vi Is Nothing Then
@@ -104,7 +104,7 @@ Public Class ClassMonitor
                 ' CByte of a True Boolean gives 255 in Visual Basic, not 1.
                 .IsValideGpsInfo = CByte(tmpValideStr)
                 .MyRecInterval = tmpRecInterVal
-                .IsLoadOn = CByte(tmpPowerOn)
+                .IsLoadOn = CByte(myStr(12))
                 .IsOnline = tmpIsOnline
                 .MyRemoteHostIP = myStr(2)
                 ' The port is converted inside the With block, after the other fields are already
@@ -159,7 +159,7 @@ Public Class ClassMonitor
                 .MyRecDate = recDate
                 .IsValideGpsInfo = CByte(tmpValideStr)
                 .MyRecInterval = tmpRecInterVal
-                .IsLoadOn = CByte(tmpPowerOn)
+                .IsLoadOn = CByte(myStr(12))
                 .IsOnline = tmpIsOnline
                 .MyRemoteHostIP = myStr(2)
                 .MyRemotePort = CInt(myStr(14))
