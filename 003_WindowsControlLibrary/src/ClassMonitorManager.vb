@@ -83,7 +83,7 @@ Public Class ClassMonitorManager
 
     ''' <summary>
     ''' Records are separated by ";" and fields by ",". Fields must not contain either character, or
-    ''' later fields shift. Field 0 is never read, and fields 1 to 15 are taken in order.
+    ''' later fields shift. Field 0 is never read, and fields 1 to 16 are taken in order.
     ''' </summary>
     Public Sub ReadAllLastPos(ByVal fileName As String)
         Try
@@ -93,7 +93,7 @@ Public Class ClassMonitorManager
                     Dim allGps() As String = sAllGps.Split(";")
                     For Each allGpsTmp As String In allGps
                         Dim sGpsPositions() As String = allGpsTmp.Split(",")
-                        If sGpsPositions.Length >= 15 Then
+                        If sGpsPositions.Length >= 17 Then
                             ' A bad record is logged and skipped without stopping the rest of the
                             ' file.
                             Try
