@@ -138,7 +138,7 @@ Public Class ClassMonitorTableDbChange
                 End If
             End If
             If (isWriteLog) Then
-                My.Application.Log.WriteEntry(String.Format("DeleteOilOmFromDBTmp:{0},oilOmTmpList.Count:{1}", i, oilOmTmpList.Count))
+                My.Application.Log.WriteEntry(String.Format("DeleteOilOmFromDBTmp:{0},oilOmTmpList.Count:{1}", i, If(oilOmTmpList Is Nothing, -1, oilOmTmpList.Count)))
             End If
 
         Catch ex As Exception
@@ -198,7 +198,7 @@ Public Class ClassMonitorTableDbChange
                 End If
             End If
             If (isWriteLog) Then
-                My.Application.Log.WriteEntry(String.Format("Delete oprLog i:{0},logCount:{1}", i, oprLogList.Count))
+                My.Application.Log.WriteEntry(String.Format("Delete oprLog i:{0},logCount:{1}", i, If(oprLogList Is Nothing, -1, oprLogList.Count)))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "oprLogTableChange_TableChanged")
@@ -220,7 +220,7 @@ Public Class ClassMonitorTableDbChange
                 End If
             End If
             If (isWriteLog) Then
-                My.Application.Log.WriteEntry(String.Format("DeleteDistanceTipsTmp:{0},dtList.Count:{1}", i, dtList.Count))
+                My.Application.Log.WriteEntry(String.Format("DeleteDistanceTipsTmp:{0},dtList.Count:{1}", i, If(dtList Is Nothing, -1, dtList.Count)))
             End If
 
         Catch ex As Exception
@@ -240,7 +240,7 @@ Public Class ClassMonitorTableDbChange
                 End If
             End If
             If (isWriteLog) Then
-                My.Application.Log.WriteEntry(String.Format("DeleteDistanceTipsLogTmp:{0},dtLogList.Count:{1}", i, dtLogList.Count))
+                My.Application.Log.WriteEntry(String.Format("DeleteDistanceTipsLogTmp:{0},dtLogList.Count:{1}", i, If(dtLogList Is Nothing, -1, dtLogList.Count)))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "distanceTipsLogTableChange_TableChanged")
@@ -259,7 +259,7 @@ Public Class ClassMonitorTableDbChange
                 End If
             End If
             If (isWriteLog) Then
-                My.Application.Log.WriteEntry(String.Format("DeleteAccAlertSetTmp:{0},accAlertList.Count:{1}", i, accAlertList.Count))
+                My.Application.Log.WriteEntry(String.Format("DeleteAccAlertSetTmp:{0},accAlertList.Count:{1}", i, If(accAlertList Is Nothing, -1, accAlertList.Count)))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "AccAlertSetTableChange_TableChanged")
@@ -277,7 +277,7 @@ Public Class ClassMonitorTableDbChange
                 End If
             End If
             If (isWriteLog) Then
-                My.Application.Log.WriteEntry(String.Format("DeleteVehicleInfoTmp:{0},vehicleList.Count:{1}", i, vehicleList.Count))
+                My.Application.Log.WriteEntry(String.Format("DeleteVehicleInfoTmp:{0},vehicleList.Count:{1}", i, If(vehicleList Is Nothing, -1, vehicleList.Count)))
             End If
 
         Catch ex As Exception
@@ -296,7 +296,7 @@ Public Class ClassMonitorTableDbChange
                 End If
             End If
             If (isWriteLog) Then
-                My.Application.Log.WriteEntry(String.Format("DeleteWebCommandsTmp:{0},webCmdList.Count:{1}", i, webCmdList.Count))
+                My.Application.Log.WriteEntry(String.Format("DeleteWebCommandsTmp:{0},webCmdList.Count:{1}", i, If(webCmdList Is Nothing, -1, webCmdList.Count)))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "webCommandsTableChange_TableChanged")
