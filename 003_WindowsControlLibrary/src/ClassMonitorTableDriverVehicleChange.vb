@@ -77,7 +77,7 @@ Public Class ClassMonitorTableDriverVehicleChange
             End If
             ' truncCount stays 0 whenever no rows were read.
             If isWriteLog Then
-                My.Application.Log.WriteEntry(String.Format("Delete driverVehicleTmp :{0},tmpDvList.Count:{1}", truncCount, tmpDvList.Count))
+                My.Application.Log.WriteEntry(String.Format("Delete driverVehicleTmp :{0},tmpDvList.Count:{1}", truncCount, If(tmpDvList Is Nothing, 0, tmpDvList.Count)))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "driverVehicleTableChange_TableChanged")
