@@ -167,7 +167,7 @@ Public Class ClassMonitorTablePLZChange
                 End If
             End If
             If isWriteLog Then
-                My.Application.Log.WriteEntry(String.Format("infoPointsTableChange_TableChanged CmdDelete PtListOldFromPointTmp:{0},mmlList.Count:{1}", deleteCount, mmlList.Count))
+                My.Application.Log.WriteEntry(String.Format("infoPointsTableChange_TableChanged CmdDelete PtListOldFromPointTmp:{0},mmlList.Count:{1}", deleteCount, If(mmlList Is Nothing, 0, mmlList.Count)))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "infoPointsTableChange_TableChanged")
@@ -212,7 +212,7 @@ Public Class ClassMonitorTablePLZChange
                 End If
             End If
             If isWriteLog Then
-                My.Application.Log.WriteEntry(String.Format(" TableInsertEvent Delete PointAlertSetTmp:{0},mmlAlertSetList.Count:{1}", deleteCount, mmlAlertSetList.Count))
+                My.Application.Log.WriteEntry(String.Format(" TableInsertEvent Delete PointAlertSetTmp:{0},mmlAlertSetList.Count:{1}", deleteCount, If(mmlAlertSetList Is Nothing, 0, mmlAlertSetList.Count)))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "infoPointsAlertSetTableChange_TableInsertEvent")
@@ -241,7 +241,7 @@ Public Class ClassMonitorTablePLZChange
                 End If
             End If
             If isWriteLog Then
-                My.Application.Log.WriteEntry(String.Format("TableInsertEvent Delete RoadAlertSetTmp:{0},roadList.Count:{1}", deleteCount, roadList.Count))
+                My.Application.Log.WriteEntry(String.Format("TableInsertEvent Delete RoadAlertSetTmp:{0},roadList.Count:{1}", deleteCount, If(roadList Is Nothing, 0, roadList.Count)))
             End If
 
         Catch ex As Exception
@@ -272,7 +272,7 @@ Public Class ClassMonitorTablePLZChange
                 End If
             End If
             If isWriteLog Then
-                My.Application.Log.WriteEntry(String.Format("TableInsertEvent Delete RoadAlertSetTmp:{0},roadAlertSetList.Count:{1}", deleteCount, roadAlertSetList.Count))
+                My.Application.Log.WriteEntry(String.Format("TableInsertEvent Delete RoadAlertSetTmp:{0},roadAlertSetList.Count:{1}", deleteCount, If(roadAlertSetList Is Nothing, 0, roadAlertSetList.Count)))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "roadAlertSetTableChange_TableInsertEvent")
@@ -292,7 +292,7 @@ Public Class ClassMonitorTablePLZChange
                 End If
             End If
             If isWriteLog Then
-                My.Application.Log.WriteEntry(String.Format("DeleteVehicleInfoTmp:{0},vehicleList.Count:{1}", deleteCount, vehicleList.Count))
+                My.Application.Log.WriteEntry(String.Format("DeleteVehicleInfoTmp:{0},vehicleList.Count:{1}", deleteCount, If(vehicleList Is Nothing, 0, vehicleList.Count)))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "vehicleTableChange_TableChanged")
@@ -323,7 +323,7 @@ Public Class ClassMonitorTablePLZChange
                 End If
             End If
             If isWriteLog Then
-                My.Application.Log.WriteEntry(String.Format(" tangCiSetTableChange_TableChanged Delete ZoneAlertSetTmp:{0},tangCiSetList.Count:{1}", count, tangCiSetList.Count))
+                My.Application.Log.WriteEntry(String.Format(" tangCiSetTableChange_TableChanged Delete ZoneAlertSetTmp:{0},tangCiSetList.Count:{1}", count, If(tangCiSetList Is Nothing, 0, tangCiSetList.Count)))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "tangCiSetTableChange_TableChanged")
@@ -353,7 +353,7 @@ Public Class ClassMonitorTablePLZChange
                 End If
             End If
             If isWriteLog Then
-                My.Application.Log.WriteEntry(String.Format(" zoneAlertSetTableChange_TableInsertEvent Delete ZoneAlertSetTmp:{0},zoneAlertSetList.Count:{1}", deleteCount, mmlZoneAlertSetList.Count))
+                My.Application.Log.WriteEntry(String.Format(" zoneAlertSetTableChange_TableInsertEvent Delete ZoneAlertSetTmp:{0},zoneAlertSetList.Count:{1}", deleteCount, If(mmlZoneAlertSetList Is Nothing, 0, mmlZoneAlertSetList.Count)))
             End If
 
         Catch ex As Exception
@@ -383,7 +383,7 @@ Public Class ClassMonitorTablePLZChange
                 End If
             End If
             If isWriteLog Then
-                My.Application.Log.WriteEntry(String.Format("TableInsertEvent CmdDeleteZoneListOldFromZoneTmp:{0},zoneList.Count:{1}", count, zoneList.Count))
+                My.Application.Log.WriteEntry(String.Format("TableInsertEvent CmdDeleteZoneListOldFromZoneTmp:{0},zoneList.Count:{1}", count, If(zoneList Is Nothing, 0, zoneList.Count)))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "zoneTableChange_TableInsertEvent")
@@ -416,7 +416,7 @@ Public Class ClassMonitorTablePLZChange
                 End If
             End If
             If isWriteLog Then
-                My.Application.Log.WriteEntry(String.Format("roadOrdersTableChange_TableChangeEvent TruncateTmp:{0},croList.Count:{1}", count, croList.Count))
+                My.Application.Log.WriteEntry(String.Format("roadOrdersTableChange_TableChangeEvent TruncateTmp:{0},croList.Count:{1}", count, If(croList Is Nothing, 0, croList.Count)))
             End If
 
         Catch ex As Exception
