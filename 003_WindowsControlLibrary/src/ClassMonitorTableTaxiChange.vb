@@ -56,8 +56,8 @@ Public Class ClassMonitorTableTaxiChange
             Dim strSql As String = ""
             ' Each query lists its columns and uses dbo. names, as query notifications require.
             strSql = "SELECT id,tel,createDate,oprUser,reason  FROM dbo.TaxiCallPhoneBlack"
-            ' All three registrations share one Try. If one throws, the ones after it are not
-            ' registered, and those tables are never watched.
+            ' Register logs its own failure and returns False without throwing, so one that fails
+            ' does not stop the ones after it.
             taxiCallPhoneBlackTableChangeEvent.Register(strSql, sqlConnection, dbStr)
             strSql = "SELECT sn, depAddr, depLng, depLat, destAddr, destLng, destLat, callPhone, callContent, callType, callDate, createDate, callSrc, callLng, callLat, xiaoFei, callID, oprState  FROM dbo.taxiCallMsgTmp"
             taxiCallMsgTableChange.Register(strSql, sqlConnection, dbStr)
@@ -145,7 +145,7 @@ Public Class ClassMonitorTableTaxiChange
                 End If
             End If
             If isWriteLog Then
-                My.Application.Log.WriteEntry(String.Format("TableInsertEvent CmdDeleteZoneListOldFromZoneTmp:{0},zoneList.Count:{1}", i, zoneList.Count))
+                My.Application.Log.WriteEntry(String.Format("TableInsertEvent CmdDeleteZoneListOldFromZoneTmp:{0},zoneList.Count:{1}", i, If(zoneList Is Nothing, 0, zoneList.Count)))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "zoneTableChange_TableInsertEvent")
