@@ -239,13 +239,13 @@ Public Class ClassMultiMediaRecordManager
         Return Nothing
     End Function
     ''' <summary>
-    ''' This filters on terminalid and the recDate range, the same as GetListByTerminalidDate. The
-    ''' tid argument is compared with terminalid, not with dstObjectID.
+    ''' This filters on dstObjectID and the recDate range, like GetListByTerminalidDate. The
+    ''' tid argument is compared with dstObjectID, not with terminalid.
     ''' </summary>
     Public Function GetListByDstObjectIDDate(ByVal sqlConn As SqlClient.SqlConnection, ByVal tid As String, ByVal startTime As DateTime, ByVal endTime As DateTime) As System.Collections.Generic.List(Of ClassMultiMediaRecord)
         Try
             Dim sqlStr As String
-            sqlStr = "select * from multiMediaRecord where terminalid=@terminalid and recDate>='" & startTime & "' and recDate<='" & endTime & "'"
+            sqlStr = "select * from multiMediaRecord where dstObjectID=@terminalid and recDate>='" & startTime & "' and recDate<='" & endTime & "'"
             Using cmd As New SqlClient.SqlCommand(sqlStr, sqlConn)
                 cmd.Parameters.AddWithValue("@terminalid", Trim(tid))
                 Using rdr As SqlClient.SqlDataReader = cmd.ExecuteReader()
