@@ -66,7 +66,7 @@ Public Class ClassMyAutoUpdate
                     Dim lst As New List(Of String)
                     While Not StreamRead.EndOfStream
                         strline = StreamRead.ReadLine
-                        strline = strline.Replace(" ", "")
+                        strline = strline.Trim()
                         lst.Add(strline)
                     End While
                     Return lst
