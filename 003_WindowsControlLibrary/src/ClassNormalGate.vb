@@ -248,7 +248,7 @@ Public Class ClassNormalGate
                                 If sa.Length > 8 Then
                                     driverNotLoginInterval = sa(7)
                                     emergencyInterval = sa(8)
-                                    heartInterval = sa(9)
+                                    If sa.Length > 9 Then heartInterval = sa(9)
                                 Else
                                     If sa.Length > 7 Then
                                         driverNotLoginInterval = sa(7)
