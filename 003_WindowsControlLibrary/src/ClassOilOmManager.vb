@@ -5,8 +5,7 @@ Public Class ClassOilOmManager
     ''' </summary>
     Dim oilOm As System.Collections.Hashtable = System.Collections.Hashtable.Synchronized(New System.Collections.Hashtable)
     ''' <summary>
-    ''' There is no Return after the Try, so an exception yields the Integer default 0, not the -1
-    ''' the other writers give.
+    ''' An exception yields -1, as the other writers give.
     ''' </summary>
     Public Function DeleteOilType(ByVal dbStr As String, ByVal ot As ClassOilOm) As Integer
         Try
@@ -19,6 +18,7 @@ Public Class ClassOilOmManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeleteOilType")
         End Try
+        Return -1
     End Function
     Public Function DeleteOilType(ByVal sqlConn As SqlClient.SqlConnection, ByVal ot As ClassOilOm) As Integer
         Try
@@ -28,6 +28,7 @@ Public Class ClassOilOmManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeleteOilType")
         End Try
+        Return -1
     End Function
     Public Function UpdateOilType(ByVal dbStr As String, ByVal ot As ClassOilOm) As Integer
         Try
@@ -294,11 +295,9 @@ Public Class ClassOilOmManager
             Dim o As List(Of ClassOilOm) = GetOilOmFromDBByVsn(myConn, vsn)
             If o IsNot Nothing Then
                 For Each oo As ClassOilOm In o
-                    ' Each row is cached under both sensor types, whatever its own sensorType
-                    ' column holds, and both entries share one list object. If several rows carry
-                    ' this vsn, the last one read replaces the earlier ones.
-                    BatchSynOilOm(oo.Vsn, oo.OilOmList, EnumSensorType.油量传感器)
-                    BatchSynOilOm(oo.Vsn, oo.OilOmList, EnumSensorType.称量传感器)
+                    ' Each row is cached under its own sensor type, and also under the other
+                    ' type when this vsn has no row for that type; those entries share one list.
+                    SynOilOmRow(o, oo)
                 Next
             End If
         Catch ex As Exception
@@ -508,16 +507,24 @@ Public Class ClassOilOmManager
             If oollist IsNot Nothing Then
                 For Each value In oollist
                     With value
-                        ' Every vehicle gets an entry for both sensor types sharing one list. A
-                        ' later row with the same vsn overwrites an earlier one for both.
-                        BatchSynOilOm(.Vsn, .OilOmList, EnumSensorType.油量传感器)
-                        BatchSynOilOm(.Vsn, .OilOmList, EnumSensorType.称量传感器)
+                        ' Every vehicle gets an entry for both sensor types. A type with no row
+                        ' of its own shares the list of the vehicle's other row.
+                        SynOilOmRow(oollist, value)
                     End With
                 Next
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "synOilOm" & ex.Message)
         End Try
+    End Sub
+    Private Sub SynOilOmRow(ByVal rows As List(Of ClassOilOm), ByVal row As ClassOilOm)
+        BatchSynOilOm(row.Vsn, row.OilOmList, CType(CByte(row.sensorType), EnumSensorType))
+        For Each st As EnumSensorType In {EnumSensorType.油量传感器, EnumSensorType.称量传感器}
+            If CByte(st) <> CByte(row.sensorType) AndAlso
+               Not rows.Exists(Function(x) x.Vsn = row.Vsn AndAlso CByte(x.sensorType) = CByte(st)) Then
+                BatchSynOilOm(row.Vsn, row.OilOmList, st)
+            End If
+        Next
     End Sub
     Public Sub BatchSynOilOm(ByVal vsn As Integer, ByVal oOlist As List(Of KeyValuePair(Of Single, Single)), Optional ByVal SensorType As EnumSensorType = EnumSensorType.油量传感器)
         Try
