@@ -426,9 +426,13 @@ Public Class ClassOilReport
     ' compared against changes already divided by maxValue.
     If oag / maxValue < 0.05 Then
       oag = 0.05
+    Else
+      oag = oag / maxValue
     End If
     If osg / maxValue < 0.02 Then
       osg = 0.02
+    Else
+      osg = osg / maxValue
     End If
 
     Do While c < extendInfoList.Count
