@@ -258,7 +258,7 @@ Public Class ClassOilReportManager
             sum += extList(i - j).Oil
             j += 1
         End While
-        Return sum / (filterLen * 2)
+        Return If(j > 1, sum / ((j - 1) * 2), 0)
 
     End Function
 End Class
