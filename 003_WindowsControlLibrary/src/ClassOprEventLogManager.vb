@@ -98,7 +98,9 @@ Public Class ClassOprEventLogManager
                 Dim t As ClassOprLog
                 Do While reader.Read
                     t = GetClassOprlogTmpFromReader(reader)
-                    re.Add(t)
+                    If t IsNot Nothing Then
+                        re.Add(t)
+                    End If
                 Loop
                 Return re
             End Using
