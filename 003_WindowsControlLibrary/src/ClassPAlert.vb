@@ -80,6 +80,7 @@ Public Class ClassPAlert
                 .terminalid = recStr(index)
 
             End With
+            Return True
         Catch ex As Exception
 
         End Try
@@ -114,6 +115,7 @@ Public Class ClassPAlert
                 .other = recStr(index) : index += 1
                 .systemTime = CDate(recStr(index))
             End With
+            Return True
 
         Catch ex As Exception
 
