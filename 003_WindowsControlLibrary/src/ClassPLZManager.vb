@@ -209,11 +209,14 @@ Public Class ClassPLZManager
     Public Function GetMAPByNameType(ByVal ptname As String, ByVal type As EnumMapxObjectType, Optional ByVal tid As String = "") As ClassZoneAlertSet
         Try
 
-            ' With no tid, the loop returns on its first pass, so only the first vehicle is
-            ' searched. An empty vmaList gives Nothing.
+            ' With no tid, every vehicle is searched in order and the first match is returned.
+            ' An empty vmaList or no match gives Nothing.
             If tid.Length = 0 Then
                 For Each v As ClassVehicleMoveAlertProperty In vmaList
-                    Return v.IsContainsTypeName(ptname, type)
+                    Dim m As ClassZoneAlertSet = v.IsContainsTypeName(ptname, type)
+                    If Not m Is Nothing Then
+                        Return m
+                    End If
                 Next
             Else
                 ' An unknown tid makes v Nothing, so the next line fails and the function returns
