@@ -93,10 +93,10 @@ Public Class ClassPacketManager
     Private Function GetUnEscapPF(ByVal b() As Byte) As Array
         ' Each pass rescans from the start and may replace b with a shorter array. The returned
         ' array is therefore not necessarily the one passed in.
-        UnEscap(b, FlagPro._5A02, 0)
         UnEscap(b, FlagPro._5A01, 0)
-        UnEscap(b, FlagPro._5E02, 0)
+        UnEscap(b, FlagPro._5A02, 0)
         UnEscap(b, FlagPro._5E01, 0)
+        UnEscap(b, FlagPro._5E02, 0)
         Return b
     End Function
     ''' <summary>
