@@ -62,11 +62,11 @@ Public Class ClassPhotoManager
             Dim sqlstr2 = String.Empty
             Select Case cameraNum
                 Case 0
-                    sqlstr2 = sqlstr & " and (camerano=" & cameraNum & " or camerano is null) order by systemTime asc"
+                    sqlstr2 = sqlstr & " and (camerano=" & cameraNum & " or camerano is null) order by systemTime desc"
                 Case 99
-                    sqlstr2 = sqlstr & " order by systemTime asc"
+                    sqlstr2 = sqlstr & " order by systemTime desc"
                 Case Else
-                    sqlstr2 = sqlstr & " and camerano=" & cameraNum & " order by systemTime asc"
+                    sqlstr2 = sqlstr & " and camerano=" & cameraNum & " order by systemTime desc"
             End Select
             Dim result As New List(Of ClassSendMsg)
             Using dr As SqlDataReader = SqlGetReader(myconn, sqlstr2, "CmdGetLastPhotoData")
@@ -171,18 +171,21 @@ Public Class ClassPhotoManager
     Function CmdGetPhotoDataByDate(ByVal myconn As SqlConnection, ByVal startTime As Date, ByVal endTime As Date, ByVal cameraNum As Integer) As List(Of ClassSendMsg)
         Try
             Dim tableName = GetTableName(startTime, EnumTableName.photos)
-            Dim sqlstr = "SELECT     " & tableName & ".*,Vehicle.VehicleNO  FROM " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN "
+            Dim sqlstr = "SELECT     " & tableName & ".*,Vehicle.VehicleNO  FROM " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN where " & tableName & ".systemTime > @startTime and " & tableName & ".systemTime < @endTime "
             Dim sqlstr2 = String.Empty
             Select Case cameraNum
                 Case 0
-                    sqlstr2 = sqlstr & " where (" & tableName & ".camerano=" & cameraNum & " or " & tableName & ".camerano is null) order by " & tableName & ".systemTime asc"
+                    sqlstr2 = sqlstr & " and (" & tableName & ".camerano=" & cameraNum & " or " & tableName & ".camerano is null) order by " & tableName & ".systemTime asc"
                 Case 99
                     sqlstr2 = sqlstr & " order by " & tableName & ".systemTime asc"
                 Case Else
-                    sqlstr2 = sqlstr & " where " & tableName & ".camerano=" & cameraNum & " order by " & tableName & ".systemTime asc"
+                    sqlstr2 = sqlstr & " and " & tableName & ".camerano=" & cameraNum & " order by " & tableName & ".systemTime asc"
             End Select
             Dim result As New List(Of ClassSendMsg)
-            Using dr As SqlDataReader = SqlGetReader(myconn, sqlstr2, "CmdGetPhotoDataByDate")
+            Using cmd As New SqlCommand(sqlstr2, myconn)
+                cmd.Parameters.AddWithValue("@startTime", startTime)
+                cmd.Parameters.AddWithValue("@endTime", endTime)
+            Using dr As SqlDataReader = cmd.ExecuteReader()
                 Try
                     With dr
                         Do While .Read
@@ -208,6 +211,7 @@ Public Class ClassPhotoManager
                 Catch ex As Exception
                     My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdGetPhotoDataByDate4")
                 End Try
+            End Using
             End Using
         Catch ex As Exception
             Try
@@ -374,16 +378,16 @@ Public Class ClassPhotoManager
                     '检查是否有结尾标记
                     CheckJPEGEndFlag(cc, photoData, recDate)
                     ' The same key is written back after the packet is added and the end marker
-                    ' has been checked.
-                    cameraList(key) = cc
+                    ' has been checked, only while the entry is still present.
+                    If cameraList.ContainsKey(key) Then cameraList(key) = cc
                     Return GetPhotoSendBytes(tid, CByte(camera), CByte(photoSerialNum), CUShort(photoPackNum), photoData, createTime, emptyFlag, lng, lat, speed)
                 End With
             Else
                 ' Only the first two bytes are tested against the JPEG start marker FF D8 (216 is
-                ' D8). Because of And, a first packet is dropped only when neither byte matches.
+                ' D8). Because of Or, a first packet is dropped when either byte does not match.
                 ' Both sides are always evaluated, so a one-byte packet throws, is logged, and
                 ' yields Nothing.
-                If photoData(0) <> &HFF And photoData(1) <> 216 Then
+                If photoData(0) <> &HFF Or photoData(1) <> 216 Then
                     Return Nothing
                 End If
 
@@ -535,6 +539,7 @@ Public Class ClassPhotoManager
     End Sub
     Private Sub checkTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles checkTimer.Elapsed
         Try
+            SyncLock cameraList.SyncRoot
             SyncLock checkList.SyncRoot
                 If checkList.Count > 0 Then
                     Dim tmpList As Hashtable = Hashtable.Synchronized(New Hashtable())
@@ -544,8 +549,8 @@ Public Class ClassPhotoManager
                         If DateDiff(DateInterval.Second, xx.Value, Now) > 3 Then
                             If cameraList(xx.Key) IsNot Nothing Then
                                 CheckIsEntirePhotoNow(cameraList(xx.Key))
-                                tmpList.Add(xx.Key, xx.Value)
                             End If
+                            tmpList.Add(xx.Key, xx.Value)
                         End If
                     Next
 
@@ -559,6 +564,7 @@ Public Class ClassPhotoManager
                     ' again.
                     checkTimer.Enabled = False
                 End If
+            End SyncLock
             End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ResendPhoto")
