@@ -867,6 +867,7 @@ Public Class ClassPlanetDataManager
                 Return UpdateLastPlanetdataByVsn(sqlconn, lng, lat, vsn)
             End Using
         Catch ex As Exception
+            My.Application.Log.WriteException(ex, TraceEventType.Critical, "UpdateLastPlanetdataByVsn")
 
         End Try
 
@@ -881,10 +882,10 @@ Public Class ClassPlanetDataManager
             Dim sqlstr As String = String.Format("update planetdata set Longitude={0},Latitude={1},BigLatitude={1},BigLongitude={0} where vehiclesn={2}", lng, lat, vsn)
             Return SqlExecuteNonQuery(sqlConn, sqlstr)
         Catch ex As Exception
-
+            My.Application.Log.WriteException(ex, TraceEventType.Critical, "UpdateLastPlanetdataByVsn")
         End Try
 
-        ' -1 means the update threw; nothing is logged.
+        ' -1 means the update threw; the exception is logged.
         Return -1
     End Function
     '根据分公司查询车辆最后信息
