@@ -338,15 +338,19 @@ Public Class ClassQJLedManager
     End Sub
 
     ''' <summary>
-    ''' Sends the same frame to every LED server. An exception on one server ends the loop, so the
-    ''' servers after it get nothing.
+    ''' Sends the same frame to every LED server. An exception on one server is logged, and the loop
+    ''' goes on to the servers after it.
     ''' </summary>
     Public Sub SendDataToLedServer(ByVal b As Byte(), ByVal ledServerManager As ClassLedServerManager, ByVal isWriteLog As Boolean)
         Try
             Dim LEDServerList As List(Of ClassLedServer) = ledServerManager.GetLEDServerList
             For Each Led As ClassLedServer In LEDServerList
-                Led.ItcpLed.Send(b)
-                If isWriteLog Then My.Application.Log.WriteEntry(String.Format("GPS平台收到透传数据并发送到LED Server{0}", BitConverter.ToString(b)))
+                Try
+                    Led.ItcpLed.Send(b)
+                    If isWriteLog Then My.Application.Log.WriteEntry(String.Format("GPS平台收到透传数据并发送到LED Server{0}", BitConverter.ToString(b)))
+                Catch ex As Exception
+                    My.Application.Log.WriteException(ex, TraceEventType.Critical, "SendDataToLedServer")
+                End Try
             Next
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "SendDataToLedServer")
@@ -456,9 +460,8 @@ Public Class ClassQJLedManager
                     index = 0
                     Dim username As Byte() = New Byte(3) {}
                     Array.Copy(pContent, index, username, 0, username.Length)
-                    ' The four name bytes are decoded as UTF-16 after trailing empty bytes are
-                    ' trimmed.
-                    Dim uname As String = Encoding.Unicode.GetString(ModulePublicFunction.RemoveEndEmptyBytes(username))
+                    ' The four name bytes are decoded as a BCD id.
+                    Dim uname As String = GetBCDStr(username, 8)
                     ' The ack is sent before the event is raised, so anything a handler sends goes
                     ' out after it.
                     SendGetAccOnListRequestFromLedServerAck(itcp, EnumQJLedResult.成功, uname, isWriteLog)
