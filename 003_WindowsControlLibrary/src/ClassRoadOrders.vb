@@ -146,7 +146,7 @@ Public Class ClassRoadOrders
     ''' </summary>
     Function FromStr(str() As String) As Boolean
         Dim strIndex As Integer = 0
-        If str.Length < 6 Then Return False
+        If str.Length < 8 Then Return False
         With Me
             .centersn = CInt(str(strIndex))
             strIndex += 1
