@@ -469,9 +469,9 @@ Public Class ClassRoadOrdersManager
                                         "zoneList, createMan, avoidZoneList) " & _
                                        " VALUES (" & .centersn & ",@createDate,@orderName,@zoneList,@createMan,@avoidZoneList)"
                 Using cmd As New SqlCommand(strsql, sqlConn)
-                    ' createDate is always stamped with the current local time as a string; any
+                    ' createDate is always stamped with the current local time as a date value; any
                     ' createDate already set on t is not written.
-                    cmd.Parameters.AddWithValue("@createDate", CStr(Now))
+                    cmd.Parameters.AddWithValue("@createDate", Now)
                     cmd.Parameters.AddWithValue("@orderName", Trim(.orderName))
                     cmd.Parameters.AddWithValue("@zoneList", Trim(.zoneList))
                     cmd.Parameters.AddWithValue("@createMan", Trim(.createMan))
@@ -513,7 +513,7 @@ Public Class ClassRoadOrdersManager
                 Using cmd As New SqlCommand(strsql, sqlConn)
                     ' Every update moves createDate to now, so GetLastBycentersn then treats the
                     ' updated order as the newest for its name.
-                    cmd.Parameters.AddWithValue("@createDate", CStr(Now))
+                    cmd.Parameters.AddWithValue("@createDate", Now)
                     cmd.Parameters.AddWithValue("@orderName", Trim(.orderName))
                     cmd.Parameters.AddWithValue("@zoneList", Trim(.zoneList))
                     cmd.Parameters.AddWithValue("@avoidZoneList", Trim(.avoidZoneList))
