@@ -27,7 +27,7 @@ Public Class ClassSaveLine
                             Case Else
                                 Dim p0 As MMapPoint = pts(i - 1)
                                 Dim p2 As MMapPoint = pts(i)
-                                Dim p3 As MMapPoint = pts(i + 1)
+                                Dim p3 As MMapPoint = If(i < pts.Length - 1, pts(i + 1), pts(i))
                                 ' A middle point is kept only where the direction changes. For
                                 ' (0,0), (1,1), (2,2) the slopes match, so (1,1) is dropped.
                                 If p2.X <> p0.X And i < pts.Length - 1 Then
@@ -52,6 +52,8 @@ Public Class ClassSaveLine
                                         If p3.X <> p2.X Then
                                             SaveLine(p2, temp, tmpPts)
                                         End If
+                                    Else
+                                        SaveLine(p2, temp, tmpPts)
                                     End If
                                 End If
                         End Select
@@ -86,7 +88,7 @@ Public Class ClassSaveLine
                     While i < iPacketCount
                         Dim packet As String = String.Empty
                         If i = iPacketCount - 1 Then
-                            Dim restLen As Integer = zt.Length Mod 512
+                            Dim restLen As Integer = zt.Length - j + 1
                             If restLen <> 0 Then
                                 packet = Mid(zt, j, restLen)
                             End If
@@ -168,7 +170,7 @@ Public Class ClassSaveLine
                     ' The line attributes start at field 5.
                     tmpll.FromStrForTrans(myStr, 5)
                     Dim index As Integer = GetLnIndex(lnName)
-                    ' If no entry has this name, Item(-1) throws and the empty Catch drops the
+                    ' If no entry has this name, Item(-1) throws and the Catch logs and drops the
                     ' message.
                     Dim s As String = lnSaveList.Item(index).GetLnStr()
                     Dim zipFlag As Boolean
@@ -183,7 +185,7 @@ Public Class ClassSaveLine
             End Select
 
         Catch ex As Exception
-
+            My.Application.Log.WriteException(ex, TraceEventType.Critical, "BatchRecSaveLine")
         End Try
 
     End Sub
