@@ -17,9 +17,9 @@ Public Class ClassSendMsg
 #Region ".toAndroidUdp"
     Public Function ToAndroidUdp() As Byte()
 
-        ' The buffer is 24 bytes. jj advances by each piece's own length, so pieces are packed
-        ' back to back and must total at most 24 bytes; any bytes left unfilled stay zero.
-        Dim ms(23) As Byte
+        ' The buffer is 25 bytes. jj advances by each piece's own length, so pieces are packed
+        ' back to back and must total at most 25 bytes; any bytes left unfilled stay zero.
+        Dim ms(24) As Byte
         Dim jj = 0
 
         Dim myBytes() As Byte = {}
@@ -85,16 +85,16 @@ Public Class ClassSendMsg
 
         With Me
             .altitude = info.GetValue("altitude", GetType(UInt16))
-            .CurAccStateTime = info.GetValue("CurAccStateTime", GetType(UInt64))
-            .CurLoadOnTime = info.GetValue("CurLoadOnTime", GetType(UInt64))
-            .DataUsage = info.GetValue("DataUsage", GetType(UInt64))
+            .CurAccStateTime = info.GetValue("CurAccStateTime", GetType(Double))
+            .CurLoadOnTime = info.GetValue("CurLoadOnTime", GetType(Double))
+            .DataUsage = info.GetValue("DataUsage", GetType(Double))
             .Distance = info.GetValue("Distance", GetType(Double))
             .IsLoadOn = info.GetValue("IsLoadOn", GetType(Byte))
             .IsPowerOn = info.GetValue("IsPowerOn", GetType(Byte))
             .IsValideGpsInfo = info.GetValue("IsValideGpsInfo", GetType(Byte))
-            .LastAccStateTime = info.GetValue("LastAccStateTime", GetType(UInt64))
+            .LastAccStateTime = info.GetValue("LastAccStateTime", GetType(Double))
             .LastLoadOnState = info.GetValue("LastLoadOnState", GetType(Byte))
-            .LastLoadOnTime = info.GetValue("LastLoadOnTime", GetType(UInt64))
+            .LastLoadOnTime = info.GetValue("LastLoadOnTime", GetType(Double))
             .MyProtocolNo = info.GetValue("MyProtocolNo", GetType(Int32))
             .MyRecAngel = info.GetValue("MyRecAngel", GetType(Int16))
             .MyRecBytesTotal = info.GetValue("MyRecBytesTotal", GetType(UInt64))
@@ -358,15 +358,19 @@ Public Class ClassSendMsg
     End Property
     ''' <summary>
     ''' VehicleSN has no storage of its own and reads and writes MyRecBytesTotal. The two always
-    ''' hold the same value, so anything that sets one (FromStr, FromArrayForExtend,
-    ''' GetFromClassDriverWorkLog) changes the other.
+    ''' hold the same value, a negative VehicleSN being kept as its unsigned 32-bit form, so
+    ''' anything that sets one (FromStr, FromArrayForExtend, GetFromClassDriverWorkLog) changes
+    ''' the other.
     ''' </summary>
     Public Property VehicleSN As Integer
         Get
+            If MyRecBytesTotal > Integer.MaxValue AndAlso MyRecBytesTotal <= UInteger.MaxValue Then
+                Return CInt(CLng(MyRecBytesTotal) - 4294967296L)
+            End If
             Return MyRecBytesTotal
         End Get
         Set(value As Integer)
-            MyRecBytesTotal = value
+            MyRecBytesTotal = CULng(CLng(value) And &HFFFFFFFFL)
         End Set
     End Property
     Public Property MyRecBytesTotal As ULong
@@ -845,13 +849,13 @@ Public Class ClassSendMsg
 
                 Dim floatTmp As Single
                 floatTmp = Convert.ToSingle(myrecstr(i))
-                ' Longitude is cut to 5 decimals but latitude only to 4. Int floors, so negatives
-                ' move away from zero: 116.036127 gives 116.03612, 39.873826 gives 39.8738, and
+                ' Longitude and latitude are cut to 5 decimals. Int floors, so negatives
+                ' move away from zero: 116.036127 gives 116.03612, 39.873826 gives 39.87382, and
                 ' -73.123456 gives -73.12346 (before Single rounding).
                 .MyRecLongtitude = Int(floatTmp * 100000.0) / 100000.0 : i += 1
 
                 floatTmp = Convert.ToSingle(myrecstr(i))
-                .MyRecLatitude = Int(floatTmp * 10000.0) / 10000.0 : i += 1
+                .MyRecLatitude = Int(floatTmp * 100000.0) / 100000.0 : i += 1
 
                 .MyRecSpeed = myrecstr(i) : i += 1
 
@@ -1249,16 +1253,16 @@ Public Class ClassSendMsg
 
             Dim datetmp As Date = DateAdd(DateInterval.Hour, -8, .MyRecDate)
             Dim validtmp As String = "A"
-            ' Here only 无效 writes "V", and every other state writes "A", not just 高精度. Longitude
-            ' comes first, then latitude to 4 decimals, with no hemisphere letters, and speed is
+            ' Here only 无效 writes "V", and every other state writes "A", not just 高精度. Latitude
+            ' comes first, then longitude, both in degree-minute form followed by N and E, and speed is
             ' the raw value.
             If .IsValideGpsInfo = EnumIsValideGps.无效 Then validtmp = "V"
             Return "*QG," & Right(.MyTerminalID, 10) _
                                & ",V1," _
                                & datetmp.ToString("HHmmss") _
                                & "," & validtmp _
-                               & "," & .MyRecLongtitude.ToString("f5") _
-                               & "," & .MyRecLatitude.ToString("f4") _
+                               & "," & ModulePublicFunction.ConvertLngLatToString(.MyRecLatitude) & ",N" _
+                               & "," & ModulePublicFunction.ConvertLngLatToString(.MyRecLongtitude) & ",E" _
                                & "," & .MyRecSpeed _
                                & "," & .MyRecAngel _
                                & "," & datetmp.ToString("ddMMyy") _
