@@ -17,6 +17,7 @@ Public Class ClassSolnetroCmdCache
         Dim cmdlen As Integer
 
         ' Sums the commands across all terminals, not the number of terminals.
+        SyncLock sendCmdCache.SyncRoot
         Dim deCmd As IDictionaryEnumerator = sendCmdCache.GetEnumerator()
 
         While deCmd.MoveNext()
@@ -24,6 +25,7 @@ Public Class ClassSolnetroCmdCache
             Dim cmd As SolnetroSubCmd = de.Value
             cmdlen += cmd.GetCmdsCount()
         End While
+        End SyncLock
 
         Return cmdlen
     End Function
@@ -31,8 +33,9 @@ Public Class ClassSolnetroCmdCache
     Public Function GetCmdsList() As String
         Dim cmdlen As Integer
 
-        Dim deCmd As IDictionaryEnumerator = sendCmdCache.GetEnumerator()
         Dim strBuilder As StringBuilder = New StringBuilder()
+        SyncLock sendCmdCache.SyncRoot
+        Dim deCmd As IDictionaryEnumerator = sendCmdCache.GetEnumerator()
 
         While deCmd.MoveNext()
             Dim de As DictionaryEntry = deCmd.Current
@@ -40,6 +43,7 @@ Public Class ClassSolnetroCmdCache
             cmdlen += scmd.GetCmdsCount()
             strBuilder.Append(scmd.ToString() + ";")
         End While
+        End SyncLock
         ' For example, two terminals holding 2 and 3 commands give "count:5,content:" followed by
         ' each terminal's list, each ending in ";".
         Return String.Format("count:{0},content:{1}", cmdlen, strBuilder.ToString())
@@ -128,7 +132,7 @@ Public Class ClassSolnetroCmdCache
             End If
 
             With sendCmdCache
-
+                SyncLock .SyncRoot
                 If sendCmdCache.ContainsKey(terminalId) Then
                     scmd = CType(sendCmdCache(terminalId), SolnetroSubCmd)
                     scmd.AddCmd(cmd, cmdStr)
@@ -138,6 +142,7 @@ Public Class ClassSolnetroCmdCache
                     scmd1.AddCmd(cmd, cmdStr)
                     .Add(terminalId, scmd1)
                 End If
+                End SyncLock
             End With
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "AddCmdCache")
