@@ -62,7 +62,6 @@ Public Class ClassSpeedReport
                                 Case EnumSpeedChangeType.停止状态
 
                                 Case EnumSpeedChangeType.正常状态
-                                    Batch_Stop_Event(runExtendInfo, extendInfoList(sn - 1))
                                     runExtendInfo = extendInfoList(sn)
                                     Batch_Run_Event(stopExtendInfo, extendInfoList(sn - 1))
                                     Batch_NormalRun_Event(normalRunExtendInfo, extendInfoList(sn - 1))
@@ -106,6 +105,7 @@ Public Class ClassSpeedReport
                             curState = EnumSpeedChangeType.正常状态
                         Case Is > osg
                             '当前速度大于超速，超速状态
+                            If sn = 1 Then curState = EnumSpeedChangeType.超速状态
                             Select Case curState
                                 Case EnumSpeedChangeType.停止状态
                                     Batch_Stop_Event(runExtendInfo, extendInfoList(sn - 1))
@@ -127,9 +127,9 @@ Public Class ClassSpeedReport
             ' After the loop, the last record closes the stretch still open, but only when its
             ' speed band matches curState.
             sn = extendInfoList.Count
-            ' An empty list fails here on index -1, and a speed outside 0 to 255 fails the Byte
-            ' conversion. Both are caught below, and then no closing event is raised.
-            Dim curSpeed1 As Byte = extendInfoList(sn - 1).MyRecSpeed
+            ' An empty list fails here on index -1. This is caught below, and then no closing
+            ' event is raised.
+            Dim curSpeed1 As Single = extendInfoList(sn - 1).MyRecSpeed
             Select Case curSpeed1
                 Case 0
                     '当前速度为0，停止状态
