@@ -39,6 +39,7 @@ Public Class ClassStateReportManager
       loadonReport.Remove(tid)
       longTimeNotMovingOrNoDataAlert.RemoveTid(tid)
       oilSendMsgHash.Remove(tid)
+      NoDataAlertTable.Remove(tid)
    End Sub
 
    Public Function GetSendMsg(ByVal tid As String) As ClassSendMsg
@@ -123,9 +124,9 @@ Public Class ClassStateReportManager
 
                      End If
 
-                     ' Usage is worked out before the ordering check, but an older message never
-                     ' replaces the stored one.
-                     BatchDataUsage(tmpSm, preTmp, tmpSm, msgLen)
+                     ' Usage is worked out only for a message at least as new as the stored one;
+                     ' an older message never replaces the stored one.
+                     If tmpSm.MyRecDate >= preTmp.MyRecDate Then BatchDataUsage(tmpSm, preTmp, tmpSm, msgLen)
 
                      ' Only a message at least as new as the stored one updates state; an older
                      ' one returns without touching any tracker.
@@ -212,15 +213,27 @@ Public Class ClassStateReportManager
    ''' </summary>
    <NonSerialized()>
    Dim WithEvents sendTimer As New Timers.Timer
+
+   ' Time of the last no-data alert per terminal; kept apart from the stored receive date.
+   <NonSerialized()>
+   Dim noDataAlertHash As Hashtable = Hashtable.Synchronized(New Hashtable)
+
+   Private Function NoDataAlertTable() As Hashtable
+      If noDataAlertHash Is Nothing Then
+         noDataAlertHash = Hashtable.Synchronized(New Hashtable)
+      End If
+      Return noDataAlertHash
+   End Function
    Public Sub StartSendTimer(ByVal chkInterval As Integer, ByVal longTimeNotMovingInterval As Integer)
       Try
          With sendTimer
-            .Interval = chkInterval
             ' Compared in hours in Sync.
             _longTimeNotMovingAlertInterval = longTimeNotMovingInterval
             ' Intervals under one second are replaced by one minute.
             If chkInterval < 1000 Then
                .Interval = 1000 * 60
+            Else
+               .Interval = chkInterval
             End If
 
             .Start()
@@ -308,18 +321,26 @@ Public Class ClassStateReportManager
 
                Dim tmpSm As ClassSendMsg = de.Value
 
+               Dim silentSince As Date = tmpSm.MyRecDate
+               Dim lastAlert As Object = NoDataAlertTable.Item(tmpSm.MyTerminalID)
+               If lastAlert IsNot Nothing AndAlso CDate(lastAlert) > silentSince Then
+                  silentSince = CDate(lastAlert)
+               End If
+
                ' Raised on every tick while the terminal stays silent, not just once.
-               If DateDiff(DateInterval.Minute, tmpSm.MyRecDate, Now) > 10 Then
+               If DateDiff(DateInterval.Minute, silentSince, Now) > 10 Then
                   RaiseEvent terminalTimeOut(Me, tmpSm)
                End If
 
 
-               If DateDiff(DateInterval.Hour, tmpSm.MyRecDate, Now) > Me._longTimeNotMovingAlertInterval Then
-                  ' This changes the stored receive date. The no-data alert repeats only after
-                  ' another full interval, and the 10-minute timeout stops firing until 10 minutes
-                  ' later.
-                  tmpSm.MyRecDate = Now
-                  RaiseEvent LongTimeNoDataAlert(Me, tmpSm)
+               If DateDiff(DateInterval.Hour, silentSince, Now) > Me._longTimeNotMovingAlertInterval Then
+                  ' The alert time is kept apart from the stored receive date. The no-data alert
+                  ' repeats only after another full interval, and the 10-minute timeout stops
+                  ' firing until 10 minutes later.
+                  NoDataAlertTable.Item(tmpSm.MyTerminalID) = Now
+                  Dim alertSm As ClassSendMsg = tmpSm.Clone
+                  alertSm.MyRecDate = Now
+                  RaiseEvent LongTimeNoDataAlert(Me, alertSm)
                End If
 
             Next
