@@ -77,8 +77,8 @@ Public Class ClassSubMonitorTableChange
             ' Raise our own TableChangeEvent event. 
             RaiseEvent TableChangeEvent(sender, e, SqlConn)
 
-            ' Re-register the SqlDependency 
-            RegisterInterval()
+            ' Re-register the SqlDependency, unless the subscription itself was rejected
+            If e.Type <> SqlNotificationType.Subscribe Then RegisterInterval()
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "dep_OnChange")
         End Try
@@ -163,8 +163,8 @@ Public Class ClassSubMonitorTableChange
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
-                StopDependency()
-                SqlConn.Dispose()
+                If _DbStr IsNot Nothing Then StopDependency()
+                If SqlConn IsNot Nothing Then SqlConn.Dispose()
             End If
         End If
         ' The flag is set even when disposing is False.
