@@ -41,6 +41,7 @@ Public Class ClassTEnumsManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassTEnumsManager_ DeleteBySn")
         End Try
+        Return -1
     End Function
 
     Public Function DeleteBySn(ByVal sqlConn As SqlClient.SqlConnection, ByVal sn As Integer) As Integer
