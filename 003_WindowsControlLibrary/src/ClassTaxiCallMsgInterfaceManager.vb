@@ -51,6 +51,8 @@ Public Class ClassTaxiCallMsgInterfaceManager
             ' values they hold when it fires.
             _rowId = monitorLine
             _callPhone = callPhone
+            hasRecFiveDataResult = False
+            taxiCallMsg = New ClassTaxiCallMsg
             ' The wait ends on sp.Set() or after 56000 ms; its return value is not used.
             sp.WaitOne(56000) '56秒超时
             ' The outcome comes from the flag the handler sets, not from whether the wait
