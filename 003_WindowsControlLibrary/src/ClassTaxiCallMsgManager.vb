@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports System.Globalization
 Imports WindowsControlLibrary.Voice
 
 ''' <summary>
@@ -98,7 +99,7 @@ Public Class ClassTaxiCallMsgManager
                     End If
 
                 End While
-                x.Sort(Function(c1 As ClassTaxiCallMsg, c2 As ClassTaxiCallMsg) (Date.Compare(c1.callDate, c2.callDate) > 0))
+                x.Sort(Function(c1 As ClassTaxiCallMsg, c2 As ClassTaxiCallMsg) Date.Compare(c2.callDate, c1.callDate))
                 Return x
             End Using
         Catch ex As Exception
@@ -524,7 +525,7 @@ Public Class ClassTaxiCallMsgManager
     Public Function GetListByCallType(ByVal sqlConn As SqlConnection, ByVal callType As Integer, ByVal startTime As Date, ByVal endTime As Date) As List(Of ClassTaxiCallMsg)
         Try
             ' Both bounds are inclusive, so a record created exactly at endTime is returned.
-            Dim sqlstr1 As String = "select * from taxiCallMsg where callType=" & callType & " and createDate>='" & startTime & "' and createDate<='" & endTime & "'"
+            Dim sqlstr1 As String = "select * from taxiCallMsg where callType=" & callType & " and createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "' and createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "'"
             Dim x As List(Of ClassTaxiCallMsg) = New List(Of ClassTaxiCallMsg)
             Using sqlRead As SqlDataReader = SqlGetReader(sqlConn, sqlstr1, "GetListByCallType")
                 Dim t As ClassTaxiCallMsg
@@ -556,7 +557,7 @@ Public Class ClassTaxiCallMsgManager
     Public Function GetListByCallSrc(ByVal sqlConn As SqlConnection, ByVal callSrc As EnumAccessDeviceType, ByVal startTime As Date, ByVal endTime As Date, ByVal companyID As String) As List(Of ClassTaxiCallMsg)
         Try
             ' companyID is always part of the filter, whatever callSrc is.
-            Dim sqlstr1 As String = "select * from taxiCallMsg where createDate>='" & startTime & "' and createDate<='" & endTime & "' and companyID='" & SqlText(companyID) & "'"
+            Dim sqlstr1 As String = "select * from taxiCallMsg where createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "' and createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "' and companyID='" & SqlText(companyID) & "'"
             ' 所有 adds no callsrc condition, so every source is returned. Any other member filters
             ' on its value converted by CByte. A value outside 0 to 255 makes CByte throw
             ' OverflowException; that is logged and Nothing is returned.
@@ -634,7 +635,7 @@ Public Class ClassTaxiCallMsgManager
     Public Function GetListByCallPhone(ByVal sqlconn As SqlConnection, ByVal callPhone As String, ByVal startTime As Date, ByVal endTime As Date) As List(Of ClassTaxiCallMsg)
         Try
             ' The result is ordered newest createDate first. The overload above applies no order.
-            Dim sqlstr1 As String = "select * from taxiCallMsg where callPhone='" & SqlText(callPhone) & "' and createDate>='" & startTime & "' and createDate<='" & endTime & "' order by createDate desc"
+            Dim sqlstr1 As String = "select * from taxiCallMsg where callPhone='" & SqlText(callPhone) & "' and createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "' and createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "' order by createDate desc"
             Dim x As List(Of ClassTaxiCallMsg) = New List(Of ClassTaxiCallMsg)
             Using sqlRead As SqlDataReader = SqlGetReader(sqlconn, sqlstr1, "GetListByCallPhone")
                 Dim t As ClassTaxiCallMsg
@@ -728,20 +729,20 @@ Public Class ClassTaxiCallMsgManager
                 ' ackDate and companyID are left untouched; the ack Update overloads write those.
                 Dim sqlCmd As String = "UPDATE    taxiCallMsg " & _
                     " SET depAddr ='" & SqlText(Trim(.depAddr)) & "', " & _
-                    "depLng =" & .depLng & ", " & _
-                     "depLat =" & .depLat & ", " & _
+                    "depLng =" & Convert.ToString(.depLng, CultureInfo.InvariantCulture) & ", " & _
+                     "depLat =" & Convert.ToString(.depLat, CultureInfo.InvariantCulture) & ", " & _
                      "destAddr ='" & SqlText(Trim(.destAddr)) & "', " & _
                      "callPhone ='" & SqlText(Trim(.callPhone)) & "', " & _
                      "callContent ='" & SqlText(Trim(.callContent)) & "', " & _
                      "callType =" & .callType & ", " & _
-                     "callDate ='" & .callDate & "', " & _
-                     "createDate ='" & .createDate & "', " & _
+                     "callDate ='" & .callDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "', " & _
+                     "createDate ='" & .createDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "', " & _
                      "callSrc =" & .callSrc & ", " & _
-                     "callLng =" & .callLng & ", " & _
-                     "callLat =" & .callLat & ", " & _
-                     "xiaoFei =" & .xiaoFei & _
-                     ", destLat=" & .destLat & _
-                     ", destLng=" & .destLng & _
+                     "callLng =" & Convert.ToString(.callLng, CultureInfo.InvariantCulture) & ", " & _
+                     "callLat =" & Convert.ToString(.callLat, CultureInfo.InvariantCulture) & ", " & _
+                     "xiaoFei =" & Convert.ToString(.xiaoFei, CultureInfo.InvariantCulture) & _
+                     ", destLat=" & Convert.ToString(.destLat, CultureInfo.InvariantCulture) & _
+                     ", destLng=" & Convert.ToString(.destLng, CultureInfo.InvariantCulture) & _
                      " where  sn=" & t.sn
                 Return SqlExecuteNonQuery(sqlConn, sqlCmd)
             End With
@@ -777,7 +778,7 @@ Public Class ClassTaxiCallMsgManager
             Dim sqlCmd As String = "UPDATE    taxiCallMsg " & _
                             " SET callID=" & callID & "," & _
                             "depAddr='" & SqlText(Trim(depAddr)) & "'," & _
-                            "createDate='" & Now & "'" & _
+                            "createDate='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "'" & _
                             " where  sn=" & sn
             Return SqlExecuteNonQuery(sqlConn, sqlCmd)
         Catch ex As Exception
@@ -813,7 +814,7 @@ Public Class ClassTaxiCallMsgManager
             ' is written as its numeric value, and companyId is overwritten along with the result.
             Dim sqlCmd As String = "UPDATE    taxiCallMsg " & _
                            " SET  isAcked=" & isAcked & "," & _
-                           "ackDate='" & ackDate & "'," & _
+                           "ackDate='" & ackDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "'," & _
                            "companyId='" & SqlText(companyId) & "'" & _
                            " where  callID=" & callID & " and callPhone='" & SqlText(callPhone) & "'"
             Return SqlExecuteNonQuery(sqlConn, sqlCmd)
@@ -840,7 +841,7 @@ Public Class ClassTaxiCallMsgManager
             ' unchanged.
             Dim sqlCmd As String = "UPDATE    taxiCallMsg " & _
                            " SET  isAcked=" & isAcked & "," & _
-                           "ackDate='" & ackDate & "'" & _
+                           "ackDate='" & ackDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "'" & _
                            " where  sn=" & sn
             Return SqlExecuteNonQuery(sqlConn, sqlCmd)
         Catch ex As Exception
