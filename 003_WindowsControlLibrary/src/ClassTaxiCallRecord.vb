@@ -101,7 +101,7 @@ Public Class ClassTaxiCallRecord
             .createDate = Now
             .Dst = ""
             .humenNum = 0
-            .InputMan = .centersn
+            .InputMan = ""
             .memo = ""
             .sn = -1
             .src = ""
