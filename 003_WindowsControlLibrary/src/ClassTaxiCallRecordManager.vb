@@ -92,8 +92,10 @@ Public Class ClassTaxiCallRecordManager
         Dim commandText As String
         Dim reader As SqlDataReader
         Try
-            commandText = "select * from taxiCallRecord where callDate='" & callDate & "'"
-            reader = ModuleSql.SqlGetReader(sqlConn, commandText, "GetClassByCallDate")
+            commandText = "select * from taxiCallRecord where callDate=@callDate"
+            Dim cmd As New SqlCommand(commandText, sqlConn)
+            cmd.Parameters.AddWithValue("@callDate", callDate)
+            reader = cmd.ExecuteReader()
             Using (reader)
                 ' Only the first row is used. Returning inside the loop leaves the Using block,
                 ' which closes the reader. When several rows share a callDate, the row returned
