@@ -181,10 +181,19 @@ Public Class ClassTaxiCallVoiceChannel
         Try
             ' A timeout is reported only if no acknowledgement has been recorded by the time
             ' the wait ends.
-            If Not Me.IsAcked Then
-                RaiseEvent userCallAckEvent(sender, Me.callDate, Me.CallIndex, Me.callPhoneNum, Me.CallSrc, _userID, EnumTaxiCallAckResult.超时无应答)
-            Else
-                RaiseEvent userCallAckEvent(sender, Me.callDate, Me.CallIndex, Me.callPhoneNum, Me.CallSrc, _userID, EnumTaxiCallAckResult.已应答_成功确认)
+            Dim report As Boolean
+            Dim acked As Boolean
+            SyncLock syncLockIsAcked
+                report = Not Me.ackReportedValue
+                Me.ackReportedValue = True
+                acked = Me.isAckedValue
+            End SyncLock
+            If report Then
+                If Not acked Then
+                    RaiseEvent userCallAckEvent(sender, Me.callDate, Me.CallIndex, Me.callPhoneNum, Me.CallSrc, _userID, EnumTaxiCallAckResult.超时无应答)
+                Else
+                    RaiseEvent userCallAckEvent(sender, Me.callDate, Me.CallIndex, Me.callPhoneNum, Me.CallSrc, _userID, EnumTaxiCallAckResult.已应答_成功确认)
+                End If
             End If
             '停止计时器，20110307
             With Me.overTimeTimer
@@ -206,20 +215,26 @@ Public Class ClassTaxiCallVoiceChannel
     ''' </summary>
     Dim syncLockIsAcked As New Object
     Private isAckedValue As Boolean
+    Private ackReportedValue As Boolean
     Public Property IsAcked() As Boolean
         Set(ByVal value As Boolean)
-            ' The lock covers only the flag. The event and the timer stop run outside it,
-            ' concurrently with Elapsed.
+            ' The lock covers the flag and the one-time report decision. The event and the
+            ' timer stop run outside it.
+            Dim report As Boolean
             SyncLock syncLockIsAcked
                 Me.isAckedValue = value
+                report = value AndAlso Not Me.ackReportedValue
+                If report Then Me.ackReportedValue = True
             End SyncLock
 
             Try
-                ' The event is raised on every set, True or False, and always with 已应答_成功确认.
-                RaiseEvent userCallAckEvent(Me, Me.callDate, Me.callIndex, Me.callPhoneNum, Me.callSrc, _userID, EnumTaxiCallAckResult.已应答_成功确认)
+                ' The event is raised once, on the first True set, with 已应答_成功确认.
+                If report Then
+                    RaiseEvent userCallAckEvent(Me, Me.callDate, Me.callIndex, Me.callPhoneNum, Me.callSrc, _userID, EnumTaxiCallAckResult.已应答_成功确认)
+                End If
 
-                ' A tick already queued can still run Elapsed after Stop. Elapsed then sees
-                ' the flag set and reports success.
+                ' A tick already queued can still run Elapsed after Stop. Elapsed then finds
+                ' the result already reported and raises nothing.
                 If value Then
                     '停止计时器，20110307
                     With Me.overTimeTimer
@@ -298,7 +313,7 @@ Public Class ClassTaxiCallVoiceChannel
             .CallSrc = EnumAccessDeviceType.未知
             .CallVoiceData = New List(Of Byte())
             .Channel = Nothing
-            ' No handler can be attached yet, so the event this setter raises reaches nobody.
+            ' Setting False raises no event.
             .IsAcked = False
             .isBeginSend = False
             ' False does not arm the timer. The wait starts only when a caller sets True.
