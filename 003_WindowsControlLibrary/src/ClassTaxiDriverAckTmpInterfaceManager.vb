@@ -33,6 +33,9 @@ Public Class ClassTaxiDriverAckTmpInterfaceManager
         Try
             ' These are set before waiting because the handler compares incoming rows against
             ' them.
+            hasRecFiveDataResult = False
+            taxiDriverAckInfo = New ClassTaxiDriverAckInfo
+            sp.Reset()
             _callId = callID
             _callPhone = callPhone
 
