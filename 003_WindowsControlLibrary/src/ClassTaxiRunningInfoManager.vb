@@ -222,7 +222,7 @@ Public Class ClassTaxiRunningInfoManager
     Public Function Insert(ByVal sqlConn As SqlClient.SqlConnection, ByVal t As ClassTaxiRunningInfo) As Integer
         Try
             With t
-                Dim tableName As String = GetTableName(Now, EnumTableName.TaxiRunningInfo)
+                Dim tableName As String = GetTableName(.beginDate, EnumTableName.TaxiRunningInfo)
                 Dim sqlstr As String = "INSERT INTO " & tableName & _
                     " (terminalID, startLng, startLat, endLng, endLat, yingYunID, pingJiaID, pingJia, dianZhaoID, vehicleNo, yingYunZheng, zhiGeZheng, beginDate, endDate, "
                 sqlstr = sqlstr & " countDistance, loadOffDistance, extendFei, weiTimeSecond, tradeFei, currentCarNumber, tradeType, createDate) VALUES ('" & _
