@@ -63,10 +63,8 @@ Public Class ClassTcpServer
             End If
             bindIP = Nothing
             With _TcpLisenter
-                ' Set before the explicit Bind, since the address-use option has to precede
-                ' binding.
+                ' Set before Start, since the address-use option has to precede binding.
                 .ExclusiveAddressUse = True
-                .Server.Bind(New System.Net.IPEndPoint(System.Net.IPAddress.Any, port))
                 ' A non-positive maxClient uses the default backlog.
                 If (maxClient <= 0) Then
                     If Not .IsActive Then .Start()
@@ -190,9 +188,10 @@ Public Class ClassTcpServer
                 End Try
             End Try
         Finally
-            ' Re-arms the accept after every callback, whether the client was accepted or failed,
-            ' so exactly one accept is pending per chain.
-            ListenThread(_TcpLisenter)
+            ' Re-arms the accept after every callback while the listener is still active, whether
+            ' the client was accepted or failed, so exactly one accept is pending per chain.
+            Dim current As ClassTcpListener = _TcpLisenter
+            If current IsNot Nothing AndAlso current.IsActive Then ListenThread(current)
         End Try
     End Sub
 
