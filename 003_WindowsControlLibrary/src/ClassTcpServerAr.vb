@@ -56,7 +56,7 @@ Public Class ClassTcpServerAr
             Dim localEndPoint As IPEndPoint = New IPEndPoint(IPAddress.Any, port)
             listenSocket = New Socket(localEndPoint.AddressFamily, SocketType.Stream, ProtocolType.Tcp)
             listenSocket.Bind(localEndPoint)
-            listenSocket.Listen(port)
+            listenSocket.Listen(m_numConnections)
             StartAccept(Nothing)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "TcpServerAr_Start")
@@ -101,11 +101,20 @@ Public Class ClassTcpServerAr
     ''' accept with the same accept args.
     ''' </summary>
     Private Sub ProcessAccept(ByVal e As SocketAsyncEventArgs)
+        Dim readEventArgs As SocketAsyncEventArgs = Nothing
         Try
+            If e.SocketError <> SocketError.Success Then
+                If e.AcceptSocket IsNot Nothing Then
+                    e.AcceptSocket.Close()
+                End If
+                m_maxNumberAcceptedClients.Release()
+                StartAccept(e)
+                Return
+            End If
             Interlocked.Increment(m_numConnectedSockets)
             ' Stack.Pop throws on an empty pool. The exception is logged here, and the accept loop
-            ' is not re-armed.
-            Dim readEventArgs As SocketAsyncEventArgs = m_readWritePool.Pop()
+            ' is re-armed.
+            readEventArgs = m_readWritePool.Pop()
             Dim udpClientConnState As TcpClientConnState = CType(readEventArgs.UserToken, TcpClientConnState)
             udpClientConnState.Itcp.Client = e.AcceptSocket
             udpClientConnState.Itcp.SetConnected(True)
@@ -119,6 +128,16 @@ Public Class ClassTcpServerAr
             StartAccept(e)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ProcessAccept")
+            If readEventArgs IsNot Nothing Then
+                Me.CloseClientSocket(readEventArgs)
+            Else
+                If e.AcceptSocket IsNot Nothing Then
+                    e.AcceptSocket.Close()
+                End If
+                Interlocked.Decrement(m_numConnectedSockets)
+                m_maxNumberAcceptedClients.Release()
+            End If
+            StartAccept(e)
         End Try
     End Sub
 
@@ -170,6 +189,7 @@ Public Class ClassTcpServerAr
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ProcessReceive")
+            Me.CloseClientSocket(e)
         End Try
     End Sub
 
@@ -182,6 +202,7 @@ Public Class ClassTcpServerAr
             If e.SocketError = SocketError.Success Then
                 RaiseEvent DataSend(e, e)
                 Dim udpClientConnState = CType(e.UserToken, TcpClientConnState)
+                e.SetBuffer(e.Offset, m_receiveBufferSize)
                 Dim willRaiseEvent As Boolean = udpClientConnState.Itcp.Client.ReceiveAsync(e)
                 If Not willRaiseEvent Then
                     Me.ProcessReceive(e)
@@ -224,6 +245,7 @@ Public Class ClassTcpServerAr
             ' for good.
             m_maxNumberAcceptedClients.Release()
             ' Returns the args with its buffer slice and state for a later client.
+            e.SetBuffer(e.Offset, m_receiveBufferSize)
             m_readWritePool.Push(e)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CloseClientSocket")
