@@ -161,7 +161,9 @@ Public Class ClassTcpClientAsync
             ' logs it, and no state event is raised.
             ipaddr = IPAddress.Parse(settingIP)
             ' Each attempt builds a new TITCP rather than reusing the previous one.
+            Dim oldClient As TITCP = Me.Client
             Me.Client = New TITCP("ConnectDo")
+            If oldClient IsNot Nothing Then oldClient.Dispose()
             With Me.Client
                 .NoDelay = True
                 ' Setting 正在连接 starts the timer before BeginConnect, so if the connect has not
@@ -186,6 +188,10 @@ Public Class ClassTcpClientAsync
         Try
             Dim client As TITCP
             client = CType(ar.AsyncState, TITCP)
+            If client IsNot Me.Client Then
+                client.Dispose()
+                Return
+            End If
 
             '未开始连接且close后 netstream对象销毁
             Dim ns As NetworkStream = client.GetStream
@@ -272,6 +278,8 @@ Public Class ClassTcpClientAsync
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ReadCallBack")
+            isConnectValue = False
+            SetConnectState(EnumConnectState.已断开)
         End Try
     End Sub
 
@@ -354,13 +362,15 @@ Public Class ClassTcpClientAsync
     End Sub
     Public Sub Send(ByVal byteData() As Byte)
 
-        ' byteData is the async state so SendCallBack can report the exact array sent. A null
-        ' array throws here and is reported as 已断开 plus DataError.
+        ' The socket and byteData are the async state so SendCallBack can end the send on the same
+        ' socket and report the exact array sent. A null array throws here and is reported as
+        ' 已断开 plus DataError.
         Try
             '不一定是每一次操作socket对象都与底层CLR直接进行通信，需要频繁创建多个socket时影响性能
             'close后重连需新创建多个socket，至少需要进行一次对clr的访问，需要多个socket进行连接时对于Connected
             'https://msdn.microsoft.com/en-us/library/system.net.sockets.socket.connected(v=vs.110).aspx
-            Me.Client.Client.BeginSend(byteData, 0, byteData.Length, System.Net.Sockets.SocketFlags.None, New AsyncCallback(AddressOf SendCallBack), byteData)
+            Dim sock As Socket = Me.Client.Client
+            sock.BeginSend(byteData, 0, byteData.Length, System.Net.Sockets.SocketFlags.None, New AsyncCallback(AddressOf SendCallBack), New Tuple(Of Socket, Byte())(sock, byteData))
         Catch ex As Exception
             'connected的值更新不及时，调用send时发现未连接，动态调整各个参数且抛出错误
             SetConnectState(EnumConnectState.已断开)
@@ -374,12 +384,13 @@ Public Class ClassTcpClientAsync
     Public Sub SendCallBack(ByVal ar As IAsyncResult)
 
         Try
-            Dim bytesSend As Integer = Client.Client.EndSend(ar)
+            Dim sendState As Tuple(Of Socket, Byte()) = CType(ar.AsyncState, Tuple(Of Socket, Byte()))
+            Dim bytesSend As Integer = sendState.Item1.EndSend(ar)
 
             If bytesSend > 0 Then
                 ' DataSend fires only when at least one byte went out. Sender and data are both
                 ' the array given to Send.
-                RaiseEvent DataSend(ar.AsyncState, CType(ar.AsyncState, Byte()))
+                RaiseEvent DataSend(sendState.Item2, sendState.Item2)
             End If
 
         Catch ex As Exception
