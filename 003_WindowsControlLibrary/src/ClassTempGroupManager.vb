@@ -312,14 +312,15 @@ Public Class ClassTempGroupManager
         Try
             With t
                 ' Only the four text columns go in as parameters, trimmed first; Insert sends them
-                ' untrimmed. createDate is always set to Now, formatted in the current culture, so
+                ' untrimmed. createDate is always set to Now, passed as a parameter, so
                 ' t.CreateDate is never written here.
-                Dim sql As String = "UPDATE    tempGroupinfo  SET CenterSN =" & .Centersn & ", GroupName =@GroupName, GroupManager =@GroupManager, GroupAddress =@GroupAddress, GroupPhone =@GroupPhone, belongto =" & .belongto & ", isShare ='" & .IsShare & "', createDate ='" & Now & "' where groupID=" & .groupID '注意顺序
+                Dim sql As String = "UPDATE    tempGroupinfo  SET CenterSN =" & .Centersn & ", GroupName =@GroupName, GroupManager =@GroupManager, GroupAddress =@GroupAddress, GroupPhone =@GroupPhone, belongto =" & .belongto & ", isShare ='" & .IsShare & "', createDate =@createDate where groupID=" & .groupID '注意顺序
                 Using sqlCmd As New SqlCommand(sql, sqlConn)
                     sqlCmd.Parameters.AddWithValue("@GroupName", Trim(.GroupName))
                     sqlCmd.Parameters.AddWithValue("@GroupManager", Trim(.GroupManager))
                     sqlCmd.Parameters.AddWithValue("@GroupAddress", Trim(.GroupAddress))
                     sqlCmd.Parameters.AddWithValue("@GroupPhone", Trim(.GroupPhone))
+                    sqlCmd.Parameters.AddWithValue("@createDate", Now)
                     Return sqlCmd.ExecuteNonQuery()
                 End Using
             End With
