@@ -349,7 +349,7 @@ Public Class ClassTempGroupingManager
             ' is set to the current local time.
             With t
                 Dim strSql As String = "INSERT INTO tempGrouping    (GroupID, VehicleSN, CenterSN, AutoReceive, createDate)  VALUES     (" & _
-                    .GroupID & "," & .VehicleSN & "," & .CenterSN & ",1,'" & Now & "')"
+                    .GroupID & "," & .VehicleSN & "," & .CenterSN & ",1,'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "')"
                 Return ModuleSql.SqlExecuteNonQuery(sqlConn, strSql)
             End With
         Catch ex As Exception
@@ -376,10 +376,10 @@ Public Class ClassTempGroupingManager
     Public Function Update(ByVal sqlConn As System.Data.SqlClient.SqlConnection, ByVal t As ClassGrouping) As Integer Implements InterfaceSqlCommon(Of ClassGrouping).Update
         Try
             With t
-                ' Now is written as text in the current culture's date format, the same as in
+                ' Now is written as text in the ISO 8601 date format, the same as in
                 ' Insert.
                 Dim strSql As String = "UPDATE    tempGrouping  SET  GroupID =" & .GroupID & ", VehicleSN =" & .VehicleSN & "" & _
-                        ", CenterSN =" & .CenterSN & ", AutoReceive =1, createDate ='" & Now & "' where sn=" & t.sn
+                        ", CenterSN =" & .CenterSN & ", AutoReceive =1, createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "' where sn=" & t.sn
                 Return ModuleSql.SqlExecuteNonQuery(sqlConn, strSql)
             End With
         Catch ex As Exception
