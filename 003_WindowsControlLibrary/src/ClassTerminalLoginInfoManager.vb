@@ -57,7 +57,15 @@ Public Class ClassTerminalLoginInfoManager
 
     Public Sub New(ByVal chkInteral As Integer, ByVal offlineMinute As Integer)
         Me.checkInteral = chkInteral
+        Me.terminalOfflineMinute = offlineMinute
+        Try
+            With TimerVehicleIsOnline
+                .Interval = checkInteral
+                .Start()
+            End With
+        Catch ex As Exception
 
+        End Try
     End Sub
 
     Public Sub New()
@@ -174,7 +182,9 @@ Public Class ClassTerminalLoginInfoManager
 
     Public Function GetTerminalListByInfoSeq(ByVal infoSeq As String) As List(Of String)
         ' Returns the IDs of terminals whose upstream source equals infoSeq exactly.
-        Return (From tl In (From tl2 In (From tl1 In terminalList.Values.Cast(Of ClassTerminalLoginInfo)() Select CType(tl1, ClassTerminalLoginInfo)) Select tl2) Where tl.tInfoSeq = infoSeq).ToList.Select(Function(ti) ti.terminalID).ToList
+        SyncLock terminalList.SyncRoot
+            Return (From tl In (From tl2 In (From tl1 In terminalList.Values.Cast(Of ClassTerminalLoginInfo)() Select CType(tl1, ClassTerminalLoginInfo)) Select tl2) Where tl.tInfoSeq = infoSeq).ToList.Select(Function(ti) ti.terminalID).ToList
+        End SyncLock
     End Function
 
     Public Sub UpDateVehicle(ByVal tid As String, ByVal rip As String, ByVal rport As Integer, ByVal itcp As TITCP, ByVal isvalide As EnumIsValideGps, ByVal loginMode As WindowsControlLibrary.EnumTerminalLoginMode, Optional ByVal infoSeq As String = "", Optional ByVal lng As Double = 0.0, Optional ByVal lat As Double = 0.0)
@@ -218,6 +228,7 @@ Public Class ClassTerminalLoginInfoManager
                     .tIP = rip
                     .tPort = rport
                     .IsValide = isvalide
+                    .LoginMode = loginMode
                     .Lng = lng
                     .Lat = lat
                 End With
@@ -245,10 +256,11 @@ Public Class ClassTerminalLoginInfoManager
                     .lastEventTime = Now
                     .isOnline = True
                     .tInfoSeq = infoSeq
-                    ' itcp is read before its null check. A Nothing itcp throws here, the
-                    ' exception is swallowed, and the record is left part-updated.
-                    .tIP = itcp.RemoteIp
-                    .tPort = itcp.RemotePort
+                    ' A Nothing itcp keeps the address and port of the existing connection.
+                    If itcp IsNot Nothing Then
+                        .tIP = itcp.RemoteIp
+                        .tPort = itcp.RemotePort
+                    End If
                     .IsValide = isvalide
                     .LoginMode = loginMode
                 End With
@@ -270,6 +282,7 @@ Public Class ClassTerminalLoginInfoManager
                     .tIP = itcp.RemoteIp
                     .tPort = itcp.RemotePort
                     .IsValide = isvalide
+                    .LoginMode = loginMode
                 End With
                 ti.ITcp = itcp
                 terminalList.Add(ti.terminalID, ti)
@@ -302,8 +315,13 @@ Public Class ClassTerminalLoginInfoManager
             For Each tl As ClassTerminalLoginInfo In tlList
                 ' LogOff is raised before Dispose, so handlers still see the record's fields;
                 ' Dispose clears them and disposes the socket.
+                SyncLock terminalList.SyncRoot
+                    If terminalList(tl.terminalID) IsNot tl OrElse DateDiff(DateInterval.Minute, tl.lastEventTime, Now) <= terminalOfflineMinute Then
+                        Continue For
+                    End If
+                    terminalList.Remove(tl.terminalID)
+                End SyncLock
                 RaiseEvent TerminalLoginInfo_LogOff(tl, tl)
-                terminalList.Remove(tl.terminalID)
                 tl.Dispose()
             Next
             tlList = Nothing
