@@ -111,7 +111,8 @@ Public Class ClassTermialUpgrade
             Dim dArr() As Byte = ConvertInt32ToArray(serialNo)
             Array.Copy(dArr, 0, receBytes, index, dArr.Length) : index += dArr.Length
 
-            dArr = ConvertStringToArrayPrefix(tid, 16) : index += 16
+            dArr = ConvertStringToArrayPrefix(tid, 16)
+            Array.Copy(dArr, 0, receBytes, index, dArr.Length) : index += 16
 
             dArr = ConvertShortToArray(CUShort(data.Length))
             Array.Copy(dArr, 0, receBytes, index, dArr.Length) : index += dArr.Length
@@ -224,7 +225,7 @@ Public Class ClassTermialUpgrade
             crcCalc = GetXorCrcBasic(setBytes)
             index = 2
             Dim CMD As EnumUpgradeCommand = CType(tmp(index), EnumUpgradeCommand) : index += 1
-            serialNum = (GetInt32FromByteArray(tmp, index)) : index += 1
+            serialNum = (GetInt32FromByteArray(tmp, index)) : index += 4
             tid = (GetStringFromByteArray(tmp, 16, index)) : index += 16
             len = GetShortFromByteArray(tmp, index) : index += 2
             ReDim setBytes(len - 1)
