@@ -101,6 +101,12 @@ Public Class ClassTrackTidManager
                 Dim socketTid As ClassSocketTid
                 socketTid = socketHash.Item(itcp.socketHandle)
                 If Not socketTid Is Nothing Then
+                    For Each oldTid In socketTid.TidList
+                        Dim oldRoute As ClassSocketTid = tidHash.Item(oldTid)
+                        If Not oldRoute Is Nothing AndAlso oldRoute.Itcp Is itcp Then
+                            tidHash.Remove(oldTid)
+                        End If
+                    Next
                     socketTid.TidListStr = tidListStr
                     socketTid.ListenTime = Now()
 
@@ -187,7 +193,7 @@ Public Class ClassTrackTidManager
             If Not socketTid Is Nothing Then
                 For Each tempTid In socketTid.TidList
                     Dim socketTid2 As ClassSocketTid = tidHash.Item(tempTid)
-                    If Not socketTid2 Is Nothing Then
+                    If Not socketTid2 Is Nothing AndAlso socketTid2.Itcp Is socketTid.Itcp Then
                         tidHash.Remove(tempTid)
                     End If
                 Next
@@ -209,7 +215,11 @@ Public Class ClassTrackTidManager
             ' Stale entries are collected first, because removing from a Hashtable while
             ' enumerating its Values throws.
             Dim offTitcpList As New List(Of ClassSocketTid)
-            For Each tempSocketTid As ClassSocketTid In socketHash.Values
+            Dim socketSnapshot As New System.Collections.ArrayList
+            SyncLock socketHash.SyncRoot
+                socketSnapshot.AddRange(socketHash.Values)
+            End SyncLock
+            For Each tempSocketTid As ClassSocketTid In socketSnapshot
                 If Not tempSocketTid Is Nothing Then
                     If Not tempSocketTid.Itcp Is Nothing Then
                         If tempSocketTid.Itcp.Connected Then
@@ -232,7 +242,7 @@ Public Class ClassTrackTidManager
                 Try
                     For Each tempTid In tempSocketTid.TidList
                         Dim socketTid2 As ClassSocketTid = tidHash.Item(tempTid)
-                        If Not socketTid2 Is Nothing Then
+                        If Not socketTid2 Is Nothing AndAlso socketTid2.Itcp Is tempSocketTid.Itcp Then
                             tidHash.Remove(tempTid)
                         End If
                     Next
