@@ -173,7 +173,7 @@ Public Class ClassTransData
         Try
             ' Splitting an empty string gives one field, so empty input returns False.
             Dim split As String() = str.Split("|"c)
-            If split.Length >= 14 Then
+            If split.Length >= 15 Then
                 ' Fields are set one at a time, so if a later field fails to convert, the earlier
                 ' ones keep their new values while the method returns False.
                 With Me
