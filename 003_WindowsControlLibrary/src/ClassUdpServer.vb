@@ -31,6 +31,7 @@ Public Class ClassUdpServer
             My.Application.Log.WriteEntry("bind at " & settingPort & Now())
             Dim RemoteIpEndPoint As New System.Net.IPEndPoint(Net.IPAddress.Any, 0)
             ' One shared state object is reused for every receive.
+            If state.Client IsNot Nothing AndAlso state.Client IsNot client Then state.Client.Close()
             state.Client = client
             state.REP = RemoteIpEndPoint
             '异步的接收udp信息
@@ -54,8 +55,8 @@ Public Class ClassUdpServer
                     My.Application.Log.WriteEntry("udp client is nothing")
                 End If
             Catch ex As Net.Sockets.SocketException
-                ' Retries at once. The log entry is written only after the retry returns.
-                ConnectDo()
+                ' Retries on a pool thread, so the retry does not grow this call stack.
+                System.Threading.ThreadPool.QueueUserWorkItem(Sub() ConnectDo())
                 My.Application.Log.WriteException(ex, TraceEventType.Critical, "socket except1")
             Catch ex As Exception
                 My.Application.Log.WriteException(ex, TraceEventType.Critical, "ConnectDo12" & ex.HelpLink & ex.Source & ex.Message)
