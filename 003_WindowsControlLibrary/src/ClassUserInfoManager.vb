@@ -637,6 +637,7 @@ Public Class ClassUserInfoManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeleteUserInfoByCenterSn")
         End Try
+        Return -1
     End Function
 
     ''' <summary>
@@ -652,6 +653,7 @@ Public Class ClassUserInfoManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeleteUserInfoByCenterSn")
         End Try
+        Return -1
     End Function
 
     ''' <summary>
