@@ -361,7 +361,7 @@ Imports System.Data.SqlClient
                 Dim r As ClassVehicleInfo = GetVehicleInfoFromDBByVno(sqlconn, vno, isContainsGroup, csn)
                 If Not r Is Nothing Then
                     If z Is Nothing Then
-                        vehicleInfoList.Add(r.Vsn, r)
+                        vehicleInfoList.Item(r.Vsn) = r
                     Else
                         vehicleInfoList.Item(r.Vsn) = r
                     End If
@@ -418,7 +418,7 @@ Imports System.Data.SqlClient
             Dim r As ClassVehicleInfo = GetVehicleInfoFromDBByVno(sqlConn, vno, isContainsGroup, csn)
             If Not r Is Nothing Then
                 If z Is Nothing Then
-                    vehicleInfoList.Add(r.Vsn, r)
+                    vehicleInfoList.Item(r.Vsn) = r
                 Else
                     vehicleInfoList.Item(r.Vsn) = r
                 End If
@@ -937,6 +937,7 @@ Imports System.Data.SqlClient
                 Return GetVehicleListByCentersnGid(centerSn, conn, gid, isContainsGroup, isContainsOverDate)
             End Using
         Catch ex As Exception
+            My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetVehicleListByCentersnGid")
         End Try
         Return Nothing
     End Function
@@ -1140,7 +1141,7 @@ Imports System.Data.SqlClient
                             '´Ë´¦ÓÐÊ±ºò³öÏÖ´íÎó£¡£¡£¡£¡£¡£¡£¡
                             .BaoXian = False
                         End Try
-                        If arrayList.Length > 2 Then
+                        If arrayList.Length > 3 Then
                             .CarModel = arrayList(2)
                             .CarColor = arrayList(3)
                         End If
@@ -1260,6 +1261,7 @@ Imports System.Data.SqlClient
             Return SqlExecuteNonQuery(sqlConn, str)
 
         Catch ex As Exception
+            My.Application.Log.WriteException(ex, TraceEventType.Critical, "UpdateVehicleEndServerTime")
         End Try
         Return -1
     End Function
@@ -1271,6 +1273,7 @@ Imports System.Data.SqlClient
                 Return UpdateVehicleEndServerTime(sqlconn, username)
             End Using
         Catch ex As Exception
+            My.Application.Log.WriteException(ex, TraceEventType.Critical, "UpdateVehicleEndServerTime")
         End Try
         Return -1
     End Function
