@@ -34,19 +34,22 @@ Public Class ClassVirtualDeviceManager
             ' so it keeps the previous entries while the list becomes empty.
             If virtualDeviceList Is Nothing Then
                 virtualDeviceList = New List(Of ClassVirtualDevice)
+                Return
             End If
-            ' Keys are only added or overwritten, never removed, so a vehicle number whose row was
-            ' deleted stays in the lookup. When two rows share a vehicle number, the row read last
-            ' wins.
+            ' The lookup is rebuilt from the rows just read and then swapped in, so a vehicle
+            ' number whose row was deleted drops out. When two rows share a vehicle number, the
+            ' row read last wins.
+            Dim newHash As Hashtable = Hashtable.Synchronized(New Hashtable())
             For Each vd As ClassVirtualDevice In virtualDeviceList
                 Dim tmpdevice As ClassVirtualDevice
-                tmpdevice = virtualDeviceHash(vd.vehicleNo)
+                tmpdevice = newHash(vd.vehicleNo)
                 If Not tmpdevice Is Nothing Then
-                    virtualDeviceHash(vd.vehicleNo) = vd
+                    newHash(vd.vehicleNo) = vd
                 Else
-                    virtualDeviceHash.Add(vd.vehicleNo, vd)
+                    newHash.Add(vd.vehicleNo, vd)
                 End If
             Next
+            virtualDeviceHash = newHash
 
         Catch ex As Exception
             ' Errors are logged and swallowed, so the caller cannot tell whether the reload
