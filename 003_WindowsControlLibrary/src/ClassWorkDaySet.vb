@@ -125,10 +125,8 @@ Public Class ClassWorkDaySet
                 workDay = recStr(startIndex)
                 startIndex += 1
                 data = ConvertStringToBinary(recStr(startIndex))
-
+                Return True
             End If
-
-            Return True
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassWorkDaySet_FromStr")
         End Try
