@@ -7,6 +7,7 @@ Imports System.Collections.Hashtable
 Public Class ClassWriteAlert
 
     Private mainCache As Hashtable
+    Private ReadOnly cacheLock As New Object
     ''' <summary>
     ''' Timers.Timer raises Elapsed on a thread-pool thread, so Add and BatchAlertdataStore can run
     ''' at the same time. This is why both tables are synchronized and Add locks the buffer.
@@ -40,7 +41,7 @@ Public Class ClassWriteAlert
                 If sm.altitude >= 32767 Then
                     sm.altitude = 0
                 End If
-                SyncLock mainCache.SyncRoot
+                SyncLock cacheLock
                     dataList = mainCache(sm.MyTerminalID)
                     If dataList Is Nothing Then
                         dataList = New List(Of ClassSendMsg)
@@ -76,7 +77,7 @@ Public Class ClassWriteAlert
             Dim tempTable As Hashtable   'tempTable key 为字符串
             tempTable = Hashtable.Synchronized(New Hashtable)
 
-            SyncLock mainCache.SyncRoot
+            SyncLock cacheLock
                 ' Swap in a fresh buffer under the lock, so Add calls made during the database
                 ' write go into the new table and are kept for the next tick.
                 tempTable = mainCache
@@ -113,7 +114,11 @@ Public Class ClassWriteAlert
             dt = GetInitTable()
             ' First messages are written with triggers fired. The repeats below are written
             ' afterwards with Default options, so no triggers run for them.
-            BeginWriteTri(ie, dt, SqlClient.SqlBulkCopyOptions.FireTriggers, "trig")
+            If Not BeginWriteTri(ie, dt, SqlClient.SqlBulkCopyOptions.FireTriggers, "trig") Then
+                For Each kv As KeyValuePair(Of String, ClassSendMsg) In dis
+                    failCache(kv.Key) = kv.Value
+                Next
+            End If
 
             ' Failed entries are appended to today's fail file and then cleared, so each is saved
             ' only once.
