@@ -3,6 +3,7 @@ Imports System.Timers
 Public Class ClassWriteDB
     Dim mainCache As Hashtable
     Dim failCache As Hashtable
+    Dim cacheLock As New Object
 
     WithEvents checkTimer As Timers.Timer
     Dim databaseConStr As String
@@ -22,7 +23,7 @@ Public Class ClassWriteDB
     Public Sub Add(ByVal sm1 As ClassSendMsg)
         Try
             Dim sm = sm1.Clone
-            SyncLock Me.mainCache.SyncRoot
+            SyncLock cacheLock
                 If Not sm Is Nothing Then
                     ' The altitude column is Int16, so values at or above Short.MaxValue are
                     ' written as 0.
@@ -57,8 +58,8 @@ Public Class ClassWriteDB
         Try
             '-1.合并数据
             Dim writeCache1 = Hashtable.Synchronized(New Hashtable)
-            SyncLock Me.mainCache.SyncRoot
-                ' The cache is swapped under its lock so that Add keeps filling a fresh table
+            SyncLock cacheLock
+                ' The cache is swapped under the cache lock so that Add keeps filling a fresh table
                 ' while this cycle writes the old one.
                 writeCache1 = Me.mainCache
                 mainCache = Hashtable.Synchronized(New Hashtable)
@@ -119,18 +120,27 @@ Public Class ClassWriteDB
             dt = GetInitTable()
             ' This set is written once and does not go through the split-and-retry path of
             ' BatchWriteData.
-            BeginWrite(ie1, dt, SqlClient.SqlBulkCopyOptions.FireTriggers, "FireTriggers")
+            If Not BeginWrite(ie1, dt, SqlClient.SqlBulkCopyOptions.FireTriggers, "FireTriggers") Then
+                ie1.Reset()
+                While (ie1.MoveNext())
+                    Dim de3 As DictionaryEntry = ie1.Current
+                    Dim mm3 As ClassSendMsg = de3.Value
+                    failCache(New Generic.KeyValuePair(Of Integer, DateTime)(mm3.MyRemotePort, mm3.SystemTime)) = mm3
+                End While
+            End If
             ie1 = writeCacheTmp.GetEnumerator
             dt = GetInitTable()
             BatchWriteData(ie1, dt, writeCacheTmp, "writeCacheTmp")
 
-            ' failCache holds only records from writeCacheTmp groups that still failed. It is
-            ' appended to the day's file and cleared every cycle.
-            If failCache.Count > 0 Then
-                SaveMemFileFromHashtable(GetFailFile, failCache, "BatchPlanetDataStore", IO.FileMode.Append)
-                My.Application.Log.WriteEntry("failCache:" & failCache.Count)
-                failCache.Clear()
-            End If
+            ' failCache holds records from writeCacheTmp groups that still failed and from a failed
+            ' FireTriggers write. It is appended to the day's file and cleared every cycle.
+            SyncLock failCache.SyncRoot
+                If failCache.Count > 0 Then
+                    SaveMemFileFromHashtable(GetFailFile, failCache, "BatchPlanetDataStore", IO.FileMode.Append)
+                    My.Application.Log.WriteEntry("failCache:" & failCache.Count)
+                    failCache.Clear()
+                End If
+            End SyncLock
 
             writeCache1.Clear()
             writeCache1 = Nothing
