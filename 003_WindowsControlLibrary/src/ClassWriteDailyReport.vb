@@ -10,6 +10,7 @@ Public Class ClassWriteDailyReport
     Private mainCache As Hashtable
     Private WithEvents checkTimer As System.Timers.Timer
     Private databaseConStr As String
+    Private ReadOnly cacheLock As New Object
     ''' <summary>
     ''' interval is in milliseconds. The timer raises Elapsed on thread-pool threads, so Add and the
     ''' flush can run at the same time. That is why every table here is synchronized.
@@ -33,9 +34,11 @@ Public Class ClassWriteDailyReport
             If dr Is Nothing = False Then
                 ' A later report for a terminal already cached is dropped until the next flush.
                 ' The first one added is the one written.
-                If mainCache.ContainsKey(dr.terminalid) = False Then
-                    mainCache.Add(dr.terminalid, dr)
-                End If
+                SyncLock cacheLock
+                    If mainCache.ContainsKey(dr.terminalid) = False Then
+                        mainCache.Add(dr.terminalid, dr)
+                    End If
+                End SyncLock
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "AddDailyReport")
@@ -59,9 +62,10 @@ Public Class ClassWriteDailyReport
             End If
             Dim writeCacheTmp As Hashtable
             writeCacheTmp = Hashtable.Synchronized(New Hashtable)
-            ' The swap happens under SyncRoot, so Adds after this point go into the fresh table.
+            ' The swap happens under cacheLock, which Add also takes, so Adds after this point go
+            ' into the fresh table.
             ' The drained table is then never modified while it is being enumerated.
-            SyncLock mainCache.SyncRoot
+            SyncLock cacheLock
                 writeCacheTmp = mainCache
                 mainCache = Hashtable.Synchronized(New Hashtable)
             End SyncLock
@@ -76,9 +80,9 @@ Public Class ClassWriteDailyReport
                 ' Keys are already unique because Add checks ContainsKey, so this check only
                 ' guards the copy.
                 If dailyReportDic.ContainsKey(dailyReport.terminalid) = False Then
-                    ' Only the day of month is compared. A report from the 3rd of last month
-                    ' passes as today when today is the 3rd.
-                    If dailyReport.systemTime.Day <> Now.Day Then
+                    ' The whole date is compared, so a report from any earlier day is reset.
+                    If dailyReport.systemTime.Date <> Now.Date Then
+                        My.Application.Log.WriteEntry($"{dailyReport.terminalid}时间{dailyReport.systemTime}不是现在时间，应该是以前的数据，")
                         '将统计数据清零
                         With dailyReport
                             .accCount = 0
@@ -91,7 +95,6 @@ Public Class ClassWriteDailyReport
                             .systemTime = Now
                             .endDate = Now
                         End With
-                        My.Application.Log.WriteEntry($"{dailyReport.terminalid}时间{dailyReport.systemTime}不是现在时间，应该是以前的数据，")
                     End If
                     dailyReportDic.Add(dailyReport.terminalid, dailyReport)
                 End If
