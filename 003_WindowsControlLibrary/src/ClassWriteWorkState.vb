@@ -13,6 +13,7 @@ Public Class ClassWriteWorkState
     ''' Key for the next record. It restarts at 0 after each flush.
     ''' </summary>
     Private sn As Integer = 0
+    Private ReadOnly cacheLock As New Object
     Public Sub New(ByVal interval As Integer, ByVal dbStr As String)
         mainCache = Hashtable.Synchronized(New Hashtable)
         checkTimer = New System.Timers.Timer
@@ -32,8 +33,10 @@ Public Class ClassWriteWorkState
             If dr Is Nothing = False Then
                 ' Keys are sequence numbers, so several records from the same terminal are all
                 ' kept.
-                mainCache.Add(sn, dr)
-                sn = sn + 1
+                SyncLock cacheLock
+                    mainCache.Add(sn, dr)
+                    sn = sn + 1
+                End SyncLock
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "AddClassWorkState")
@@ -59,7 +62,7 @@ Public Class ClassWriteWorkState
             writeCacheTmp = Hashtable.Synchronized(New Hashtable)
             ' sn may restart at 0 only together with the swap. The new table is empty, so
             ' restarted keys cannot collide with old ones.
-            SyncLock mainCache.SyncRoot
+            SyncLock cacheLock
                 writeCacheTmp = mainCache
                 sn = 0    '序号从0开始
                 mainCache = Hashtable.Synchronized(New Hashtable)
@@ -81,7 +84,7 @@ Public Class ClassWriteWorkState
     End Sub
     ''' <summary>
     ''' Returns True when the copy succeeds or there are no rows. An exception outside the bulk copy
-    ''' ends in the empty Catch and yields False, the Boolean default.
+    ''' is logged in the outer Catch and yields False, the Boolean default.
     ''' </summary>
     Public Function BeginWrite(ByVal ie As IEnumerator, ByVal dt As DataTable, ByVal copyMode As SqlBulkCopyOptions) As Boolean
         Try
@@ -121,6 +124,7 @@ Public Class ClassWriteWorkState
             End If
             Return True
         Catch ex As Exception
+            My.Application.Log.WriteException(ex, TraceEventType.Critical, "BeginWriteWorkState")
         End Try
     End Function
     ''' <summary>
