@@ -25,9 +25,16 @@ Public Class ClassXmlCmd
     Public Function FromStr(recStr As String) As Boolean
         Try
             Dim tempStrArray = recStr.Split({CChar("#")})
+            Dim isFirstItem = True
             For Each itemStr In tempStrArray
-                If itemStr.Length > 0 Then
-                    Dim temp2Str = itemStr.Split({CChar("~")})
+                If itemStr.Length > 0 AndAlso Not isFirstItem Then
+                    Dim tempSubCmd As New ClassXmlSubCmd
+                    If tempSubCmd.FromStr(itemStr) Then
+                        SubCmdList.Add(tempSubCmd)
+                    End If
+                ElseIf itemStr.Length > 0 Then
+                    isFirstItem = False
+                    Dim temp2Str = itemStr.Split({CChar("~")}, 2)
                     If temp2Str.Length > 1 Then
                         Dim tempIndex = 0
                         ' Non-numeric text throws and is logged. Numbers not defined in the enum
