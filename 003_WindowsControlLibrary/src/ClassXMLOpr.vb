@@ -304,7 +304,9 @@ Public Class ClassXMLOpr
                         ' outer loop finds no further elements.
                         Using xd As XmlReader = xr.ReadSubtree()
                             Dim xcmd As EnumXMLCommand
-                            While xd.Read()
+                            Dim onNext As Boolean = False
+                            While onNext OrElse xd.Read()
+                                onNext = False
                                 If xd.NodeType = XmlNodeType.Element Then
                                     Try
                                         ' Depth counts from the root. 0 is the root, whose name is
@@ -322,10 +324,11 @@ Public Class ClassXMLOpr
                                                 ' Parsed by name, so "DataContent" and "COMM1" both
                                                 ' yield the value 0.
                                                 Dim xsubcmd As EnumXMLSubCommand = [Enum].Parse(GetType(EnumXMLSubCommand), xd.Name)
-                                                ' Returns the inner markup, including any nested
-                                                ' elements, and moves the reader past this element's
-                                                ' end tag.
-                                                Dim val As String = xd.ReadInnerXml()
+                                                ' Returns the unescaped text content and moves the
+                                                ' reader past this element's end tag, onto the next
+                                                ' node.
+                                                Dim val As String = xd.ReadElementContentAsString()
+                                                onNext = True
                                                 Dim xxcmd As New ClassXmlCmd(xcmd, xsubcmd, val)
 
                                                 Dim idx As Integer = GetCmdIndex(xcmd, xcl)
@@ -501,9 +504,11 @@ Public Class ClassXmlCmd
             Dim str As String = String.Empty
             ' Enums join as numbers. SERIALINFO with COMM3 and value "1" gives "17~2~1#".
             str = Me.Cmd & "~"
-            For Each xs As ClassXmlSubCmd In Me.SubCmdList
-                str += xs.ToString() & "#"
-            Next
+            If Me.SubCmdList IsNot Nothing Then
+                For Each xs As ClassXmlSubCmd In Me.SubCmdList
+                    str += xs.ToString() & "#"
+                Next
+            End If
             Return str
         End With
 
@@ -517,17 +522,24 @@ Public Class ClassXmlCmd
     ''' <remarks></remarks>
     Public Function FromStr(ByVal recStr As String) As Boolean
         Try
-            ' Each "#" segment containing a "~" sets Cmd from its first field, so the last such
-            ' segment wins. Parsed sub-commands are added after the existing ones.
+            ' The first "#" segment containing a "~" sets Cmd from the text before it; the rest of
+            ' that segment and each later segment are sub-commands. Parsed sub-commands are added
+            ' after the existing ones.
             Dim a() As String = recStr.Split("#")
+            Dim gotCmd As Boolean = False
             For Each b As String In a
                 If (b.Length > 0) Then
-                    Dim c() As String = b.Split("~")
+                    Dim c() As String = b.Split(New Char() {"~"c}, 2)
                     If (c.Length > 1) Then
                         Dim n As Integer = 0
-                        ' Implicit numeric conversion. Non-numeric text throws, is logged and
-                        ' returns False, and entries added before it stay in the list.
-                        Me.Cmd = c(n) : n += 1
+                        If gotCmd Then
+                            c = New String() {b}
+                        Else
+                            gotCmd = True
+                            ' Implicit numeric conversion. Non-numeric text throws, is logged and
+                            ' returns False, and entries added before it stay in the list.
+                            Me.Cmd = c(n) : n += 1
+                        End If
                         While n < c.Length
                             If c(n).Length > 0 Then
                                 Dim xxs As New ClassXmlSubCmd()
