@@ -15,19 +15,19 @@ Public Class ClassZipTerminalServerManager
 
     Public Sub Init(dbStr As String)
         Try
-            ' Because the table is cleared first, a lookup that runs during a reload can get
-            ' Nothing for a code that is about to be added back.
-            zipHash.Clear()
-
             Dim listZip As System.Collections.Generic.List(Of ClassZipTerminalServer) =
                 GetList(dbStr)
 
-            ' GetList returns Nothing when the read failed, and the table then stays empty.
+            ' GetList returns Nothing when the read failed, and the table then keeps its entries.
             If listZip IsNot Nothing Then
+                ' Because the table is cleared before the rows are added back, a lookup that runs
+                ' during a reload can get Nothing for a code that is about to be added back.
+                zipHash.Clear()
                 For Each zip As ClassZipTerminalServer In listZip
-                    ' Add throws on a duplicate zip. The catch logs it and keeps the entries
-                    ' added before it, and the rest of the list is not loaded.
-                    zipHash.Add(zip.Zip, zip)
+                    ' A duplicate zip keeps the first row, as GetClassByZipCode does.
+                    If Not zipHash.ContainsKey(zip.Zip) Then
+                        zipHash.Add(zip.Zip, zip)
+                    End If
                 Next
             End If
         Catch ex As Exception
