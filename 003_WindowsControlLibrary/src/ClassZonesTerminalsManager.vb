@@ -53,10 +53,10 @@ Public Class ClassZonesTerminalsManager
                 tempLine = CType(line, Mapx.MMLine)
                 Dim arrytemp() = tempLine.infoName.Split("-")
                 ' Zone names must look like "number-...-..." with at least three parts separated
-                ' by "-". A bad name stops checking of all later zones for this message.
+                ' by "-". A zone with a bad name is skipped and later zones are still checked.
                 If arrytemp.Length < 3 Then
                     My.Application.Log.WriteEntry("区域名称不符合要求" & tempLine.infoName)
-                    Return
+                    Continue For
                 End If
                 ' A first part that is not numeric throws, and the Catch logs it. The remaining
                 ' zones are then skipped.
