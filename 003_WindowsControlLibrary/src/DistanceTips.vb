@@ -60,7 +60,7 @@ Public Class DistanceTips
         ' Any bad or unreadable field is logged and returns False. Fields read before it stay
         ' overwritten.
         Try
-            If myStr.Length >= 12 + i Then
+            If myStr.Length >= 13 + i Then
                 With Me
 
                     .basicDate = GetDateFromUtcMs(CLng(myStr(i)))
