@@ -6,8 +6,8 @@
 Public Class DistanceTipsManager
     Private dtList As Hashtable
     Sub New()
-        ' The Synchronized wrapper locks each single call. A ContainsKey followed by Remove and
-        ' Add is still three separate calls.
+        ' The Synchronized wrapper locks each single call. UpdateByTid takes its SyncRoot around
+        ' the check and the replace.
         dtList = Hashtable.Synchronized(New Hashtable)
     End Sub
     ''' <summary>
@@ -43,10 +43,11 @@ Public Class DistanceTipsManager
         Try
             ' Only terminals already cached are replaced. A terminal missing from the cache is not
             ' added here.
-            If dtList.ContainsKey(dt.terminalID) Then
-                dtList.Remove(dt.terminalID)
-                dtList.Add(dt.terminalID, dt)
-            End If
+            SyncLock dtList.SyncRoot
+                If dtList.ContainsKey(dt.terminalID) Then
+                    dtList(dt.terminalID) = dt
+                End If
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "UpdateByTid")
         End Try
