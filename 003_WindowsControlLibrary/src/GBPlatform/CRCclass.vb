@@ -66,8 +66,8 @@ Public Class ClassCrcByte
             reSendTime = reSendInterval
             createDate = Now
             ' When start is False nothing is resent until ReSend starts the timer.
+            myTimerValue.Interval = reSendInterval
             If start = True Then
-                myTimerValue.Interval = reSendInterval
                 myTimerValue.Start()
             End If
         Catch ex As Exception
@@ -306,7 +306,7 @@ Public Class ClassCrcSendByteUdp
     Public Sub RemoveDisConnect(ByVal rip As String, ByVal rport As Integer)
         Try
             Dim delList As New List(Of ClassCrcByteUdp)
-            SyncLock crcList
+            SyncLock syncObj
                 For Each tmp As ClassCrcByteUdp In crcList
                     If Not tmp Is Nothing Then
                         ' And binds tighter than Or, so this removes entries for the given
@@ -316,13 +316,13 @@ Public Class ClassCrcSendByteUdp
                         End If
                     End If
                 Next
+                ' Entries are collected first and removed afterwards because changing a List during
+                ' For Each throws.
+                For Each crc In delList
+                    crc.Dispose("RemoveDisConnect")
+                    crcList.Remove(crc)
+                Next
             End SyncLock
-            ' Entries are collected first and removed afterwards because changing a List during
-            ' For Each throws.
-            For Each crc In delList
-                crc.Dispose("RemoveDisConnect")
-                crcList.Remove(crc)
-            Next
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CRCRemoveDisConnect_sendByteUdp1")
         End Try
@@ -331,17 +331,17 @@ Public Class ClassCrcSendByteUdp
         Try
             Dim delList As New List(Of ClassCrcByteUdp)
             Dim iDel As Integer = 0
-            SyncLock crcList
+            SyncLock syncObj
                 For Each crc In crcList
                     If crc IsNot Nothing AndAlso crc.IP Is Nothing Then
                         delList.Add(crc)
                     End If
                 Next
+                For Each crc In delList
+                    crc.Dispose("RemoveDisConnect")
+                    crcList.Remove(crc)
+                Next
             End SyncLock
-            For Each crc In delList
-                crc.Dispose("RemoveDisConnect")
-                crcList.Remove(crc)
-            Next
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CRCRemoveDisConnect_sendByteUdp2")
         End Try
@@ -383,6 +383,7 @@ Public Class ClassCrcByteUdp
     Private sendCmdValue As Array
     Private WithEvents myTimerValue As New Timer
     Private reTryCOuntValue As Integer = 1
+    Private timerDisposed As Boolean = False
     Public Sub New(ByVal serialNo As Integer, ByVal cmdArr As Byte(), ByVal rip As String, ByVal rport As Integer)
         Try
             sendCmdValue = cmdArr
@@ -398,6 +399,7 @@ Public Class ClassCrcByteUdp
             myTimerValue.Stop()
             myTimerValue.Close()
             myTimerValue.Dispose()
+            timerDisposed = True
             MyBase.Finalize()
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CRCDispose")
@@ -452,6 +454,11 @@ Public Class ClassCrcByteUdp
         Try
             ' Resetting to 1 and sending immediately restarts the three timed retries.
             reTryCOuntValue = 1
+            If timerDisposed Then
+                myTimerValue = New Timer
+                myTimerValue.Interval = reSendTime
+                timerDisposed = False
+            End If
             If Not myTimerValue Is Nothing Then
                 myTimerValue.Start()
                 Using udpC As New Net.Sockets.UdpClient
