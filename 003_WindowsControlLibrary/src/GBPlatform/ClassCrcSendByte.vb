@@ -63,14 +63,17 @@ Public Class ClassCrcSendByte
     End Function
     Sub Add(ByVal cmd() As Byte, ByVal TITCP As TITCP, ByVal oriCmd As EnumGBMsgDefine)
         Try
-            System.Threading.Interlocked.Add(serialNo, 1)
-            If serialNo > 65530 Then
-                serialNo = 1
-            End If
-            ' The entry is stored before sending so a reply arriving at once finds it in Remove.
-            ' If the number is still taken, Add throws and the command is not sent.
-            Dim v As New ClassCrcByte(serialNo, cmd, TITCP, True, overTime)
-            crcListHash.Add(serialNo, v)
+            Dim v As ClassCrcByte
+            SyncLock lockObj
+                System.Threading.Interlocked.Add(serialNo, 1)
+                If serialNo > 65530 Then
+                    serialNo = 1
+                End If
+                ' The entry is stored before sending so a reply arriving at once finds it in Remove.
+                ' If the number is still taken, Add throws and the command is not sent.
+                v = New ClassCrcByte(serialNo, cmd, TITCP, True, overTime)
+                crcListHash.Add(serialNo, v)
+            End SyncLock
             TITCP.Send(cmd)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CRCADDbytes12")
