@@ -188,6 +188,9 @@ Public Class ClassGBExtPositionInfo
 
                     BatchPositionExt(extBody, 0, recBytes, srcCmd, oriData)
 
+                    startIndex += sublen
+                    BatchPositionExt(body, startIndex, recBytes, srcCmd, oriData)
+                    Return
                 End If
 
                 '扩展ID
@@ -245,7 +248,7 @@ Public Class ClassGBExtPositionInfo
                             Dim OilIDs As Byte = infoBody(startBodyP)
                             startBodyP += 1
                             Dim OilStartBit As Double = GetWordFromByte(infoBody, startBodyP)
-                            Select Case infoBody(startBodyP)
+                            Select Case OilIDs
                                 Case 0
                                     .OOil = OilStartBit
                                 Case 1
@@ -327,7 +330,7 @@ Public Class ClassGBExtPositionInfo
                             ' Return-air, set and supply temperatures go into AccX, AccY and AccZ.
                             ' A vibration item in the same report and this item overwrite each
                             ' other, and the one that comes later wins.
-                            .AccX = infoBody(i) '回风温度
+                            .AccX = GetTempNum(infoBody(i)) '回风温度
                             i += 1
                             .AccY = GetTempNum(infoBody(i)) '设定温度
                             i += 1
@@ -394,7 +397,7 @@ Public Class ClassGBExtPositionInfo
         baseNum = GetShortFromByteArray(extBody, i) And &HFFF
         Dim tempBase As Byte = (baseNum >> 11) And &H1
         If (IIf(tempBase = 0, 1, -1) < 0) Then
-            Dim base As Int16 = CType(&HFFF - baseNum, Int16)
+            Dim base As Int16 = CType(&HFFF - baseNum + 1, Int16)
 
             baseNum = CType(-base, Int16)
 
