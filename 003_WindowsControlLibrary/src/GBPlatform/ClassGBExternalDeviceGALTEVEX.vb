@@ -107,9 +107,11 @@ Public Class ClassGBExternalDeviceGALTEVEX
             beginDate = GetDateFromBCDStrYYYYMMDDHHmm(edp.data, 6, index) : index = index + 6
             '05 Y1Y2Y3Y4M1M2D1D2h1h2m1m2 营运结束时间 同上
             Dim endDate As Date
-            ' Only hour and minute are sent, so the end takes the begin date's day. Hex turns a
+            ' Only hour and minute are sent, so the end takes the begin date's day, or the next
+            ' day when that would fall before the begin time. Hex turns a
             ' BCD byte into its digits: &H23 gives 23.
             endDate = New Date(beginDate.Year, beginDate.Month, beginDate.Day, Hex(edp.data(index)), Hex(edp.data(index + 1)), 0) : index = index + 2
+            If endDate < beginDate Then endDate = endDate.AddDays(1)
             '06 W1W2 单价 采用BCD编码，单位：元，精确到0.01元
             Dim price As Decimal
             ' BCD 02 50 gives 2.50 yuan.
