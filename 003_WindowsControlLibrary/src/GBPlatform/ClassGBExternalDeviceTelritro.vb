@@ -193,10 +193,13 @@ Public Class ClassGBExternalDeviceTelritro
 
             Dim beginDay As DateTime = ModulePacket.GetDateFromBCDStrYYMMDDHHmm(infoBytes, 5, msgCurrentIndex)
             ' The end time carries only hour and minute in BCD: Hex turns &H23 into "23", which is
-            ' hour 23. Its date is taken from beginDay.
+            ' hour 23. Its date is taken from beginDay, or the next day when it falls before beginDay.
             msgCurrentIndex = msgCurrentIndex + 5
             ''欠时分
             Dim endDate As DateTime = New DateTime(beginDay.Year, beginDay.Month, beginDay.Day, Hex(infoBytes(msgCurrentIndex)), Hex(infoBytes(msgCurrentIndex + 1)), 0)
+            If endDate < beginDay Then
+                endDate = endDate.AddDays(1)
+            End If
             msgCurrentIndex = msgCurrentIndex + 2
 
             ' BCD amounts with one decimal place: the digits 001234 give 123.4.
