@@ -243,7 +243,7 @@ Public Class ClassGBTerminalControl
         Set(ByVal value As UInt16)
             TCP端口Value = value
 
-            cmdParameterList.Add(value)
+            cmdParameterList.Add(Hex(value))
         End Set
     End Property
     Private TCP端口Value As UInt16
@@ -256,7 +256,7 @@ Public Class ClassGBTerminalControl
         Set(ByVal value As UInt16)
             UDP端口Value = value
 
-            cmdParameterList.Add(value)
+            cmdParameterList.Add(Hex(value))
         End Set
     End Property
     Private UDP端口Value As UInt16
