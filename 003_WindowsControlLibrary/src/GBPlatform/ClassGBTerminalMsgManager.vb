@@ -761,9 +761,9 @@ Public Class ClassGBTerminalMsgManager
                         ' 1, lock flag 1, listen channel 1, stop-listen flag 1, server length 1,
                         ' server text, port 2. Any nonzero flag byte counts as true.
                         Case EnumVoiceSubCmd.获取终端对讲信息应答
-                            Dim userID As String = ModulePacket.GetBCDStr(mc.Msgbody, 10)
+                            Dim userID As String = ModulePacket.GetBCDStr(mc.Msgbody, 5, pos)
                             pos += 5
-                            Dim terminalID As String = ModulePacket.GetBCDStr(mc.Msgbody, 20)
+                            Dim terminalID As String = ModulePacket.GetBCDStr(mc.Msgbody, 10, pos)
                             pos += 10
                             Dim channelID As Byte = mc.Msgbody(pos)
                             pos += 1
@@ -1360,7 +1360,7 @@ Public Class ClassGBTerminalMsgManager
     Private Sub CmdTerminalControlNormal(ByVal terminalID As String, ByVal cmd As EnumGBTerminalControlCmd, ByVal itcp As TITCP, ByVal udpServer As ClassUdpServer, ByVal ip As String, ByVal port As Integer, ByVal isNeedAck As EnumGBIsNeedAck)
         Try
             Dim body() As Byte = CmdNormal(cmd)
-            BatchSendMsg(EnumGBMsgDefine.终端控制, terminalID, body, itcp, EnumGBIsNeedAck.需要确认, udpServer, ip, port)
+            BatchSendMsg(EnumGBMsgDefine.终端控制, terminalID, body, itcp, isNeedAck, udpServer, ip, port)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdTerminalReset")
         End Try
@@ -1593,8 +1593,8 @@ Public Class ClassGBTerminalMsgManager
     ''' caller.
     ''' </summary>
     Public Sub CmdSendAdvMsgToTerminal(ByVal terminalID As String, ByVal itcp As TITCP, ByVal udpServer As ClassUdpServer, ByVal ip As String, ByVal port As Integer, ByVal ackIndex As Byte, ByVal result As EnumACKResult)
-        ' voiceAdvMsgHash.Count covers every terminal and drops as chunks are removed.
-        If ackIndex < voiceAdvMsgHash.Count - 1 Then
+        ' Proceeds only while chunk ackIndex of this terminal is still stored.
+        If voiceAdvMsgHash.ContainsKey(New KeyValuePair(Of String, Byte)(terminalID, ackIndex)) Then
             Select Case result
                 Case EnumACKResult.成功_确认
                     voiceAdvMsgHash.Remove(New KeyValuePair(Of String, Byte)(terminalID, ackIndex))
