@@ -61,9 +61,9 @@ Public Class ClassGBTerminalPacketManager
                 ' Skips the closing flag, so the next frame must begin with its own 0x7E.
                 [end] += 1
                 If [end] < recBytes.Length Then
-                    ' Array.Resize allocates a new array, so the frame already handed to
+                    ' A new array is always allocated, so the frame already handed to
                     ' subscribers is not overwritten.
-                    Array.Resize(recByte, recBytes.Length - [end])
+                    recByte = New Byte((recBytes.Length - [end]) - 1) {}
                     Array.Copy(recBytes, [end], recByte, 0, recByte.Length)
                     BatchRecDataPara(recByte, itcp, other, trackManager)
 
@@ -93,7 +93,7 @@ Public Class ClassGBTerminalPacketManager
                 RaiseEvent RecEntireData(recByte, recByte, itcp, trackManager, recBytes)
                 [end] += 1
                 If [end] < recBytes.Length Then
-                    Array.Resize(recByte, recBytes.Length - [end])
+                    recByte = New Byte((recBytes.Length - [end]) - 1) {}
                     Array.Copy(recBytes, [end], recByte, 0, recByte.Length)
                     BatchRecData(recByte, itcp, trackManager)
 
