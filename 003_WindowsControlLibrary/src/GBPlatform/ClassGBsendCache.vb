@@ -31,12 +31,16 @@ Public Class ClassGBSendCache
     ''' <remarks></remarks>
     Public Function GetHeadCache() As ClassGBSendCacheBase
         Try
-            ' Returns the first value the Hashtable enumerates. Hashtable keeps no insertion or
-            ' SendTime order.
+            ' Returns the value with the earliest SendTime. Hashtable keeps no insertion or
+            ' SendTime order, so every value is scanned.
             If sendCache.Count > 0 Then
+                Dim oldest As ClassGBSendCacheBase = Nothing
                 For Each cache As ClassGBSendCacheBase In Me.sendCache.Values
-                    Return cache
+                    If oldest Is Nothing OrElse cache.SendTime < oldest.SendTime Then
+                        oldest = cache
+                    End If
                 Next
+                Return oldest
             End If
             Return Nothing
         Catch ex As Exception
