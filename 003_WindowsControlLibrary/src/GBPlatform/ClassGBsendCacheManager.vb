@@ -102,7 +102,7 @@ Public Class ClassGBsendCacheManager
                 ElseIf de.Value.GetType Is GetType(Byte()) Then
                     st.Append(String.Format("cmd:{0},cmdStr:{1};", de.Key, BitConverter.ToString(CType(de.Value, Byte()))))
                 Else
-                    st.Append(String.Format("cmd:{0},cmdStr:{1},type:{2};", de.Key, de.Value.ToString, de.Value.ToString))
+                    st.Append(String.Format("cmd:{0},cmdStr:{1},type:{2};", de.Key, de.Value.ToString, de.Value.GetType.ToString))
                 End If
             End While
             Return st.ToString
