@@ -24,6 +24,7 @@ Public Class ClassMultiMediaSearchACk
                     i += mmbs.ToBytes().Length
                 End While
             End With
+            Return True
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdBatchMultiMediaSearchACK")
         End Try
