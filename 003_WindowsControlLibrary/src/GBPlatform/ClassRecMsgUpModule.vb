@@ -124,11 +124,11 @@ Public Class ClassRecMsgUpPlatForm
             With mc
                 .TITCP = TITCP
                 .EnCryptFlag = EncryptFlag
-                .EncryptKey = EncryptKey
+                .EncryptKey = BitConverter.ToInt32(BitConverter.GetBytes(EncryptKey), 0)
                 .MsgID = msgID
 
                 .MsgLen = packetHeadLen
-                .SerialNo = SerialNo
+                .SerialNo = CUShort(SerialNo And &HFFFFUI)
                 .centerID = centerID
 
                 .SetVersionFlag(VersionFlag)
