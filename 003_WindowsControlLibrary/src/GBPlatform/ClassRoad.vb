@@ -160,6 +160,8 @@ Public Class ClassRoad
                     Dim s As Boolean = cp.FromBytes(body, i)
                     If s Then
                         .RoadPointList.Add(cp)
+                    Else
+                        Exit While
                     End If
                 End While
             End With
@@ -303,12 +305,12 @@ Public Class ClassRoadPointSubItem
 
 
     ''' <summary>
-    ''' Reads one 25-byte record at fixed offsets: IDs and coordinates at 0-15, width at 16,
-    ''' property byte at 17, MaxDriveTime 18-19, MinDriveTime 20-21, MaxSpeed 22-23,
-    ''' OverSpeedContinueTime 24. All fields are read whatever the property bits say. i is ByRef and
-    ''' ends after the record; after a failure it may stop partway.
+    ''' Reads one 25-byte record: IDs and coordinates at 0-15, width at 16, property byte at 17,
+    ''' then the groups enabled by the property bits, packed from 18 in the order ToBytes writes
+    ''' them. i is ByRef and ends after the record; after a failure it may stop partway.
     ''' </summary>
     Public Function FromBytes(ByVal body As Byte(), ByRef i As Integer) As Boolean
+        Dim start As Integer = i
         Try
             With Me
                 '拐点ID
@@ -332,16 +334,22 @@ Public Class ClassRoadPointSubItem
                 .SubRoadProperty.FromByte(body(i))
                 i = i + 1
 
-                .MaxDriveTime = ModulePacket.GetWordFromByte(body, i)
-                i = i + 2
-                .MinDriveTime = ModulePacket.GetWordFromByte(body, i)
-                i = i + 2
+                If .SubRoadProperty.DriveTime = PropertyEnable.是 Then
+                    .MaxDriveTime = ModulePacket.GetWordFromByte(body, i)
+                    i = i + 2
+                    .MinDriveTime = ModulePacket.GetWordFromByte(body, i)
+                    i = i + 2
+                End If
 
-                .MaxSpeed = ModulePacket.GetWordFromByte(body, i)
-                i = i + 2
+                If .SubRoadProperty.SpeedLimite = PropertyEnable.是 Then
+                    .MaxSpeed = ModulePacket.GetWordFromByte(body, i)
+                    i = i + 2
 
-                .OverSpeedContinueTime = body(i)
-                i = i + 1
+                    .OverSpeedContinueTime = body(i)
+                    i = i + 1
+                End If
+
+                i = start + 25
 
 
             End With
