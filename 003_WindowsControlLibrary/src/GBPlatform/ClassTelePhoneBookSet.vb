@@ -58,13 +58,15 @@ Public Class ClassTelePhoneBookSet
                 .PhoneSetType = body(i)
                 i += 1
                 i += 1
-                ' FromBytes moves i forward by reference. The loop ends only when i reaches the
-                ' body length.
+                ' FromBytes moves i forward by reference. The loop ends when i reaches the
+                ' body length, or returns False when a record cannot be read.
                 While i < body.Length
                     Dim temps As New ClassTelephoneBookSubItem()
                     Dim tempb As Boolean = temps.FromBytes(i, body)
                     If tempb Then
                         .ContactUsersList.Add(temps)
+                    Else
+                        Return False
                     End If
                 End While
             End With
