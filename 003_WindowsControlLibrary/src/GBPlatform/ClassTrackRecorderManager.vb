@@ -2,8 +2,8 @@ Imports WindowsControlLibrary.GBPlatform
 
 Namespace GBPlatform
 ''' <summary>
-''' Builds recorder command frames and decodes recorder data blocks. Every member catches its own
-''' exceptions and only logs them, so callers get a default or partly filled result instead of an
+''' Builds recorder command frames and decodes recorder data blocks. Most members catch their own
+''' exceptions and only log them, so callers get a default or partly filled result instead of an
 ''' error.
 ''' </summary>
 Public Class ClassTrackRecorderManager
@@ -196,6 +196,7 @@ Public Class ClassTrackRecorderManager
             End With
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdBatchVinVnoVtype")
+            Throw
         End Try
         Return tmp
     End Function
@@ -402,9 +403,10 @@ Public Class ClassTrackRecorderManager
             Return New DateTime(2000 + data(0), data(1), data(2), data(3), data(4), len)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdGetTrackRecorderClock")
+            Throw
         End Try
-        ' On a short buffer or an invalid date, Now is returned. Callers cannot tell this apart
-        ' from a real timestamp.
+        ' On a short buffer or an invalid date, the exception is logged and passed on to the
+        ' caller.
         Return Now
     End Function
     Public Function CmdGetTrackRecorderClock(ByVal data() As Byte) As DateTime
@@ -418,6 +420,7 @@ Public Class ClassTrackRecorderManager
             Return New DateTime(2000 + data(0), data(1), data(2), data(3), data(4), len)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdGetTrackRecorderClock")
+            Throw
         End Try
         Return Now
     End Function
