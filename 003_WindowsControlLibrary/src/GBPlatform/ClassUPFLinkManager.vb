@@ -264,6 +264,7 @@ Public Class ClassUPFLinkManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "Batch_Slave_Rec_Down_Connect_Req")
         End Try
+        Return EnumDownConnectRsp.其他
     End Function
     Public Sub Batch_Slave_Send_Down_Connect_Rsp(ByVal slaveItcp As TITCP, ByVal connectResult As EnumDownConnectRsp)
         '---------------------------------
@@ -382,6 +383,7 @@ Public Class ClassUPFLinkManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "Batch_Rec_UP_CONNECT_RSP")
         End Try
+        Return EnumLinkConnectStatus.其它
     End Function
     ''' <summary>
     ''' 下级平台接收上级平台发送的实时上传车辆定位信息
@@ -682,13 +684,14 @@ Public Class ClassUPFLinkManager
                                     ByVal ewayBill As String)
         Try
             ' The body is a 4-byte length prefix followed by the waybill text.
-            Dim msgBody(3 + ewayBill.Length) As Byte
+            Dim ewayBytes() As Byte = ConvertStringToArray(ewayBill)
+            Dim msgBody(3 + ewayBytes.Length) As Byte
             Dim tmparray() As Byte
             Dim idx As Integer = 0
-            tmparray = ConvertInt32ToArray(ewayBill.Length)
+            tmparray = ConvertInt32ToArray(ewayBytes.Length)
             Array.Copy(tmparray, 0, msgBody, idx, tmparray.Length)
             idx += tmparray.Length
-            tmparray = ConvertStringToArray(ewayBill)
+            tmparray = ewayBytes
             Array.Copy(tmparray, 0, msgBody, idx, tmparray.Length)
             idx += tmparray.Length
             Batch_Send_Up_EXG_Msg(vno, carColor, SubDataType.UP_EXG_MSG_TAKE_EWAYBILL_ACK, msgBody, itcp)
@@ -701,13 +704,14 @@ Public Class ClassUPFLinkManager
                                     ByVal itcp As TITCP, _
                                     ByVal ewayBill As String)
         Try
-            Dim msgBody(3 + ewayBill.Length) As Byte
+            Dim ewayBytes() As Byte = ConvertStringToArray(ewayBill)
+            Dim msgBody(3 + ewayBytes.Length) As Byte
             Dim tmparray() As Byte
             Dim idx As Integer = 0
-            tmparray = ConvertInt32ToArray(ewayBill.Length)
+            tmparray = ConvertInt32ToArray(ewayBytes.Length)
             Array.Copy(tmparray, 0, msgBody, idx, tmparray.Length)
             idx += tmparray.Length
-            tmparray = ConvertStringToArray(ewayBill)
+            tmparray = ewayBytes
             Array.Copy(tmparray, 0, msgBody, idx, tmparray.Length)
             idx += tmparray.Length
             Batch_Send_Up_EXG_Msg(vno, carColor, SubDataType.UP_EXG_MSG_TAKE_EWAYBILL, msgBody, itcp)
@@ -790,11 +794,11 @@ Public Class ClassUPFLinkManager
             '-----------
             Dim strInfo As String = ModulePacket.GetStringFromByteArray(msgData)
             ' Pairs are separated by ';', and each pair splits on ':' as well as '=' with empty
-            ' parts kept. Values built by ConvertVehicleStatusInfoToString must not contain any of
+            ' parts dropped. Values built by ConvertVehicleStatusInfoToString must not contain any of
             ' these characters, or the fields shift.
             Dim varlist() As String = strInfo.Split(";")
             For Each vv As String In varlist
-                Dim keyvalue() As String = vv.Split(New Char() {":"c, "="c}, StringSplitOptions.None)
+                Dim keyvalue() As String = vv.Split(New Char() {":"c, "="c}, StringSplitOptions.RemoveEmptyEntries)
                 ' Pieces without a separator are skipped, including the empty piece after a
                 ' trailing ';'.
                 If keyvalue.Length >= 2 Then
@@ -863,7 +867,7 @@ Public Class ClassUPFLinkManager
             Dim strInfo As String = ModulePacket.GetStringFromByteArray(msgData)
             Dim varlist() As String = strInfo.Split(";")
             For Each vv As String In varlist
-                Dim keyvalue() As String = vv.Split(New Char() {":"c, "="c}, StringSplitOptions.None)
+                Dim keyvalue() As String = vv.Split(New Char() {":"c, "="c}, StringSplitOptions.RemoveEmptyEntries)
                 If keyvalue.Length >= 2 Then
                     Dim key As EnumVehicleStatusInfo = CByte([Enum].Parse(GetType(EnumVehicleStatusInfo), keyvalue(0)))
                     With result
