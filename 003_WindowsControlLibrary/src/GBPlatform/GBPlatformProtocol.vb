@@ -555,7 +555,7 @@ Namespace GBPlatform
         Public Sub New()
             Dim datas(5) As Byte
             StartTime = datas
-            EndTime = datas
+            EndTime = New Byte(5) {}
         End Sub
         Public Property RegionID() As Integer
             Get
@@ -624,9 +624,9 @@ Namespace GBPlatform
         Private byTimeValue As PropertyEnable
 
         ''' <summary>
-        ''' Bit map: bit 0 ByTime, bit 2 InZoneAlertToDriver, bit 3 InZoneAlertToPlatform, bit 4
+        ''' Bit map: bit 0 ByTime, bit 1 SpeedLimite, bit 2 InZoneAlertToDriver, bit 3 InZoneAlertToPlatform, bit 4
         ''' OutRegionAlertToDriver, bit 5 OutRegionAlertToPlatform, bit 12 OneKeyNavi, bit 13
-        ''' navigate. Bit 1 and bits 6 to 11 are not read here. ToUshort must use the same
+        ''' navigate. Bits 6 to 11 are not read here. ToUshort must use the same
         ''' positions.
         ''' </summary>
         Public Function FromUShort(ByVal rp As UInt16) As Boolean
@@ -637,7 +637,8 @@ Namespace GBPlatform
                     ' 13, Mod &H10 never changes the shift.
                     .ByTime = ((rp >> (i Mod &H10)) And &H1)
                     i += 1
-                    ' Bit 1 is skipped, so the next flag comes from bit 2.
+                    ' Bit 1 holds SpeedLimite.
+                    .SpeedLimite = ((rp >> (i Mod &H10)) And &H1)
                     i += 1
                     .InZoneAlertToDriver = ((rp >> (i Mod &H10)) And &H1)
                     i += 1
@@ -674,7 +675,8 @@ Namespace GBPlatform
                 With Me
                     rp += .ByTime * 2 ^ i
                     i += 1
-                    ' Bit 1 is left at zero, matching FromUShort.
+                    ' Bit 1 holds SpeedLimite, matching FromUShort.
+                    rp += .SpeedLimite * 2 ^ i
                     i += 1
                     rp += .InZoneAlertToDriver * 2 ^ i
                     i += 1
