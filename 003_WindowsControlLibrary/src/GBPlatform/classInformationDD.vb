@@ -48,12 +48,15 @@ Public Class ClassInfomationDDSet
             With Me
                 .SetType = CType(body(i), InformationDDSetType)
                 i += 1
+                .informationListCountValue = body(i)
                 i += 1
                 While i < body.Length
                     Dim tmpItem As New ClassInfomationDDSubItem
                     Dim success As Boolean = tmpItem.FromBytes(body, i)
                     If success Then
                         .informationList.Add(tmpItem)
+                    Else
+                        Return False
                     End If
                 End While
             End With
