@@ -23,7 +23,7 @@ Public Class ClassImageWaterMark
                              ByVal sWaterMarkContent As String, ByVal waterMarkerPostion As EnumWaterMarkPosition, ByVal fontSize As Integer, ByVal fontColor As Color)
         Try
             '水印内容存放地方
-            Dim oldImg As Image = Image.FromFile(oldPath)
+            Using oldImg As Image = Image.FromFile(oldPath)
             Dim bitmap As Bitmap = New Bitmap(oldImg.Width, oldImg.Height, PixelFormat.Format24bppRgb)
 
             '将bitMap转化为格图
@@ -50,16 +50,19 @@ Public Class ClassImageWaterMark
                     '字体大小
                     crSize = picture.MeasureString(sWaterMarkContent, font)
                     AddWaterMarkText(picture, sWaterMarkContent, waterMarkerPostion, oldImg.Width, oldImg.Height, crSize, font, fontColor)
+                    font.Dispose()
             End Select
 
 
             '此处的bitmap必须新建一个对象来装载
             '因为添加完水印后需要立即保存出一个副本图片文件
             '加完水印的文件:bitmap.save()
+            picture.Dispose()
             bitmap.Save(newPath)
             '回收再利用中经常碰到的内存溢出异常
             bitmap.Dispose()
             oldImg.Dispose()
+            End Using
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "AddWaterMarkText")
@@ -79,7 +82,7 @@ Public Class ClassImageWaterMark
                              ByVal sWaterMarkContent As String, ByVal waterMarkerPostion As EnumWaterMarkPosition, ByVal fontSize As Integer)
         Try
             '水印内容存放地方
-            Dim oldImg As Image = Image.FromFile(oldPath)
+            Using oldImg As Image = Image.FromFile(oldPath)
             Dim bitmap As Bitmap = New Bitmap(oldImg.Width, oldImg.Height, PixelFormat.Format24bppRgb)
 
             '将bitMap转化为格图
@@ -107,15 +110,18 @@ Public Class ClassImageWaterMark
                     '字体大小
                     crSize = picture.MeasureString(sWaterMarkContent, font)
                     AddWaterMarkText(picture, sWaterMarkContent, waterMarkerPostion, oldImg.Width, oldImg.Height, crSize, font, Color.White)
+                    font.Dispose()
             End Select
 
             '此处的bitmap必须新建一个对象来装载
             '因为添加完水印后需要立即保存出一个副本图片文件
             '加完水印的文件:bitmap.save()
+            picture.Dispose()
             bitmap.Save(newPath)
             '回收再利用中经常碰到的内存溢出异常
             bitmap.Dispose()
             oldImg.Dispose()
+            End Using
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "AddWaterMarkText")
@@ -134,7 +140,7 @@ Public Class ClassImageWaterMark
             '创建水印图片（即在要加水印的图片上画图片）
             Dim waterFrom As Image
             '获取要加水印的图片，即创建一个画板（可理解为在这张图上操作）
-            Dim waterPic As Image = Image.FromFile(path)
+            Using waterPic As Image = Image.FromFile(path)
 
             '获取水印图片
             waterFrom = Image.FromFile(path_sypf)
@@ -148,10 +154,12 @@ Public Class ClassImageWaterMark
 
             '释放对象
             g.Dispose()
+            waterFrom.Dispose()
 
             '保存
             waterPic.Save(path_syp)
             waterPic.Dispose()
+            End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "AddWaterPic")
         End Try
@@ -174,7 +182,7 @@ Public Class ClassImageWaterMark
                             ByVal sWaterMarkContent As String, ByVal waterMarkerPostion As EnumWaterMarkPosition, ByVal fontSize As Integer, ByVal fontName As String, ByVal fontColor As UInt32)
         Try
             '水印内容存放地方
-            Dim oldImg As Image = Image.FromFile(oldPath)
+            Using oldImg As Image = Image.FromFile(oldPath)
             Dim bitmap As Bitmap = New Bitmap(oldImg.Width, oldImg.Height, PixelFormat.Format24bppRgb)
 
             '将bitMap转化为格图
@@ -193,16 +201,19 @@ Public Class ClassImageWaterMark
                 Case EnumWaterMarkType.文字水印
                     Dim font As Font = Nothing
                     Dim crSize As SizeF = Nothing
-                    font = New Font("Arial Black", CType(fontSize, Single), FontStyle.Bold)
+                    font = New Font(fontName, CType(fontSize, Single), FontStyle.Bold)
                     crSize = picture.MeasureString(sWaterMarkContent, font)
-                    AddWaterMarkText(picture, sWaterMarkContent, waterMarkerPostion, oldImg.Width, oldImg.Height, crSize, font, Color.White)
+                    AddWaterMarkText(picture, sWaterMarkContent, waterMarkerPostion, oldImg.Width, oldImg.Height, crSize, font, Color.FromArgb(BitConverter.ToInt32(BitConverter.GetBytes(fontColor), 0)))
+                    font.Dispose()
             End Select
 
             '加完水印的文件:bitmap.save()
+            picture.Dispose()
             bitmap.Save(newPath)
             '回收再利用中经常碰到的内存溢出异常
             bitmap.Dispose()
             oldImg.Dispose()
+            End Using
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "addWaterMark")
@@ -224,7 +235,7 @@ Public Class ClassImageWaterMark
                             ByVal sWaterMarkContent As String, ByVal waterMarkerPostion As EnumWaterMarkPosition, ByVal fontSize As Integer, ByVal fontColor As Color)
         Try
             '水印内容存放地方
-            Dim oldImg As Image = Image.FromFile(oldPath)
+            Using oldImg As Image = Image.FromFile(oldPath)
             Dim bitmap As Bitmap = New Bitmap(oldImg.Width, oldImg.Height, PixelFormat.Format24bppRgb)
 
             '将bitMap转化为格图
@@ -246,13 +257,16 @@ Public Class ClassImageWaterMark
                     font = New Font("Arial Black", CType(fontSize, Single), FontStyle.Bold)
                     crSize = picture.MeasureString(sWaterMarkContent, font)
                     AddWaterMarkText(picture, sWaterMarkContent, waterMarkerPostion, oldImg.Width, oldImg.Height, crSize, font, fontColor)
+                    font.Dispose()
             End Select
 
             '加完水印的文件:bitmap.save()
+            picture.Dispose()
             bitmap.Save(newPath)
             '回收再利用中经常碰到的内存溢出异常
             bitmap.Dispose()
             oldImg.Dispose()
+            End Using
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "addWaterMark")
@@ -272,7 +286,7 @@ Public Class ClassImageWaterMark
                             ByVal sWaterMarkContent As String, ByVal waterMarkerPostion As EnumWaterMarkPosition)
         Try
             '水印内容存放地方
-            Dim oldImg As Image = Image.FromFile(oldPath)
+            Using oldImg As Image = Image.FromFile(oldPath)
             Dim bitmap As Bitmap = New Bitmap(oldImg.Width, oldImg.Height, PixelFormat.Format24bppRgb)
 
             '将bitMap转化为格图
@@ -293,13 +307,16 @@ Public Class ClassImageWaterMark
                     Dim crSize As SizeF
                     AutoGetFontsSize(sWaterMarkContent, oldImg.Width, picture, crSize, font)
                     AddWaterMarkText(picture, sWaterMarkContent, waterMarkerPostion, oldImg.Width, oldImg.Height, crSize, font, Color.White)
+                    font.Dispose()
             End Select
 
             '加完水印的文件:bitmap.save()
+            picture.Dispose()
             bitmap.Save(newPath)
             '回收再利用中经常碰到的内存溢出异常
             bitmap.Dispose()
             oldImg.Dispose()
+            End Using
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "addWaterMark")
@@ -317,6 +334,7 @@ Public Class ClassImageWaterMark
 
         '循环所有的字体大小, size是以大小顺序排列,所以找到会即时退出
         For i As Integer = 0 To mSize.Length - 1
+            If crFont_ IsNot Nothing Then crFont_.Dispose()
             crFont_ = New Font("Arial Black", CType(mSize(i), Single), FontStyle.Bold)
             crSize_ = picture.MeasureString(_watermarkText, crFont_)
             If crSize_.Width < _width Then
@@ -340,10 +358,15 @@ Public Class ClassImageWaterMark
             g.SmoothingMode = SmoothingMode.HighQuality
 
             '生成一个新的背景图 ，写文字
-            g.DrawString(_watermarkText, crFont, New SolidBrush(color), p.X, p.Y, StringFormat.GenericDefault) ' 把水印文字写到内存画笔上
+            Dim brush As SolidBrush = New SolidBrush(color)
+            g.DrawString(_watermarkText, crFont, brush, p.X, p.Y, StringFormat.GenericDefault) ' 把水印文字写到内存画笔上
+            brush.Dispose()
             g.Save()
             g.Dispose()
-            addWatermarkImage(picture, New Bitmap(bitmap), _watermarkPosition, _width, _height) ' 把画好水印的画布写到图片上：画布、图片、水印位置、宽（原图）、高
+            Dim wmCopy As Bitmap = New Bitmap(bitmap)
+            addWatermarkImage(picture, wmCopy, _watermarkPosition, _width, _height) ' 把画好水印的画布写到图片上：画布、图片、水印位置、宽（原图）、高
+            wmCopy.Dispose()
+            bitmap.Dispose()
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "addWatermarkText")
         End Try
@@ -493,6 +516,7 @@ Public Class ClassImageWaterMark
             End If
             '判断图片宽度，高度，如果有一个小于1，就退出
             If ThumbnailImageWidth < 1 Or ThumbnailImageHeight < 1 Then
+                TakeImage.Dispose()
                 Exit Sub
             End If
             '建立bitmap
@@ -506,8 +530,11 @@ Public Class ClassImageWaterMark
             targetGraphics.InterpolationMode = InterpolationMode.High
             '绘制缩略图
             targetGraphics.DrawImage(TakeImage, New Rectangle(0, 0, ThumbnailImageWidth, ThumbnailImageHeight))
+            targetGraphics.Dispose()
             '释放图片
             TakeImage.Dispose()
+            SaveImage(sourceBitmap, ThumbnailImagePath, GetCodecInfo(CStr(FormatHash(fmtstr))))
+            sourceBitmap.Dispose()
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ToThumbnailImages")
         End Try
