@@ -14,8 +14,10 @@ Public Class ClassLcqxtSmsManager
     Dim lr As New ClassLcqxtReturnsms
 
     Function SendSms(ByVal userID As String, ByVal account As String, ByVal password As String, ByVal mobileList As String, ByVal content As String, ByVal o As Object) As ClassLcqxtReturnsms
+        sp.Reset()
+        lr = Nothing
         smsAsync.Send(userID, account, password, mobileList, content, o)
-        sp.WaitOne(180000)
+        If Not sp.WaitOne(180000) Then Return Nothing
         Return lr
     End Function
     Private Sub smsAsync_sendOver(ByVal sender As Object, ByVal sendResult As ClassLcqxtReturnsms, ByVal sendObj As Object) Handles smsAsync.sendOver
@@ -59,6 +61,7 @@ Public Class ClassLcqxtSmsAsync
             End With
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "BatchGetSms")
+            RaiseEvent sendOver(Me, Nothing, ir.AsyncState(1))
         End Try
     End Sub
 End Class
