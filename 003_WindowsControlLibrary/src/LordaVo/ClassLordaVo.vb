@@ -97,6 +97,8 @@ Public Class ClassLordaVo
             ptr += headFlag.Length
 
             '写入命令长度
+            re(ptr) = (re.Length >> 8) And &HFF
+            re(ptr + 1) = re.Length And &HFF
             ptr += 2
 
             '写入终端ID号
@@ -151,13 +153,14 @@ Public Class ClassLordaVo
 
     Private Function GetAndCrc(tmp As Byte()) As Short
         Try
-            Dim re As Short = 0
+            Dim re As Integer = 0
             For Each v As Byte In tmp
-                ' The sum is kept in a Short. With VB's default overflow checking, a sum above
-                ' 32767 throws and -1 is returned, which is written out as FF FF.
-                re += v
+                ' The sum is kept to its low 16 bits. A value above 32767 is returned as the
+                ' matching negative Short, so the written bytes are the low 16 bits of the sum.
+                re = (re + v) And &HFFFF
             Next
-            Return re
+            If re > &H7FFF Then re -= &H10000
+            Return CShort(re)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetAndCrc")
         End Try
