@@ -104,6 +104,7 @@ Partial Public Class MainWindow
             End If
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
             My.Log.WriteException(ex, TraceEventType.Critical, "LoadTreeViewFromJs" + ex.StackTrace)
         End Try
     End Sub
@@ -127,7 +128,7 @@ Partial Public Class MainWindow
                 MsgBox("必须选择一个车", MsgBoxStyle.Critical)
                 Exit Sub
             End If
-            ' CDate of an empty date picker throws, and that error is only written to the log.
+            ' CDate of an empty date picker throws, and that error is shown and written to the log.
             Dim pack As WSPacket = GetWSPacket(msClient.GetTaxiVoiceCallRecordByDateTid(Me.Userinfo.CenterSN, ModulePacket.ConvertDateToUtcMs(CDate(dateStart.SelectedDate)), ModulePacket.ConvertDateToUtcMs(CDate(dateEnd.SelectedDate)), selectclb.Name))
             If pack.ErrorCode = EnumWsResult.成功 Then
                 Dim list As New List(Of ClassTaxiVoiceCallRecord)
@@ -137,6 +138,7 @@ Partial Public Class MainWindow
                 MsgBox(pack.GResult, MsgBoxStyle.Critical)
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
             My.Log.WriteException(ex, TraceEventType.Critical, "ButtonDownload_Click" + ex.StackTrace)
         End Try
     End Sub
