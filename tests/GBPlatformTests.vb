@@ -434,6 +434,12 @@ Public Class GBPlatformTests
             body = CType(got(3).Msgbody, Byte())
             Assert.Equal(Cat(BE(ClassGBMsgDefineUpPlatForm.SubDataType.UP_EXG_MSG_HISTORY_LOCATION, 2), BE(37, 4)), body.Skip(22).Take(6).ToArray())
             Assert.Equal(CByte(1), body(28))
+
+            ' A 4-byte serial past 65535 is still read (its low 16 bits), not dropped.
+            upf.SendUpSerialNo = &H10009UI
+            upf.Batch_Send_UP_Connect_Req(&H5B5AUI, "pw", "127.0.0.1", 9000, link.Itcp)
+            reader.BatchRecEntirePacket(link.ReadUntil(&H5D, 1).ToArray(), remain, link.Itcp)
+            Assert.Equal(CUShort(9), got(4).SerialNo)
         End Using
     End Sub
 

@@ -81,6 +81,10 @@ Public Class VoiceRecordPlayTests
         Assert.Equal(data, list.SelectMany(Function(p) p.content).ToArray())
         ' An exact multiple gets no short tail packet.
         Assert.Equal(2, Packets(VoiceBytes(1200)).Count)
+        ' Past 256 packets the one-byte sn wraps to 0 instead of failing the whole voice.
+        Dim longList As List(Of ClassSerialProtocol) = Packets(VoiceBytes(600 * 257))
+        Assert.Equal(257, longList.Count)
+        Assert.Equal(CByte(0), longList(256).sn)
     End Sub
 
     <Fact>
