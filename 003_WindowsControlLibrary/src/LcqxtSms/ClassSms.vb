@@ -54,7 +54,7 @@ Public Class ClassLcqxtSmsAsync
             Dim req = DirectCast(ir.AsyncState(0), HttpWebRequest)
             Dim obj = ir.AsyncState(1)
             With req
-                Using reader As New StreamReader(.GetResponse.GetResponseStream)
+                Using reader As New StreamReader(.EndGetResponse(ir).GetResponseStream)
                     Dim xs As New XmlSerializer(GetType(ClassLcqxtReturnsms))
                     RaiseEvent sendOver(Me, DirectCast(xs.Deserialize(reader), ClassLcqxtReturnsms), obj)
                 End Using
