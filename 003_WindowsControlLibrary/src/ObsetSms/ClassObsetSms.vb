@@ -10,8 +10,10 @@ Public Class ClassObsetSmsManager
     Dim sp As New AutoResetEvent(False)
     Dim result As String = ""
     Public Function SendSms(ByVal userID As String, ByVal account As String, ByVal password As String, ByVal mobileList As String, ByVal content As String, ByVal o As Object) As String
+        sp.Reset()
+        result = Nothing
         smsAsync.Send(userID, account, password, mobileList, content, o)
-        sp.WaitOne(1000 * 180)
+        If Not sp.WaitOne(1000 * 180) Then Return Nothing
         Return result
     End Function
 
@@ -63,6 +65,7 @@ Public Class ClassObsetSmsAsync
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "BatchGetSms")
+            RaiseEvent sendOver(Me, Nothing, ir.AsyncState(1))
         End Try
     End Sub
 End Class
