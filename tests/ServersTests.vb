@@ -260,6 +260,8 @@ Public Class ServersTests
                          Assert.Equal("##1,0002,user1,pwd1", reader.ReadLine())
                          ' Data sent before the login is accepted waits in the queue.
                          velta.SendData(New Byte() {&H7E, &H1, &H2, &H7E}, "12345", False)
+                         ' The drain timer (1 s) switches itself off while sending is not allowed.
+                         Thread.Sleep(1500)
                          Dim ok = Encoding.UTF8.GetBytes("##1,1002,1" & vbCrLf)
                          peer.GetStream().Write(ok, 0, ok.Length)
                          ' Accepted: the queue is drained by its timer.
