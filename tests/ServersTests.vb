@@ -303,6 +303,7 @@ Public Class ServersTests
                 .MyRecDate = New DateTime(2026, 1, 2, 3, 4, 5)
                 .IsValideGpsInfo = EnumIsValideGps.高精度
                 .IsLoadOn = EnumLoadOnState.正转
+                .IsPowerOn = EnumIsPowerOn.点火
             End With
             Dim sender As New ClassIxveVioGpsTrans
             Dim packet = CType(sender.GetPositionEscapePacket(sm), Byte())
@@ -317,6 +318,7 @@ Public Class ServersTests
             Assert.Equal(22.25F, got.MyRecLatitude)
             Assert.Equal(New DateTime(2026, 1, 2, 3, 4, 5), got.MyRecDate)
             Assert.Equal(EnumIsValideGps.高精度, got.IsValideGpsInfo)
+            Assert.Equal(EnumIsPowerOn.点火, got.IsPowerOn)
         Finally
             conn.Dispose()
             server.Close()
