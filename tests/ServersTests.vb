@@ -411,6 +411,15 @@ Public Class ServersTests
         Assert.False(New ClassAddrReq().FromBytes(New Byte(17) {}))
     End Sub
 
+    <Fact>
+    Public Sub LedXml_LoginRequestIsReadBack()
+        Dim led As New ClassLedXml
+        Dim name As String = Nothing, pass As String = Nothing
+        led.GetLoginInfo(led.CreateLoginReqStr("张三", "pwd1"), name, pass)
+        Assert.Equal("张三", name)
+        Assert.Equal("pwd1", pass)
+    End Sub
+
 #End Region
 
 #Region "Computations: WAV, curve fit, zones, alerts, CRC strings"
