@@ -247,6 +247,8 @@ Public Class ProtocolFoldersTests
         Dim query = CType(lv.QueryPara("1001", 6, LordaVo.EnumQueryCommand.查询车台端口号), Byte())
         Assert.Equal(New Byte() {&H4A, 1, CByte(LordaVo.EnumQueryCommand.查询车台端口号)}, query.Skip(14).Take(3).ToArray())
         Assert.Equal(New Byte() {&HD, &HA}, query.Skip(query.Length - 2).ToArray())
+        ' The length field holds the whole packet's length, as in the received packet above.
+        Assert.Equal(ShortBytes(query.Length), query.Skip(4).Take(2).ToArray())
     End Sub
 
     <Fact>
