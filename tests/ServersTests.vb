@@ -531,6 +531,14 @@ Public Class ServersTests
                          crcSender.Remove(1, terminalItcp)
                          Dim second = "crc,2,SET~2," & sender_Crc("SET,2") & ",1;"
                          Assert.Equal(second, Encoding.Default.GetString(ReadBytes(term.GetStream(), second.Length)))
+                         ' An acknowledged command is not sent again by its resend timer.
+                         Dim quick As New ClassCrcSendString(60000, 500)
+                         quick.Add("SET,3", terminalItcp)
+                         Dim third = "crc,1,SET~3," & sender_Crc("SET,3") & ",1;"
+                         Assert.Equal(third, Encoding.Default.GetString(ReadBytes(term.GetStream(), third.Length)))
+                         quick.Remove(1, terminalItcp)
+                         Thread.Sleep(1200)
+                         Assert.False(term.GetStream().DataAvailable)
                      End Sub)
     End Sub
 
