@@ -122,10 +122,12 @@ Public Class ClassWriteAlert
 
             ' Failed entries are appended to today's fail file and then cleared, so each is saved
             ' only once.
-            If failCache.Count > 0 Then
-                SaveMemFileFromHashtable(GetFailFile, failCache, "BatchAlertDataStore", IO.FileMode.Append)
-                failCache.Clear()
-            End If
+            SyncLock failCache.SyncRoot
+                If failCache.Count > 0 Then
+                    SaveMemFileFromHashtable(GetFailFile, failCache, "BatchAlertDataStore", IO.FileMode.Append)
+                    failCache.Clear()
+                End If
+            End SyncLock
 
             ie.Reset()
             ie = sorted.GetEnumerator
