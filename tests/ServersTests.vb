@@ -379,6 +379,17 @@ Public Class ServersTests
             Assert.Equal("hex", back(1).SubCmdList(0).CmdValue)
             ' The short text form sent to the terminal: cmd~sub~value#.
             Assert.Equal("17~2~1#4~0#", back(0).ToString())
+            ' The text form parses back; a value-only command prints without sub-commands.
+            Dim parsed As New ClassXmlCmd(EnumXMLCommand.Vhl, "")
+            Assert.Equal("0~", parsed.ToString())
+            parsed.SubCmdList = New List(Of ClassXmlSubCmd)
+            Assert.True(parsed.FromStr("17~2~1#4~0#"))
+            Assert.Equal("17~2~1#4~0#", parsed.ToString())
+            ' Sub-commands written without whitespace between them, and an escaped value.
+            File.WriteAllText(fn, "<root><SERIALINFO><COMM3>1</COMM3><COMM5>a&amp;b</COMM5></SERIALINFO></root>")
+            back = opr.ReadFromFile(fn)
+            Assert.Equal(2, back(0).SubCmdList.Count)
+            Assert.Equal("a&b", back(0).SubCmdList(1).CmdValue)
         Finally
             File.Delete(fn)
         End Try
