@@ -91,6 +91,16 @@ Public Class DataManagersTests
     End Sub
 
     <Fact>
+    Public Sub GroupAndWorkDayRecordsParseOnlyTheFieldsTheyHold()
+        ' Eight fields: IsShare is read, the optional CreateDate is left out.
+        Dim g As New ClassGroup
+        Assert.True(g.FromStr("5,车队,王,中山,0760,-1,3,1"))
+        Assert.True(g.IsShare)
+        ' A work-day record short of its five fields is refused.
+        Assert.False(New ClassWorkDaySet().FromStr({"1", "2026-03-01", "t1"}, 0))
+    End Sub
+
+    <Fact>
     Public Sub RoadTransReportExportsItsTripsAndTotalsToAnExcelFile()
         Dim t0 As New Date(2026, 3, 2, 8, 0, 0)
         Dim pts As New List(Of ClassRoadTransPoint)
