@@ -8,6 +8,7 @@ Public Class ClassWriteOilDB
     Private WithEvents checkTimer As System.Timers.Timer
     Private databaseConStr As String
     Private sn As Integer = 0
+    Private ReadOnly cacheLock As New Object
     Public Const OilTableName As String = "OilData"
 
     Public Sub New(ByVal interval As Integer, ByVal dbStr As String)
@@ -23,7 +24,7 @@ Public Class ClassWriteOilDB
     Public Sub Add(ByVal sm As ClassSendMsg)
         Try
             If sm Is Nothing = False Then
-                SyncLock mainCache.SyncRoot
+                SyncLock cacheLock
                     mainCache.Add(sn, sm)
                     sn = sn + 1
                 End SyncLock
@@ -44,7 +45,7 @@ Public Class ClassWriteOilDB
                 Exit Sub
             End If
             Dim writeCacheTmp As Hashtable
-            SyncLock mainCache.SyncRoot
+            SyncLock cacheLock
                 writeCacheTmp = mainCache
                 sn = 0
                 mainCache = Hashtable.Synchronized(New Hashtable)
