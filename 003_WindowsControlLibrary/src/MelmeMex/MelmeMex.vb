@@ -136,6 +136,7 @@ Namespace MelmeMex
         ''' Pending login records, replaced by a new table on each write.
         ''' </summary>
         Dim mainCache As Hashtable
+        Dim cacheLock As New Object
         ''' <summary>
         ''' interval is in milliseconds and must be greater than zero, or setting Interval throws.
         ''' Elapsed runs on a thread-pool thread and repeats, so a tick can start while an earlier
@@ -162,9 +163,11 @@ Namespace MelmeMex
                     ' one terminal make two different keys and both are kept. Only adding the same
                     ' instance twice is skipped.
                     Dim Key As KeyValuePair(Of String, ClassMelmeMexLogin) = New KeyValuePair(Of String, ClassMelmeMexLogin)(dr.TerminalID, dr)
-                    If Not Me.mainCache.ContainsKey(Key) Then
-                        Me.mainCache.Add(Key, dr)
-                    End If
+                    SyncLock cacheLock
+                        If Not Me.mainCache.ContainsKey(Key) Then
+                            Me.mainCache.Add(Key, dr)
+                        End If
+                    End SyncLock
                 End If
             Catch ex As Exception
                 My.Application.Log.WriteException(ex, TraceEventType.Critical, "AddTerminalLogin")
@@ -186,10 +189,10 @@ Namespace MelmeMex
                     Return
                 Else
                     Dim cacheToWrite As Hashtable = Hashtable.Synchronized(New Hashtable)
-                    ' Swap in an empty table under the lock the synchronized wrapper uses. New Add
+                    ' Swap in an empty table under cacheLock, which Add also takes. New Add
                     ' calls then fill the fresh table while this batch is written outside the
                     ' lock.
-                    SyncLock Me.mainCache.SyncRoot
+                    SyncLock cacheLock
                         cacheToWrite = Me.mainCache
                         Me.mainCache = Hashtable.Synchronized(New Hashtable)
                     End SyncLock
