@@ -12,6 +12,7 @@ Public Class ClassMelmeMexStateDBManager
     ''' thread.
     ''' </summary>
     Private mainCache As Hashtable = Hashtable.Synchronized(New Hashtable)
+    Private ReadOnly cacheLock As New Object
     Private WithEvents checkTimer As New Timers.Timer() ' 用于定期检查缓存数据库更新的定时器
     Private databaseConStr As String
 
@@ -37,9 +38,11 @@ Public Class ClassMelmeMexStateDBManager
                 ' terminal are kept side by side. Only an equal pair is skipped, since
                 ' Hashtable.Add would throw on it.
                 Dim kvp As New KeyValuePair(Of String, ClassMelmeMexState)(dr.TerminalID, dr)
-                If mainCache.ContainsKey(kvp) = False Then
-                    mainCache.Add(kvp, dr) '当同一设备同一时刻发送多次相同数据时不添加，应对oilbox bug
-                End If
+                SyncLock cacheLock
+                    If mainCache.ContainsKey(kvp) = False Then
+                        mainCache.Add(kvp, dr) '当同一设备同一时刻发送多次相同数据时不添加，应对oilbox bug
+                    End If
+                End SyncLock
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "AddTerminalState")
@@ -57,7 +60,7 @@ Public Class ClassMelmeMexStateDBManager
             Dim tempCache As Hashtable = Hashtable.Synchronized(New Hashtable)
             ' The swap lets Add keep filling a fresh table while the old one is written. Entries
             ' added after the swap wait for the next tick.
-            SyncLock mainCache.SyncRoot
+            SyncLock cacheLock
                 tempCache = mainCache
                 mainCache = Hashtable.Synchronized(New Hashtable)
             End SyncLock
