@@ -127,7 +127,9 @@ Namespace XFGPSConvert
                             ' tag, so the outer loop finds no further elements.
                             Using xd As XmlReader = xr.ReadSubtree()
                                 Dim xcmd As EnumXFXMLCommand
-                                While xd.Read()
+                                Dim onNext As Boolean = False
+                                While onNext OrElse xd.Read()
+                                    onNext = False
                                     If xd.NodeType = XmlNodeType.Element Then
                                         Try
                                             ' Depth counts from the root. 0 is the root, whose
@@ -148,10 +150,11 @@ Namespace XFGPSConvert
                                                 ' back.
                                                 Case 2
                                                     Dim xsubcmd As EnumXFXMLSubCommand = [Enum].Parse(GetType(EnumXFXMLSubCommand), xd.Name)
-                                                    ' Returns the inner markup as text, including any
-                                                    ' nested elements, and moves the reader past this
-                                                    ' element's end tag.
-                                                    Dim val As String = xd.ReadInnerXml()
+                                                    ' Returns the unescaped text content and moves the
+                                                    ' reader past this element's end tag, onto the next
+                                                    ' node.
+                                                    Dim val As String = xd.ReadElementContentAsString()
+                                                    onNext = True
                                                     Dim xxcmd As New ClassXFXmlCmd(xcmd, xsubcmd, val)
 
                                                     Dim idx As Integer = GetCmdIndex(xcmd, xcl)
