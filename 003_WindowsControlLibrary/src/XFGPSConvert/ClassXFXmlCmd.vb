@@ -85,9 +85,11 @@ Namespace XFGPSConvert
                 ' Enums join a string as their numbers. IMGDATA with IMGDECODERAW and value "abc"
                 ' gives "23~7~abc#", and every sub-command ends with "#".
                 str = Me.Cmd & "~"
-                For Each xs As ClassXFXmlSubCmd In Me.SubCmdList
-                    str += xs.ToString() & "#"
-                Next
+                If Me.SubCmdList IsNot Nothing Then
+                    For Each xs As ClassXFXmlSubCmd In Me.SubCmdList
+                        str += xs.ToString() & "#"
+                    Next
+                End If
                 Return str
             End With
 
@@ -101,19 +103,25 @@ Namespace XFGPSConvert
         ''' <remarks></remarks>
         Public Function FromStr(ByVal recStr As String) As Boolean
             Try
-                ' Each "#" segment that contains a "~" sets Cmd from its first field, so the last
-                ' such segment decides Cmd. Sub-commands already in the list are kept, and parsed
-                ' ones are added after them.
+                ' The first "#" segment that contains a "~" sets Cmd from the text before it; the
+                ' rest of that segment and each later segment are sub-commands. Sub-commands
+                ' already in the list are kept, and parsed ones are added after them.
                 Dim a() As String = recStr.Split("#")
+                Dim gotCmd As Boolean = False
                 For Each b As String In a
                     If (b.Length > 0) Then
-                        Dim c() As String = b.Split("~")
+                        Dim c() As String = b.Split(New Char() {"~"c}, 2)
                         If (c.Length > 1) Then
                             Dim n As Integer = 0
-                            ' The text becomes the enum through implicit numeric conversion. A
-                            ' non-numeric field throws, is logged and makes the result False.
-                            ' Entries added before that point stay in the list.
-                            Me.Cmd = c(n) : n += 1
+                            If gotCmd Then
+                                c = New String() {b}
+                            Else
+                                gotCmd = True
+                                ' The text becomes the enum through implicit numeric conversion. A
+                                ' non-numeric field throws, is logged and makes the result False.
+                                ' Entries added before that point stay in the list.
+                                Me.Cmd = c(n) : n += 1
+                            End If
                             While n < c.Length
                                 ' Empty fields, such as the one between "~~", are skipped.
                                 If c(n).Length > 0 Then
