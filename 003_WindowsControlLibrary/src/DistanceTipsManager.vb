@@ -15,12 +15,12 @@ Public Class DistanceTipsManager
     ''' </summary>
     Public Sub Init(ByVal myConn As SqlClient.SqlConnection)
         Try
-            ' The cache is emptied before loading. If loading fails, it stays empty or partly
-            ' filled, because the error is only logged.
-            dtList.Clear()
             ' -1 drops the CenterSN filter, so the cache holds the settings of all centres.
             Dim dts As List(Of DistanceTips) = GetDistanceTipsListByCsn(myConn, -1)
+            ' The cache is emptied only after a successful load. If loading fails, it keeps its
+            ' entries.
             If Not dts Is Nothing Then
+                dtList.Clear()
                 Dim dt As DistanceTips
                 For Each dt In dts
                     ' The join with _Grouping gives one row per group a vehicle belongs to, so the
