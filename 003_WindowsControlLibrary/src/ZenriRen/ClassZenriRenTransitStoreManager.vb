@@ -47,18 +47,16 @@ Public Class ClassZenriRenTransitStoreManager
         Try
             ' The full list is read before the tables are cleared, so lookups keep the old entries
             ' while the query runs. An empty name makes the pattern '%%', which matches every row
-            ' with a non-null projectName. If the query fails it returns Nothing, the tables are
-            ' then cleared and the loop throws on Nothing, so lookups return Nothing until the
-            ' next refresh that succeeds.
+            ' with a non-null projectName. If the query fails it returns Nothing and the tables
+            ' keep their entries.
             Dim listTmp = Me.GetListByProjectName(Me._dbStr, "")
+            If listTmp Is Nothing Then Return
             transitStoreHashByStoreName.Clear()
             transitStoreHashByProjectName.Clear()
             For Each store In listTmp
-                transitStoreHashByStoreName.Add(store.transitStoreName, store)
-                ' Hashtable.Add throws on a repeated key, so each yard name and each project name
-                ' must occur once. The first repeat ends the fill, the exception is logged, and
-                ' the tables keep only the entries added before it.
-                transitStoreHashByProjectName.Add(store.projectName, store)
+                ' A repeated yard name or project name keeps the first row read.
+                If Not transitStoreHashByStoreName.ContainsKey(store.transitStoreName) Then transitStoreHashByStoreName.Add(store.transitStoreName, store)
+                If Not transitStoreHashByProjectName.ContainsKey(store.projectName) Then transitStoreHashByProjectName.Add(store.projectName, store)
             Next
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenriRenTransitStoreManager_ReinitHash")
