@@ -273,12 +273,11 @@ Public Class ClassZenrirenDDManager
 
     Private Sub syncTimer_Elapsed(sender As Object, e As ElapsedEventArgs) Handles syncTimer.Elapsed
         Try
-            ' The cache is emptied before the reload. Lookups during the reload return Nothing,
-            ' and if the load fails the cache stays empty until the next tick.
-            ddHash.Clear()
+            ' The cache is emptied only after a successful load. If the load fails, the previous
+            ' entries stay.
             Dim mylist As List(Of ClassZenrirenDD) = Me.GetList(dataBaseStr)
             If Not mylist Is Nothing Then
-
+                ddHash.Clear()
                 For Each myitem As ClassZenrirenDD In mylist
                     Dim myitemtmp As ClassZenrirenDD = ddHash(myitem.DISPATCHER_LONGIN_NAME)
                     If myitemtmp Is Nothing Then
