@@ -29,8 +29,9 @@ Public Class ClassZenriRenWeatherYuJingDBManager
     Private Sub syncTimer_TimeArrial(o As Object, tag As Object) Handles syncTimer.TimeArrial
         Try
             Dim listAll As List(Of ClassZenrirenWeatherYuJingWeek) = GetYuJingList(_dbStr)
-            ' The cache is cleared before it is refilled. A lookup during the refill, or after a
-            ' load that fails, finds nothing.
+            ' A load that fails keeps the previous entries. The cache is cleared before it is
+            ' refilled, so a lookup during the refill finds nothing.
+            If listAll Is Nothing Then Return
             weatherYuJingHash.Clear()
             For Each yjw As ClassZenrirenWeatherYuJingWeek In listAll
                 ' When several rows share an infoName, only the first row read is kept.
