@@ -67,10 +67,10 @@ Public Class ClassCR6061OilManager
     ''' 读取油耗配置
     ''' </summary>
     Sub ReadOilTerminalConfig()
-        ' This is a full reload and the table is cleared first. While rows load, lookups find
-        ' nothing and BatchOilCompute returns -1 for those terminals.
+        ' This is a full reload and the table is cleared once the query has run. While rows load,
+        ' lookups find nothing and BatchOilCompute returns -1 for those terminals. A database that
+        ' cannot be reached leaves the table as it was.
         Try
-            oilTerminalList.Clear()
             Using sCN As New SqlClient.SqlConnection(DatabaseConnectionString)
                 sCN.Open()
                 ' Only rows with isEnable true are joined, so every loaded terminal is enabled.
@@ -78,6 +78,8 @@ Public Class ClassCR6061OilManager
                                                " ComOil.isRoll, ComOil.isEnable FROM  ComOil INNER JOIN Vehicle ON ComOil.vsn = Vehicle.VehicleSN" & _
                                                " and ComOil.isEnable='true'"
                 Dim mySqlClient As SqlClient.SqlDataReader = ModuleSql.SqlGetReader(sCN, mySelectQuery, "ReadOilTerminalConfig")
+                If mySqlClient Is Nothing Then Exit Sub
+                oilTerminalList.Clear()
                 While (mySqlClient.Read())
                     ' A row that fails to convert is logged and skipped without stopping the rest.
                     Try
