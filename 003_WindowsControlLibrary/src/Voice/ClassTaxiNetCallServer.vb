@@ -54,7 +54,7 @@ Public Class ClassTaxiNetCallServer
         If Not bpl Is Nothing Then
             blackPhoneHash.Clear()
             For Each b As ClassTaxiCallPhoneBlack In bpl
-                blackPhoneHash.Add(b.tel, b.Clone)
+                If Not blackPhoneHash.ContainsKey(b.tel) Then blackPhoneHash.Add(b.tel, b.Clone)
             Next
         End If
     End Sub

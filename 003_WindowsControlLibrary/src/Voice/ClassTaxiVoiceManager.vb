@@ -24,7 +24,7 @@ Public Class ClassTaxiVoiceManager
         If bpl IsNot Nothing Then
             blackPhoneHash.Clear()
             For Each ctcpb As ClassTaxiCallPhoneBlack In bpl
-                blackPhoneHash.Add(ctcpb.tel, ctcpb.Clone)
+                If Not blackPhoneHash.ContainsKey(ctcpb.tel) Then blackPhoneHash.Add(ctcpb.tel, ctcpb.Clone)
             Next
         End If
     End Sub
