@@ -300,8 +300,8 @@ Public Class ClassDriverWorkLogManager
         Try
             Dim sql = "SELECT DriverWorkLog.*, GroupInfo.GroupName,Vehicle.simno FROM DriverWorkLog " & _
                 " INNER JOIN  Vehicle ON DriverWorkLog.terminalid = Vehicle.TerminalID INNER JOIN  _Grouping ON Vehicle.VehicleSN = _Grouping.VehicleSN " &
-                "INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID WHERE (DriverWorkLog.createDate > '" & st & "')" &
-                " AND (DriverWorkLog.createDate < '" & et & "') AND (DriverWorkLog.terminalid = '" & SqlText(Trim(tid)) & "')" &
+                "INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID WHERE (DriverWorkLog.createDate > '" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')" &
+                " AND (DriverWorkLog.createDate < '" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') AND (DriverWorkLog.terminalid = '" & SqlText(Trim(tid)) & "')" &
                 " and  GroupInfo.CenterSN=" & centersn &
                 " order by DriverWorkLog.createdate asc"
             Using r As SqlDataReader = SqlGetReader(sqlConn, sql, "GetDriverWorkLogListByTid")
@@ -336,8 +336,8 @@ Public Class ClassDriverWorkLogManager
         Try
             Dim sql = "SELECT  DriverWorkLog.*, GroupInfo.GroupName,Vehicle.simno FROM DriverWorkLog " & _
                 " INNER JOIN  Vehicle ON DriverWorkLog.terminalid = Vehicle.TerminalID INNER JOIN  _Grouping ON Vehicle.VehicleSN = _Grouping.VehicleSN " &
-                "INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID WHERE (DriverWorkLog.createDate > '" & st & "')" &
-                " AND (DriverWorkLog.createDate < '" & et & "') AND (DriverWorkLog.driverName = '" & SqlText(Trim(driverName)) & "')" &
+                "INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID WHERE (DriverWorkLog.createDate > '" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')" &
+                " AND (DriverWorkLog.createDate < '" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') AND (DriverWorkLog.driverName = '" & SqlText(Trim(driverName)) & "')" &
                 " and _Grouping.centersn=" & centersn &
                 " order by DriverWorkLog.createdate asc"
             Using r As SqlDataReader = SqlGetReader(sqlConn, sql, "GetDriverWorkLogListByDriverName")
@@ -528,7 +528,7 @@ Public Class ClassDriverWorkLogManager
                 " INNER JOIN  Vehicle ON DriverWorkLog.terminalid = Vehicle.TerminalID " & _
                 "INNER JOIN  _Grouping ON Vehicle.VehicleSN = _Grouping.VehicleSN " & _
                 "INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID" & _
-                " where DriverWorkLog.createDate>='" & startTime & "' and DriverWorkLog.createDate<='" & endTime & "'" & _
+                " where DriverWorkLog.createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and DriverWorkLog.createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'" & _
                 "  and _Grouping.CenterSN=" & csn & " and "
             Dim sb As New StringBuilder
             sb.Append("(")
@@ -582,7 +582,7 @@ Public Class ClassDriverWorkLogManager
                 " INNER JOIN  Vehicle ON DriverWorkLog.terminalid = Vehicle.TerminalID " & _
                 "INNER JOIN  _Grouping ON Vehicle.VehicleSN = _Grouping.VehicleSN " & _
                 "INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID" & _
-                " where DriverWorkLog.createDate>='" & startTime & "' and DriverWorkLog.createDate<='" & endTime & "'"
+                " where DriverWorkLog.createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and DriverWorkLog.createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
             Dim ls As New List(Of ClassDriverWorkLog)
             Using r As SqlDataReader = SqlGetReader(sqlCon, sql, "SelectDriverWorkLogByTidList")
                 While r.Read()
