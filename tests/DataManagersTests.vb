@@ -50,6 +50,18 @@ Public Class DataManagersTests
     End Sub
 
     <Fact>
+    Public Sub AccManagerCountsEachEndOfIgnitionOnAndOff()
+        ' off, on, off, on, off: two ends of ignition-off and two of ignition-on, counted 1 and 2.
+        Dim m As New ClassACCReportManager(True)
+        For i = 0 To 4
+            m.Add(New ClassSendMsg With {.MyTerminalID = "t1", .MyRecDate = New Date(2026, 3, 1, 8, i, 0),
+                                         .IsPowerOn = If(i Mod 2 = 0, EnumIsPowerOn.熄火, EnumIsPowerOn.点火)}, Nothing)
+        Next
+        Assert.Equal({1, 2}, m.ACCPowerOffList.Select(Function(r) r.CurExtendInfo.AccPowerOffCount).ToArray())
+        Assert.Equal({1, 2}, m.ACCPowerOnList.Select(Function(r) r.CurExtendInfo.AccPowerOnCount).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub GridRowMapFollowsTheTableAndCountsOnlyOnlineChanges()
         Dim dt As New DataTable
         dt.Columns.Add("ColumnTerminalID", GetType(String))
