@@ -81,6 +81,10 @@ Public Class DataManagersTests
         m.UpdateOnline("t1", "在线")
         m.UpdateOnline("t2", "离线")
         Assert.Equal({1, 2, 1}, counts.ToArray())
+        ' Removing an offline terminal leaves the count alone.
+        m.Remove("t2")
+        m.UpdateOnline("t1", "离线")
+        Assert.Equal(0, counts.Last())
     End Sub
 
     <Fact>
