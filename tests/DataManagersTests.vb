@@ -88,6 +88,16 @@ Public Class DataManagersTests
     End Sub
 
     <Fact>
+    Public Sub InfoPointNetworksKeepEveryLinkedPointInLinkOrder()
+        Dim P = Function(g As String, no As String, nxt As String) New ClassInfoPoint With {.guanWangNo = g, .jingBianHao = no, .nextJings = nxt}
+        ' G1: two separate links A>B and C>D. G2: Y's downstream "X12" is no point, and only holds "X1" as text.
+        Dim nets = New ClassInfoPointManager().GetGuanWangRoadListFromMemory({P("G1", "A", "B"), P("G1", "B", ""), P("G1", "C", "D"),
+            P("G1", "D", ""), P("G2", "X1", "X2"), P("G2", "X2", ""), P("G2", "Y", "X12")})
+        Assert.Equal({"A", "B", "C", "D"}, nets("G1").Select(Function(ip) ip.jingBianHao).ToArray())
+        Assert.Equal({"X1", "X2"}, nets("G2").Select(Function(ip) ip.jingBianHao).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub GateParsesTheCommandStringsTheCommandBuilderWritesAndAcksThem()
         Dim gate As New ClassNormalGate
         Dim cut As New List(Of EnumCmdCutMode)
