@@ -326,6 +326,17 @@ Public Class ProtocolFoldersTests
     End Sub
 
     <Fact>
+    Public Sub I2_PassThroughPayloadMayHoldACommaByte()
+        Dim m As New ClassI2Manager()
+        Dim got As New List(Of String)
+        AddHandler m.recI2TransMitData, Sub(o, tid, content) got.Add(tid & "|" & System.Text.Encoding.ASCII.GetString(content))
+        ' The frame BatchSend writes: *HQ,tid,I2,time,T interval,flag,length,payload#
+        Dim frame As String = "*HQ,1380000001,I2,120000,T5,1,3,a,b#"
+        m.BatchRecI2(frame, System.Text.Encoding.ASCII.GetBytes(frame), Nothing)
+        Assert.Equal("1380000001|a,b", got.Single())
+    End Sub
+
+    <Fact>
     Public Sub XFGPSConvert_PositionBecomesXmlCommand()
         Dim xf As New XFGPSConvert.ClassXFGPSConvert()
         Dim sm As New ClassSendMsg With {.MyRecLongtitude = 113.5, .MyRecLatitude = 22.25, .MyRecAngel = 0, .MyRecSpeed = 30, .IsLoadOn = EnumLoadOnState.正转}
