@@ -84,10 +84,9 @@ Public Class ClassZenriRenOnlineReportManager
             Dim glList As New List(Of ClassZenriRenOnlineReport)
             Using cmd As New SqlCommand(Sql, sqlConn)
                 cmd.Parameters.AddWithValue("@Doc_number", If(fiveDataID, ""))
-                ' The cut-off is sent as text in the current culture's date format and SQL Server
-                ' converts it when comparing with createDate, so both must read dates the same
-                ' way. Rows created exactly at endDate are excluded by the strict less-than.
-                cmd.Parameters.AddWithValue("@endDate", CStr(endDate))
+                ' The cut-off is sent as a date value. Rows created exactly at endDate are
+                ' excluded by the strict less-than.
+                cmd.Parameters.AddWithValue("@endDate", endDate)
                 Using reader As SqlDataReader = cmd.ExecuteReader()
                     Dim gl As ClassZenriRenOnlineReport
                     Do While reader.Read
