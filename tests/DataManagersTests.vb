@@ -127,6 +127,20 @@ Public Class DataManagersTests
     End Sub
 
     <Fact>
+    Public Sub PhotoManagerStartsOnlyOnFfD8AndForgetsACompletedPhoto()
+        Dim pm As New ClassPhotoManager
+        Dim done As Integer = 0
+        AddHandler pm.RecEntirePhotoData, Sub(s, c) done += 1
+        ' FF followed by anything but D8 starts no photo.
+        Assert.Null(pm.Add("13800001111", 1, 1, 0, New Byte() {&HFF, 0, 1, 2}, EmptyFlag.FF, Now))
+        Assert.Equal(0, pm.GetCameraListCount())
+        Assert.NotNull(pm.Add("13800001111", 1, 1, 0, New Byte() {&HFF, &HD8, 1, 2}, EmptyFlag.FF, Now))
+        Assert.NotNull(pm.Add("13800001111", 1, 1, 1, New Byte() {3, &HFF, &HD9}, EmptyFlag.FF, Now))
+        Assert.Equal(1, done)
+        Assert.Equal(0, pm.GetCameraListCount())
+    End Sub
+
+    <Fact>
     Public Sub RoadTransReportExportsItsTripsAndTotalsToAnExcelFile()
         Dim t0 As New Date(2026, 3, 2, 8, 0, 0)
         Dim pts As New List(Of ClassRoadTransPoint)

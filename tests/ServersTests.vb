@@ -531,6 +531,29 @@ Public Class ServersTests
     End Sub
 
     <Fact>
+    Public Sub StateReport_NoDataAlertKeepsTheStoredDate_AndALateMessageChangesNoUsage()
+        Dim mgr As New ClassStateReportManager("", 0.01, False)
+        Dim noData As Integer = 0, usage As Integer = 0
+        AddHandler mgr.LongTimeNoDataAlert, Sub(o, sm) noData += 1
+        AddHandler mgr.DataUsageChange, Sub(o, pre, cur) usage += 1
+        Dim a As Date = New Date(Now.Year, Now.Month, 1).AddMonths(-1)
+        Dim mk = Function(t As Date) New ClassSendMsg With {.MyTerminalID = "T1", .MyProtocolNo = AckInfo.RecIntervalPosition, .MyRecDate = t}
+        mgr.Add(mk(a.AddHours(-1)), 10)
+        mgr.Add(mk(a), 10)
+        ' A late message from the month before changes no usage totals.
+        mgr.Add(mk(a.AddMinutes(-10)), 10)
+        Assert.Equal(1, usage)
+        ' Silent for more than 4 hours: one alert, and the stored date stays, so data sent later
+        ' with later timestamps is still taken.
+        mgr.Sync()
+        mgr.Sync()
+        Assert.Equal(1, noData)
+        Assert.Equal(a, mgr.GetSendMsg("T1").MyRecDate)
+        mgr.Add(mk(a.AddMinutes(30)), 10)
+        Assert.Equal(a.AddMinutes(30), mgr.GetSendMsg("T1").MyRecDate)
+    End Sub
+
+    <Fact>
     Public Sub CrcSendString_SendsOneCommandAtATime_OverTheTerminalConnection()
         WithTerminal(Sub(term, terminalItcp)
                          Dim crcSender As New ClassCrcSendString(60000, 60000)
