@@ -53,6 +53,7 @@ Public Class ClassTaxiCallMsgInterfaceManager
             _callPhone = callPhone
             hasRecFiveDataResult = False
             taxiCallMsg = New ClassTaxiCallMsg
+            sp.Reset()
             ' The wait ends on sp.Set() or after 56000 ms; its return value is not used.
             sp.WaitOne(56000) '56秒超时
             ' The outcome comes from the flag the handler sets, not from whether the wait
