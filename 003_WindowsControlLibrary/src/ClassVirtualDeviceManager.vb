@@ -422,7 +422,7 @@ Public Class ClassVirtualDeviceManager
                                        "VALUES('" & _
                                               Replace(.vehicleNo, "'", "''") & "','" & _
                                               Replace(.terminalid, "'", "''") & "' ,'" & _
-                                              Now & "') "
+                                              Now.ToString("yyyy-MM-dd'T'HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "') "
                 Return SqlExecuteNonQuery(sqlConn, sqlstr)
 
             End With
@@ -457,7 +457,7 @@ Public Class ClassVirtualDeviceManager
         Try
             With t
                 Dim sqlstr As String = "UPDATE    virtualDevice " & _
-                             " SET  vehicleNo ='" & Replace(Trim(.vehicleNo), "'", "''") & "', terminalid ='" & Replace(Trim(.terminalid), "'", "''") & "', createDate ='" & Now & _
+                             " SET  vehicleNo ='" & Replace(Trim(.vehicleNo), "'", "''") & "', terminalid ='" & Replace(Trim(.terminalid), "'", "''") & "', createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & _
                              "' where sn=" & t.sn
                 Return SqlExecuteNonQuery(sqlConn, sqlstr)
             End With
