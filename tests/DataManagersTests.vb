@@ -141,6 +141,15 @@ Public Class DataManagersTests
     End Sub
 
     <Fact>
+    Public Sub TerminalLoginManagerKeepsTheLoginModeAndDropsTerminalsPastTheOfflineMinutes()
+        Dim tm As New ClassTerminalLoginInfoManager(50, 1)
+        tm.UpDateVehicle("t1", "127.0.0.1", 9000, Nothing, EnumIsValideGps.高精度, EnumTerminalLoginMode.udp)
+        Assert.Equal(EnumTerminalLoginMode.udp, tm.IsContainsTerminal("t1").LoginMode)
+        tm.IsContainsTerminal("t1").lastEventTime = Now.AddMinutes(-5)
+        Assert.True(WaitFor(Function() tm.GetTerminalCount() = 0))
+    End Sub
+
+    <Fact>
     Public Sub RoadTransReportExportsItsTripsAndTotalsToAnExcelFile()
         Dim t0 As New Date(2026, 3, 2, 8, 0, 0)
         Dim pts As New List(Of ClassRoadTransPoint)

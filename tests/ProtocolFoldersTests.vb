@@ -200,6 +200,22 @@ Public Class ProtocolFoldersTests
     End Sub
 
     <Fact>
+    Public Sub TrackTid_RoutesEachIdToTheSocketThatLastClaimedIt()
+        Dim peerA, peerB As TcpClient
+        Dim a = Pair(peerA), b = Pair(peerB)
+        Dim track As New ClassTrackTidManager()
+        ' A drops A01 from its list; B then claims B02, and A goes away.
+        track.SetTrack("A01 B02", a)
+        track.SetTrack("B02", a)
+        track.BatchTrack("A01", New Byte() {1})
+        Assert.Empty(Received(peerA, 300))
+        track.SetTrack("B02", b)
+        a.Dispose()
+        track.BatchTrack("B02", New Byte() {2})
+        Assert.Equal(New Byte() {2}, Received(peerB))
+    End Sub
+
+    <Fact>
     Public Sub MelmeMex_LoginAckCarriesAddressOnlyWhenParametersChange()
         Dim mm As New MelmeMex.ClassMelmeMexManager(False)
         Dim allow = mm.GetLoginAckData("1380000000100000", 1, MelmeMex.EnumMelmeMexLoginAck.允许登录, "127.0.0.1", 9000, EnumTerminalLoginMode.tcp)
