@@ -147,7 +147,7 @@ Public Class ClassQQApi
             Dim req As HttpWebRequest = ir.AsyncState(0)
             Dim dlng As Double = ir.AsyncState(1)
             Dim dlat As Double = ir.AsyncState(2)
-            Using reader = New System.IO.StreamReader(req.GetResponse.GetResponseStream())
+            Using reader = New System.IO.StreamReader(req.EndGetResponse(ir).GetResponseStream())
                 Dim respText = reader.ReadToEnd()
                 Dim re = JsonConvert.DeserializeObject(Of qqAddrResult)(respText)
                 Dim recommandStr As String = ""
