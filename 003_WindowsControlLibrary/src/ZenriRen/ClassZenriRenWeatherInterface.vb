@@ -27,7 +27,7 @@ Public Class ClassZenriRenWeatherGetYuJingAsync
             req = ir.AsyncState(0)
             url = ir.AsyncState(1)
             With req
-                Using sr As New StreamReader(.GetResponse.GetResponseStream())
+                Using sr As New StreamReader(.EndGetResponse(ir).GetResponseStream())
                     Dim JsonSetting As JsonSerializerSettings = New JsonSerializerSettings
                     ' JSON nulls leave the property defaults in place instead of assigning
                     ' Nothing.
@@ -83,7 +83,7 @@ Public Class ClassZenriRenWeatherGetAsync
             req = ir.AsyncState(0)
             url = ir.AsyncState(1)
             With req
-                Using sr As New StreamReader(.GetResponse.GetResponseStream())
+                Using sr As New StreamReader(.EndGetResponse(ir).GetResponseStream())
                     Dim JsonSetting As JsonSerializerSettings = New JsonSerializerSettings
                     JsonSetting.NullValueHandling = NullValueHandling.Ignore
 
