@@ -48,7 +48,7 @@ Public Class ClassFiveDataInterfaceWithSignStatus
         Dim isInterval As Boolean = s(2)
         Try
             With httpReq
-                Using reader As IO.StreamReader = New IO.StreamReader(.GetResponse.GetResponseStream())
+                Using reader As IO.StreamReader = New IO.StreamReader(.EndGetResponse(ir).GetResponseStream())
                     Dim setting As JsonSerializerSettings = New JsonSerializerSettings()
                     ' JSON nulls are skipped, so properties keep their defaults instead of being
                     ' set to Nothing.
