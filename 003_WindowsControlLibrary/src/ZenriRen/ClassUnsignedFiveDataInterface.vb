@@ -53,7 +53,7 @@ Public Class ClassUnsignedFiveDataInterface
             oa = ir.AsyncState(1)
             isInterval = ir.AsyncState(2)
             With hwrq
-                Using sr As New StreamReader(.GetResponse.GetResponseStream)
+                Using sr As New StreamReader(.EndGetResponse(ir).GetResponseStream)
                     Dim jss As New JsonSerializerSettings
                     jss.NullValueHandling = NullValueHandling.Ignore
                     Dim recStr As String = sr.ReadToEnd()
