@@ -55,7 +55,7 @@ Public Class ClassSignedFailedFiveDataInterface
             oa = CType(ir.AsyncState(1), String)
             isInterval = CType(ir.AsyncState(2), Boolean)
             With (FiveDataWebRequest)
-                Using resStream = New StreamReader(.GetResponse.GetResponseStream)
+                Using resStream = New StreamReader(.EndGetResponse(ir).GetResponseStream)
                     Dim jsonSetting As New JsonSerializerSettings
                     jsonSetting.NullValueHandling = NullValueHandling.Ignore
                     Dim recStr As String = resStream.ReadToEnd()
