@@ -46,7 +46,7 @@ Public Class ClassFiveDataInterface
         Dim isInterval As Boolean = s(2)
         Try
             With httpReq
-                Using reader As IO.StreamReader = New IO.StreamReader(.GetResponse.GetResponseStream())
+                Using reader As IO.StreamReader = New IO.StreamReader(.EndGetResponse(ir).GetResponseStream())
                     Dim setting As JsonSerializerSettings = New JsonSerializerSettings()
                     ' JSON nulls leave properties at their defaults.
                     setting.NullValueHandling = NullValueHandling.Ignore
