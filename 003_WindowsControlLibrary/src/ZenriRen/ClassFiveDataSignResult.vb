@@ -66,7 +66,7 @@ Public Class ClassFiveDataSignResultInterface
             Dim lineID As String = ir.AsyncState(1)
             Dim isInterval As Boolean = ir.AsyncState(2)
 
-            Using sr As StreamReader = New StreamReader(hwr.GetResponse.GetResponseStream)
+            Using sr As StreamReader = New StreamReader(hwr.EndGetResponse(ir).GetResponseStream)
 
                 Dim fdfsetting As New Newtonsoft.Json.JsonSerializerSettings
                 ' Null JSON fields are skipped, so the constructor defaults of
@@ -139,7 +139,7 @@ Public Class ClassFiveDataSignInterface
             Dim lineMsg As String = ir.AsyncState(4)
             Dim isInterval As Boolean = ir.AsyncState(5)
 
-            Using sr As StreamReader = New StreamReader(hwr.GetResponse.GetResponseStream)
+            Using sr As StreamReader = New StreamReader(hwr.EndGetResponse(ir).GetResponseStream)
 
                 Dim fdfsetting As New Newtonsoft.Json.JsonSerializerSettings
                 fdfsetting.NullValueHandling = NullValueHandling.Ignore
