@@ -47,7 +47,7 @@ Public Class ClassFiveDataSignStatusInterface
             signUserName = ir.AsyncState(3)
             isInterval = ir.AsyncState(4)
             With hwrq
-                Using sr As New StreamReader(.GetResponse.GetResponseStream)
+                Using sr As New StreamReader(.EndGetResponse(ir).GetResponseStream)
                     Dim jss As New JsonSerializerSettings
                     jss.NullValueHandling = NullValueHandling.Ignore
 
