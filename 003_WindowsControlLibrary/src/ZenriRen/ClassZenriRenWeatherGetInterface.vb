@@ -164,7 +164,7 @@ Public Class ClassZenriRenWeatherGetTokenAsync
 
             ''获取网络信息
             With req
-                Using sr As New IO.StreamReader(.GetResponse.GetResponseStream)
+                Using sr As New IO.StreamReader(.EndGetResponse(ir).GetResponseStream)
                     ' Null JSON values are skipped, so those properties keep their defaults.
                     Dim setting = New JsonSerializerSettings() With {.NullValueHandling = NullValueHandling.Ignore}
                     Dim recStr = sr.ReadToEnd
