@@ -108,7 +108,7 @@ Namespace Sogou
 
                 With request
                     ' The response body is decoded as GBK.
-                    Using sr As New System.IO.StreamReader(.GetResponse().GetResponseStream(), System.Text.Encoding.GetEncoding("GBK"))
+                    Using sr As New System.IO.StreamReader(.EndGetResponse(ir).GetResponseStream(), System.Text.Encoding.GetEncoding("GBK"))
                         Dim SogouResult As SogouAddrResult
                         SogouResult = JsonConvert.DeserializeObject(Of SogouAddrResult)(sr.ReadToEnd())
 
