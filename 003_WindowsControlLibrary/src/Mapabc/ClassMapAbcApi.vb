@@ -65,7 +65,7 @@ Public Class ClassMapAbcApi
             Dim req As System.Net.HttpWebRequest = CType(ir.AsyncState(0), System.Net.HttpWebRequest)
             Dim dlng As Double = ir.AsyncState(1)
             Dim dlat As Double = ir.AsyncState(2)
-            Using resp As New IO.StreamReader(req.GetResponse.GetResponseStream, True)
+            Using resp As New IO.StreamReader(req.EndGetResponse(ir).GetResponseStream, True)
                 Dim text As String = resp.ReadToEnd()
                 ' Mid is 1-based, so indexBegin points at the first "{" itself. The length passed
                 ' is the 0-based index of the last "}". For example, "({a})" gives start 2 and
@@ -106,7 +106,7 @@ Public Class ClassMapAbcApi
             Dim dlng As Double = ir.AsyncState(1)
             Dim dlat As Double = ir.AsyncState(2)
             Dim rowIndex As Integer = ir.AsyncState(3)
-            Using resp As New IO.StreamReader(req.GetResponse.GetResponseStream, True)
+            Using resp As New IO.StreamReader(req.EndGetResponse(ir).GetResponseStream, True)
                 Dim text As String = resp.ReadToEnd()
                 ' First every empty array becomes an empty string. Then only the pois, roads and
                 ' roadinters keys are turned back into empty arrays. The later replacements only
