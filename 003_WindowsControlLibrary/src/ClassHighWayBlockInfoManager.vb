@@ -51,7 +51,7 @@ Public Class ClassHighWayBlockInfoManager
         Try
             Dim request As HttpWebRequest = ir.AsyncState(0)
             ' With detection on, the encoding comes from a byte order mark, else UTF-8.
-            Using sr = New StreamReader(request.GetResponse().GetResponseStream(), True)
+            Using sr = New StreamReader(request.EndGetResponse(ir).GetResponseStream(), True)
                 Dim str As String = sr.ReadToEnd()
                 ' The reply is JSONP, and the lazy pattern takes each "[{...}]" span. For example,
                 ' newBlockHandler([{"block_id":"1"}]) yields [{"block_id":"1"}]. The match stops
@@ -173,7 +173,7 @@ Public Class ClassHighWayBlockInfoManager
     Private Sub BatchGetHighWayDetailInfo(ByVal ir As IAsyncResult)
         Try
             Dim request As HttpWebRequest = ir.AsyncState(0)
-            Using sr = New StreamReader(request.GetResponse().GetResponseStream(), True)
+            Using sr = New StreamReader(request.EndGetResponse(ir).GetResponseStream(), True)
                 Dim str As String = sr.ReadToEnd()
                 Dim pattern As String = "(\[\{.*?\}\])"
                 Dim r As New Regex(pattern, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
