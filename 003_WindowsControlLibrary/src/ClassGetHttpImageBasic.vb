@@ -39,7 +39,7 @@ End Class
             Dim gaoDeReqWeb As Net.HttpWebRequest = ir.AsyncState(0)
             Dim str As String = ir.AsyncState(1)
             With gaoDeReqWeb
-                Using resp As Net.WebResponse = .GetResponse
+                Using resp As Net.WebResponse = .EndGetResponse(ir)
                     Dim img As Image = Image.FromStream(resp.GetResponseStream)
                     RaiseEvent recGaoDeTips(ir, img)
                 End Using
