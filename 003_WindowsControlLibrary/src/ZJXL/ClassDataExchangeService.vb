@@ -65,7 +65,7 @@ Namespace ZJXL
                 Dim request As HttpWebRequest = ir.AsyncState(0)
                 Dim basUrl As String = ir.AsyncState(1)
                 With request
-                    Using sw As New StreamReader(.GetResponse().GetResponseStream())
+                    Using sw As New StreamReader(.EndGetResponse(ir).GetResponseStream())
                         Dim Settings As New JsonSerializerSettings
                         Settings.NullValueHandling = NullValueHandling.Ignore
                         result = sw.ReadToEnd()
