@@ -50,7 +50,7 @@ Public Class ClassBaiduAPI
         Try
             wrq = CType(ir.AsyncState(0), HttpWebRequest)
             row = CType(ir.AsyncState(1), DataGridViewRow)
-            Using sr As New StreamReader(wrq.GetResponse.GetResponseStream)
+            Using sr As New StreamReader(wrq.EndGetResponse(ir).GetResponseStream)
                 Dim xml As New XmlSerializer(GetType(ClassBaiduGeocoderSearchResponse))
                 ' The sender is the IAsyncResult, not this instance.
                 RaiseEvent recBaiduAddrRow(ir, CType(xml.Deserialize(sr), ClassBaiduGeocoderSearchResponse), row)
@@ -88,7 +88,7 @@ Public Class ClassBaiduAPI
             ' Indexes 1 and 2 hold the copies taken before correction, boxed as Double.
             lng = CType(ir.AsyncState(1), Double)
             lat = CType(ir.AsyncState(2), Double)
-            Using sr As New StreamReader(wrq.GetResponse.GetResponseStream)
+            Using sr As New StreamReader(wrq.EndGetResponse(ir).GetResponseStream)
                 Dim xml As New XmlSerializer(GetType(ClassBaiduGeocoderSearchResponse))
                 RaiseEvent recBaiduAddr(ir, CType(xml.Deserialize(sr), ClassBaiduGeocoderSearchResponse), lng, lat)
             End Using
@@ -122,7 +122,7 @@ Public Class ClassBaiduAPI
         Try
             wrq = CType(ir.AsyncState(0), HttpWebRequest)
             addr = CType(ir.AsyncState(1), String)
-            Using sr As New StreamReader(wrq.GetResponse.GetResponseStream)
+            Using sr As New StreamReader(wrq.EndGetResponse(ir).GetResponseStream)
                 JsonRspStr = sr.ReadToEnd()
                 ' Keys missing from the reply keep the defaults set in
                 ' ClassBaiduGeocoderJsonResponse.
@@ -220,7 +220,7 @@ Public Class ClassBaiduAPI
             ip = ir.AsyncState(1)
             tcp = ir.AsyncState(2)
             With wrq
-                Using sr As New StreamReader(.GetResponse.GetResponseStream)
+                Using sr As New StreamReader(.EndGetResponse(ir).GetResponseStream)
                     JsonRspStr = sr.ReadToEnd()
                     Dim rsp As JObject = JsonConvert.DeserializeObject(JsonRspStr)
                     Dim status As Byte = rsp("status")
