@@ -72,6 +72,31 @@ Public Class ServersTests
         Finally
             server.Close()
         End Try
+        ' Data bytes 5A 01 and 5E 01 travel as 5A 02 01 and 5E 02 01.
+        Dim body As Byte() = {&H5A, &H1, &H5E, &H1}
+        packets.Clear()
+        pm.BatchRecData(CType(pm.GetEscap(body), Byte()), Nothing)
+        Assert.Equal(body, packets(0))
+    End Sub
+
+    <Fact>
+    Public Sub TcpServer_StaysClosedAfterClose()
+        Dim port = FreeTcpPort()
+        Dim server As New ClassTcpServer
+        Dim connected As New ManualResetEventSlim
+        AddHandler server.ConnectedState, Sub(s, st) connected.Set()
+        server.Listen(port)
+        ' Close comes while the accept that follows the first client is pending.
+        Using first As New TcpClient()
+            first.Connect(IPAddress.Loopback, port)
+            Assert.True(connected.Wait(WaitMs))
+            Thread.Sleep(300)
+        End Using
+        server.Close()
+        Thread.Sleep(500)
+        Using term As New TcpClient()
+            Assert.ThrowsAny(Of SocketException)(Sub() term.Connect(IPAddress.Loopback, port))
+        End Using
     End Sub
 
     <Fact>
@@ -96,6 +121,11 @@ Public Class ServersTests
                 Assert.True(gotData.Wait(WaitMs))
                 Assert.Equal(msg, arrived)
                 Assert.Equal(1, count)
+                ' A longer message after a short one arrives whole.
+                Dim longer = Encoding.ASCII.GetBytes("ping-1234567890")
+                term.GetStream().Write(longer, 0, longer.Length)
+                Assert.Equal(longer, ReadBytes(term.GetStream(), longer.Length))
+                Assert.Equal(longer, arrived)
             End Using
         Finally
             server.Close()
