@@ -49,7 +49,7 @@ Public Class ClassPacketManager
                 ' Whatever follows the end marker is parsed by a recursive call. One call can
                 ' therefore raise the event several times, once per packet, in order.
                 If endPos < recBytes.Length Then
-                    Array.Resize(unsBy, recBytes.Length - endPos)
+                    unsBy = New Byte((recBytes.Length - endPos) - 1) {}
                     Array.Copy(recBytes, endPos, unsBy, 0, unsBy.Length)
                     BatchRecDataPara(unsBy, itcp, other)
                 End If
@@ -75,7 +75,7 @@ Public Class ClassPacketManager
                 '需要取出最后一个结尾标志，故加1
                 endPos += 1
                 If endPos < recBytes.Length Then
-                    Array.Resize(unsBy, recBytes.Length - endPos)
+                    unsBy = New Byte((recBytes.Length - endPos) - 1) {}
                     Array.Copy(recBytes, endPos, unsBy, 0, unsBy.Length)
                     BatchRecData(unsBy, itcp)
                 End If
