@@ -17,8 +17,8 @@ Public Class ClassGBExternalDeviceGALTEVEX
                 Array.Copy(recBytes, 0, entirebytes, 0, entirebytes.Length)
                 RaiseEvent FoundSplit(tid, entirebytes, tid, sm, itcp)
 
-                ' The same array is reused for the remainder, which starts at sp + 1.
-                Array.Resize(entirebytes, recBytes.Length - entirebytes.Length)
+                ' A new array holds the remainder, which starts at sp + 1.
+                entirebytes = New Byte((recBytes.Length - entirebytes.Length) - 1) {}
                 Array.Copy(recBytes, sp + 1, entirebytes, 0, entirebytes.Length)
 
                 GetSplit(entirebytes, tid, sm, itcp)
