@@ -56,9 +56,9 @@ Public Class ClassGBExternalDeviceTelritro
                 RaiseEvent FoundSplit(tid, entirePacket, tid, sm, itcp)
 
                 If recBytes.Length > entirePacket.Length Then
-                    ' Array.Resize allocates a new array, so the piece already handed to
+                    ' A new array is always allocated, so the piece already handed to
                     ' FoundSplit keeps its contents.
-                    Array.Resize(entirePacket, recBytes.Length - entirePacket.Length)
+                    entirePacket = New Byte((recBytes.Length - entirePacket.Length) - 1) {}
                     Array.Copy(recBytes, splitIndex + 1, entirePacket, 0, entirePacket.Length)
                     GetSplit(entirePacket, tid, sm, itcp, oriRecBytes)
                 End If
