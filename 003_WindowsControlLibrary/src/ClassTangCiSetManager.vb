@@ -560,14 +560,14 @@ Public Class ClassTangCiSetManager
         Try
             With t
                 ' createDate is always the client's Now, never t.createDate. It is written as a
-                ' quoted string in the current culture's date format, so SQL Server must be able
-                ' to parse that format. tcSN is not in the column list, so the table has to supply
+                ' quoted string in invariant ISO 8601 form, which SQL Server reads the same under
+                ' any client culture. tcSN is not in the column list, so the table has to supply
                 ' it. The return value is the helper's result, not the new tcSN.
                 Dim q As String = _
                 "INSERT INTO TangCiSet " _
                     & "    (vsn, orderSn, createDate, centersn, tcState, isAlwaysEnable, tcName) " _
                     & " VALUES " _
-                    & "    (" & .vsn & "," & .orderSn & ",'" & Now & "'," & .centersn & ", " & CByte(.tcState) & ", '" & .isAlwaysEnable & "','" & Replace(Trim(.tcName), "'", "''") & "')"
+                    & "    (" & .vsn & "," & .orderSn & ",'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'," & .centersn & ", " & CByte(.tcState) & ", '" & .isAlwaysEnable & "','" & Replace(Trim(.tcName), "'", "''") & "')"
                 Return SqlExecuteNonQuery(sqlConn, q)
             End With
         Catch ex As Exception
@@ -596,7 +596,7 @@ Public Class ClassTangCiSetManager
                 ' in t replaces the stored value.
                 Dim q As String = _
                 "UPDATE    TangCiSet " _
-                    & " SET vsn =" & .vsn & ", orderSn =" & .orderSn & ", createDate ='" & Now & "', centersn =" & .centersn & ", tcState=" & CByte(.tcState) & ", isAlwaysEnable='" & .isAlwaysEnable & "',tcName='" & Replace(Trim(.tcName), "'", "''") & "' where tcSN=" & .tcSN
+                    & " SET vsn =" & .vsn & ", orderSn =" & .orderSn & ", createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', centersn =" & .centersn & ", tcState=" & CByte(.tcState) & ", isAlwaysEnable='" & .isAlwaysEnable & "',tcName='" & Replace(Trim(.tcName), "'", "''") & "' where tcSN=" & .tcSN
                 Return SqlExecuteNonQuery(sqlConn, q)
             End With
         Catch ex As Exception
