@@ -239,13 +239,13 @@ Public Class ClassTaxiFeeSetManager
         Try
             With t
                 ' createDate and updateDate are both stamped from this machine's clock as
-                ' current-culture text, so the dates carried by t are ignored. Text fields are
+                ' invariant ISO 8601 text, so the dates carried by t are ignored. Text fields are
                 ' trimmed before quoting. isAcked is written with CStr, which gives the enum's
                 ' numeric value.
                 Dim sql = "INSERT INTO TaxiFeeSet " & _
                 " (terminalid, vehicleNo, feeSetJsonStr, createDate, updateDate, oprMan, isAcked) " & _
                 " VALUES     " & _
-                "('" & Replace(Trim(.terminalid), "'", "''") & "','" & Replace(Trim(.vehicleNo), "'", "''") & "','" & Replace(Trim(.feeSetJsonStr), "'", "''") & "','" & Now() & "','" & Now() & "','" & Replace(Trim(.oprMan), "'", "''") & "','" & Trim(CStr(.isAcked)) & "')"
+                "('" & Replace(Trim(.terminalid), "'", "''") & "','" & Replace(Trim(.vehicleNo), "'", "''") & "','" & Replace(Trim(.feeSetJsonStr), "'", "''") & "','" & Now().ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & Now().ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & Replace(Trim(.oprMan), "'", "''") & "','" & Trim(CStr(.isAcked)) & "')"
 
                 Dim reVal As Integer = ModuleSql.SqlExecuteNonQuery(sqlConn, sql)
                 Return reVal
@@ -283,7 +283,7 @@ Public Class ClassTaxiFeeSetManager
                 ' stores it trimmed.
                 Dim sql = "UPDATE   " & _
                 " TaxiFeeSet " & _
-                " SET feeSetJsonStr ='" & Replace(Trim(t.feeSetJsonStr), "'", "''") & "', updateDate ='" & Now() & "', oprMan ='" & Replace(.oprMan, "'", "''") & "' where terminalid='" & Replace(t.terminalid, "'", "''") & "'"
+                " SET feeSetJsonStr ='" & Replace(Trim(t.feeSetJsonStr), "'", "''") & "', updateDate ='" & Now().ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', oprMan ='" & Replace(.oprMan, "'", "''") & "' where terminalid='" & Replace(t.terminalid, "'", "''") & "'"
 
                 Dim reVal As Integer = ModuleSql.SqlExecuteNonQuery(sqlConn, sql)
                 Return reVal
