@@ -29,9 +29,9 @@ Partial Public Class ClassZenriRenManager
             ' header row count never reaches the return value.
             Select Case workState
                 Case EnumFiveDataState.转移
-                    ' DateTime values such as Now and actionDate are embedded as their
-                    ' current-culture text. SQL Server must be able to parse that format.
-                    cmdTxt = "UPDATE FiveData set updateDate ='" & Now & "',currentState=" & stateValue & " , beginImei='" & SqlQuote(actionImei) & "', beginDate='" & actionDate & "' where Doc_Number='" & SqlQuote(Trim(Doc_Number)) & "'"
+                    ' Now is embedded as invariant ISO 8601 text, actionDate as its
+                    ' current-culture text, which SQL Server must be able to parse.
+                    cmdTxt = "UPDATE FiveData set updateDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "',currentState=" & stateValue & " , beginImei='" & SqlQuote(actionImei) & "', beginDate='" & actionDate & "' where Doc_Number='" & SqlQuote(Trim(Doc_Number)) & "'"
                     iRet = SqlExecuteNonQuery(sqlConn, cmdTxt)
                     If iRet > 0 Then
                         My.Application.Log.WriteEntry(String.Format("更新FiveData成功,Doc_Number:{0}, workState:{1}, actionImei:{2}, lineID:{3}, header_ID:{4},cmdtxt:{5}", Doc_Number, workState, actionImei, lineID, header_ID, cmdTxt))
@@ -40,7 +40,7 @@ Partial Public Class ClassZenriRenManager
                     End If
                     cmdTxt = "UPDATE FiveDetailData set currentState=" & stateValue & "  where Header_Id='" & SqlQuote(Trim(header_ID)) & "'  and Line_Id='" & SqlQuote(lineID) & "'"
                 Case EnumFiveDataState.送达, EnumFiveDataState.预计送达, EnumFiveDataState.延期送达, EnumFiveDataState.延期预计送达
-                    cmdTxt = "UPDATE FiveData set  updateDate ='" & Now & "',arriveAckDate ='" & actionDate & "',currentState=" & stateValue & " , arriveAckImei='" & SqlQuote(actionImei) & "' where Doc_Number='" & SqlQuote(Trim(Doc_Number)) & "'"
+                    cmdTxt = "UPDATE FiveData set  updateDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "',arriveAckDate ='" & actionDate & "',currentState=" & stateValue & " , arriveAckImei='" & SqlQuote(actionImei) & "' where Doc_Number='" & SqlQuote(Trim(Doc_Number)) & "'"
                     iRet = SqlExecuteNonQuery(sqlConn, cmdTxt)
                     If iRet > 0 Then
                         My.Application.Log.WriteEntry(String.Format("更新FiveData成功,Doc_Number:{0}, workState:{1}, actionImei:{2}, lineID:{3}, header_ID:{4},cmdtxt:{5}", Doc_Number, workState, actionImei, lineID, header_ID, cmdTxt))
@@ -56,7 +56,7 @@ Partial Public Class ClassZenriRenManager
                 Case EnumFiveDataState.完成卸货, EnumFiveDataState.延期完成卸货, EnumFiveDataState.拒收完成签收, EnumFiveDataState.延期完成签收
                     ' One actionDate is written to endDate, Receipt_Date and Arrive_Date.
                     ' updateDate takes the local clock instead.
-                    cmdTxt = "UPDATE FiveData set updateDate ='" & Now & "' ,currentState=" & stateValue & " , endImei='" & SqlQuote(actionImei) & "', endDate='" & actionDate & "', Receipt_Date ='" & actionDate & "',Arrive_Date ='" & actionDate & "' where Doc_Number='" & SqlQuote(Trim(Doc_Number)) & "'"
+                    cmdTxt = "UPDATE FiveData set updateDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' ,currentState=" & stateValue & " , endImei='" & SqlQuote(actionImei) & "', endDate='" & actionDate & "', Receipt_Date ='" & actionDate & "',Arrive_Date ='" & actionDate & "' where Doc_Number='" & SqlQuote(Trim(Doc_Number)) & "'"
                     iRet = SqlExecuteNonQuery(sqlConn, cmdTxt)
                     If iRet > 0 Then
                         My.Application.Log.WriteEntry(String.Format("更新FiveData成功,Doc_Number:{0}, workState:{1}, actionImei:{2}, lineID:{3}, header_ID:{4},cmdtxt:{5}", Doc_Number, workState, actionImei, lineID, header_ID, cmdTxt))
@@ -68,7 +68,7 @@ Partial Public Class ClassZenriRenManager
                     ' remarks with memo.
                     cmdTxt = "UPDATE FiveDetailData set currentState=" & stateValue & " ,unLoadDate ='" & actionDate & "', unLoadImei ='" & SqlQuote(actionImei) & "',unLoadMan='" & SqlQuote(userName) & "' ,remarks='" & SqlQuote(memo) & "' where Header_Id='" & SqlQuote(Trim(header_ID)) & "' and Line_Id='" & SqlQuote(lineID) & "'"
                 Case EnumFiveDataState.签收, EnumFiveDataState.拒收签收
-                    cmdTxt = "UPDATE FiveData set updateDate ='" & Now & "',currentState=" & stateValue & " , endDate='" & actionDate & "' where Doc_Number='" & SqlQuote(Trim(Doc_Number)) & "'"
+                    cmdTxt = "UPDATE FiveData set updateDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "',currentState=" & stateValue & " , endDate='" & actionDate & "' where Doc_Number='" & SqlQuote(Trim(Doc_Number)) & "'"
                     iRet = SqlExecuteNonQuery(sqlConn, cmdTxt)
                     If iRet > 0 Then
                         My.Application.Log.WriteEntry(String.Format("更新FiveData成功,Doc_Number:{0}, workState:{1}, actionImei:{2}, lineID:{3}, header_ID:{4},cmdtxt:{5}", Doc_Number, workState, actionImei, lineID, header_ID, cmdTxt))
@@ -79,7 +79,7 @@ Partial Public Class ClassZenriRenManager
                     ' only gets endDate.
                     cmdTxt = "UPDATE FiveDetailData set signDate ='" & actionDate & "',currentState=" & stateValue & " , signImei='" & SqlQuote(actionImei) & "',signMan ='" & SqlQuote(userName) & "',remarks='" & SqlQuote(memo) & "' where Header_Id='" & SqlQuote(Trim(header_ID)) & "' and Line_Id='" & SqlQuote(lineID) & "'"
                 Case EnumFiveDataState.拒收
-                    cmdTxt = "UPDATE FiveData set updateDate ='" & Now & "',currentState=" & stateValue & " , endDate='" & actionDate & "' where Doc_Number='" & SqlQuote(Trim(Doc_Number)) & "'"
+                    cmdTxt = "UPDATE FiveData set updateDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "',currentState=" & stateValue & " , endDate='" & actionDate & "' where Doc_Number='" & SqlQuote(Trim(Doc_Number)) & "'"
                     iRet = SqlExecuteNonQuery(sqlConn, cmdTxt)
                     If iRet > 0 Then
                         My.Application.Log.WriteEntry(String.Format("更新FiveData成功,Doc_Number:{0}, workState:{1}, actionImei:{2}, lineID:{3}, header_ID:{4},cmdtxt:{5}", Doc_Number, workState, actionImei, lineID, header_ID, cmdTxt))
