@@ -250,7 +250,7 @@ Public Class ClassZenrirenAutoUnloadConfigManager
                   .delayInTime & "," & _
                   .delayOutTime & "," & _
                   .delayDistance & ",'" & _
-                  Now & "'," & _
+                  Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'," & _
                   .nameType & _
                   ")"
                 Return SqlExecuteNonQuery(sqlConn, sql)
@@ -282,7 +282,7 @@ Public Class ClassZenrirenAutoUnloadConfigManager
                         "delayInTime =" & t.delayInTime & ", " & _
                         "delayOutTime =" & t.delayOutTime & ", " & _
                         "delayDistance =" & t.delayDistance & ",nameType=" & t.nameType & ", " & _
-                        "createDate ='" & Now & "' where sn=" & t.sn
+                        "createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' where sn=" & t.sn
             Return SqlExecuteNonQuery(sqlConn, sql)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenrirenAutoUnloadConfigManager_ Update")
