@@ -255,12 +255,12 @@ Public Class ClassZenrirenDDManager
     Public Overloads Function Update(sqlConn As SqlConnection, t As ClassZenrirenDD) As Integer Implements InterfaceSqlCommon(Of ClassZenrirenDD).Update
         Try
 
-            ' Now is written as text in the local culture's date format. The server has to parse
-            ' that format, or the update fails and returns -1. The row is matched by sn, so an
+            ' Now is written as invariant ISO 8601 text, which the server reads under any client
+            ' culture; a failed update returns -1. The row is matched by sn, so an
             ' item still holding sn = -1 from its constructor matches no loaded row.
             Dim sqlstr As String = "UPDATE ZenrirenDD SET " &
             " DISPATCHER_LONGIN_NAME ='" & Replace(Trim(t.DISPATCHER_LONGIN_NAME), "'", "''") & "',dispatcher_Type=" & t.DISPATCHER_TYPE & _
-            " , createDate ='" & Now & "'" & _
+            " , createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'" & _
               " where sn=" & t.sn
             Return SqlExecuteNonQuery(sqlConn, sqlstr)
 
