@@ -24,11 +24,10 @@ Public Class ClassOprEventLogManager
     ''' </summary>
     Public Function GetLoginCountInfo(sqlConn As SqlConnection, st As Date, et As Date) As List(Of ClassOprLog)
         Try
-            ' st and et are turned into text with the current culture's Date format, so SQL Server
-            ' must be able to read that format.
+            ' st and et are written as ISO 8601 text, which SQL Server reads under any settings.
             Dim sqlstr As String = "select UserInfo.UserName,count(userinfo.username) as loginCount,userinfo.contactuser  from  ClientEvent INNER Join" & _
-                                 "   UserInfo ON ClientEvent.ClientUserName = UserInfo.UserName  where ClientEvent.logintime>='" & st & _
-                                 "'  and ClientEvent.logintime<='" & et & "' group by userinfo.username ,userinfo.contactuser "
+                                 "   UserInfo ON ClientEvent.ClientUserName = UserInfo.UserName  where ClientEvent.logintime>='" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & _
+                                 "'  and ClientEvent.logintime<='" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' group by userinfo.username ,userinfo.contactuser "
             Dim list As New List(Of ClassOprLog)
             Using reader As SqlDataReader = SqlGetReader(sqlConn, sqlstr, "GetLoginCountInfo")
                 Dim t As ClassOprLog
@@ -118,7 +117,7 @@ Public Class ClassOprEventLogManager
             Using sqlConn As New SqlClient.SqlConnection(dbStr)
                 sqlConn.Open()
                 Dim sqlstr As String = "SELECT SN, ClientUserName, ClientIP, ClientPort, LoginTime, LogoutTime, IsOnLine, centersn  FROM ClientEvent " & _
-                               " WHERE (centersn = " & csn & ") AND (LoginTime > '" & startDate & "' AND LoginTime < '" & endDate & "')"
+                               " WHERE (centersn = " & csn & ") AND (LoginTime > '" & startDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' AND LoginTime < '" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
                 Dim list As New List(Of ClassClientEventLog)
                 Using reader As SqlDataReader = SqlGetReader(sqlConn, sqlstr, "GetClientEventLog")
                     Dim t As ClassClientEventLog
@@ -177,7 +176,7 @@ Public Class ClassOprEventLogManager
     Public Function InsertEventLog(csn As Integer, isLogin As Boolean, userName As String, clientIP As String, clientPort As Integer, sqlconn As SqlConnection) As Boolean
         Try
             Dim sqlStr As String = "INSERT INTO ClientEvent (centersn,ClientUserName, ClientIP, ClientPort, LoginTime, LogoutTime, IsOnLine) " & _
-              "  VALUES (" & csn & ",@userName,@clientIP," & clientPort & ",'" & Now & "','" & Now() & "','" & isLogin & "')"
+              "  VALUES (" & csn & ",@userName,@clientIP," & clientPort & ",'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & isLogin & "')"
             Dim tmp As Integer
             Using cmd As New SqlCommand(sqlStr, sqlconn)
                 ' A parameter whose value is Nothing counts as not supplied and fails the command,
@@ -213,7 +212,7 @@ Public Class ClassOprEventLogManager
     Public Function InsertOprLog(csn As Integer, oprLog As String, sqlconn As SqlConnection) As Boolean
         Try
             Dim sqlStr As String = "INSERT INTO oprLog (centersn, oprlog,oprDate) " & _
-               " VALUES (" & csn & ",@oprLog,'" & Now() & "')"
+               " VALUES (" & csn & ",@oprLog,'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
 
             Dim tmp As Integer
             Using cmd As New SqlCommand(sqlStr, sqlconn)
@@ -240,14 +239,13 @@ Public Class ClassOprEventLogManager
         Return Nothing
     End Function
     ''' <summary>
-    ''' Same exclusive date bounds as GetClientEventLog, with the dates passed as culture-formatted
-    ''' text.
+    ''' Same exclusive date bounds as GetClientEventLog, with the dates passed as ISO 8601 text.
     ''' </summary>
     Public Function GetOprLog(csn As Integer, startDate As Date, endDate As Date, sqlConn As SqlConnection) As List(Of ClassOprLog)
         Try
             Dim list As New List(Of ClassOprLog)
             Dim sqlstr As String = "SELECT centersn, oprDate, oprlog, oprNum FROM oprLog " & _
-                                "WHERE (centersn = " & csn & ") AND (oprDate > '" & startDate & "' AND oprDate < '" & endDate & "')"
+                                "WHERE (centersn = " & csn & ") AND (oprDate > '" & startDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' AND oprDate < '" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
             Using reader As SqlDataReader = SqlGetReader(sqlConn, sqlstr, "GetOprLog")
                 Dim t As ClassOprLog
                 Do While reader.Read
