@@ -265,13 +265,12 @@ Public Class DistanceTipsManager
     Public Function GetDistanceTipsLogByCsn(ByVal myConn As SqlClient.SqlConnection, ByVal csn As Integer, ByVal st As Date, ByVal et As Date, ByVal tidList As String) As List(Of ClassDistanceTipsLog)
         Try
             ' Both time bounds are exclusive. With st at 08:00 and et at 09:00, a log stamped
-            ' exactly 08:00 or 09:00 is left out. The dates are written as text in the current
-            ' culture's form and parsed by SQL Server under its own date settings.
+            ' exactly 08:00 or 09:00 is left out. The dates are written as ISO 8601 text.
             Dim sql As String = "SELECT distanceTipsLog.*, Vehicle.VehicleNO " _
                 & " FROM  distanceTipsLog INNER JOIN  Vehicle ON distanceTipsLog.terminalID = Vehicle.TerminalID " _
                     & "INNER JOIN  _Grouping ON Vehicle.VehicleSN = _Grouping.VehicleSN" _
-                & " WHERE (_Grouping.CenterSN = " & csn & ") AND (distanceTipsLog.batchTime > '" & st & "') " _
-                    & "AND (distanceTipsLog.batchTime < '" & et & "')"
+                & " WHERE (_Grouping.CenterSN = " & csn & ") AND (distanceTipsLog.batchTime > '" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') " _
+                    & "AND (distanceTipsLog.batchTime < '" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
             ' tidList must not be Nothing. An empty string skips the terminal filter and returns
             ' every log of the centre in the time window. Empty items, as in "A,,B", are skipped.
             If tidList.Length > 0 Then
@@ -327,7 +326,7 @@ Public Class DistanceTipsManager
         Try
             Dim newStr As String = "INSERT INTO distanceTipsLog " _
                                 & " (terminalID, batchTime, displayInfo, basicDistance) " _
-                                & "  VALUES ( '" & Replace(tid, "'", "''") & "','" & Now & "' ,'" & Replace(displayInfo, "'", "''") & "' ," & distance & ")"
+                                & "  VALUES ( '" & Replace(tid, "'", "''") & "','" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' ,'" & Replace(displayInfo, "'", "''") & "' ," & distance & ")"
             Return ModuleSql.SqlExecuteNonQuery(myConn, newStr)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "InsertDistanceTipsLog")
