@@ -359,7 +359,7 @@ Public Class ClassMultiMediaRecordManager
                 Dim sqlStr As String
                 sqlStr = "UPDATE    " & _
                 "multiMediaRecord " & _
-                " SET  terminalid =@terminalid, createDate ='" & Now & _
+                " SET  terminalid =@terminalid, createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & _
                 "', lng =" & .lng & ", lat =" & .lat & ", speed =" & CUInt(.speed) & _
                 ", altitude =" & CUInt(.altitude) & ", isvalid =" & CByte(.isvalid) & _
                 ", angle =" & CUInt(.angle) & ", loadOn =" & CByte(.loadOn) & _
