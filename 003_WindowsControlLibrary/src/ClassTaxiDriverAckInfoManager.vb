@@ -607,7 +607,7 @@ Public Class ClassTaxiDriverAckInfoManager
                       "createDate, callPhoneNum, callSrc, ackLng, ackLat)" & _
                       "VALUES (@ackTid,@ackVno,@ackDriverPhone," & _
                       .callId & ",@companyID,'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', @callPhoneNum," & _
-                      .callSrc & "," & .ackLng & "," & .ackLat & ")"
+                      .callSrc & "," & .ackLng.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .ackLat.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
                 Using cmd As New SqlCommand(sqlstr, sqlConn)
                     ' Nothing is replaced by an empty string because a parameter whose value is
                     ' Nothing is not sent, and the command would then fail.
