@@ -288,8 +288,8 @@ Imports System.Data.SqlClient
                     & "OwnerPhone1 = '" & SqlEscape(.OwnerPhone1) & "',OwnerPhone2 = '" & SqlEscape(.OwnerId) & "', " _
                     & "OwnerPhone3 = '" & SqlEscape(.FaDongJiHao) & "', RegisterTime = '" & .RegisterTime & "', " _
                     & "EndServerTime = '" & .endSerVerTime & "',ServerCharge = " & .SerVerCharge & ", " _
-                    & "QueryPWD = '" & SqlEscape(.QueryPwd) & "', EmptyCostOil =" & .emptyCostOil & ", HalfCostOil = " & .halfCostOil & ", " _
-                    & "FullCostOil = " & .fullCostOil & ", VehicleEnableState = '" & True & "' WHERe TerminalID = '" & SqlEscape(.TId) & "'"
+                    & "QueryPWD = '" & SqlEscape(.QueryPwd) & "', EmptyCostOil =" & .emptyCostOil.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", HalfCostOil = " & .halfCostOil.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " _
+                    & "FullCostOil = " & .fullCostOil.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", VehicleEnableState = '" & True & "' WHERe TerminalID = '" & SqlEscape(.TId) & "'"
             End With
             Return SqlExecuteNonQuery(myConn, str)
         Catch ex As Exception
@@ -1302,7 +1302,7 @@ Imports System.Data.SqlClient
                             & SqlEscape(.GetExtOwner) & "','" & SqlEscape(.OwnerAddress) & "','" & SqlEscape(.OwnerMobileTelephone) & "','" & SqlEscape(.OwnerPhone1) & "','" _
                             & SqlEscape(.OwnerId) & "','" & SqlEscape(.FaDongJiHao) & "','" & Now & "','" _
                             & DateAdd(DateInterval.Year, 1, Now) & "','" & .SerVerCharge & "','" & SqlEscape(.QueryPwd) & "','" & .emptyCostOil & "','" _
-                            & .halfCostOil & "','" & .fullCostOil & "','" & True & "')"
+                            & .halfCostOil.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" & .fullCostOil.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" & True & "')"
             End With
             Return SqlExecuteNonQuery(sqlConn, str)
         Catch ex As Exception
