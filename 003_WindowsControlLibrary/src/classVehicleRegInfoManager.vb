@@ -111,9 +111,9 @@ Public Class ClassVehicleRegInfoManager
                         & "', EndServerTime = '" & .endSerVerTime _
                         & "',ServerCharge = " & .SerVerCharge _
                         & ", QueryPWD = '" & QuoteSqlText(.QueryPwd) _
-                        & "', EmptyCostOil =" & .emptyCostOil _
-                        & ", HalfCostOil = " & .halfCostOil _
-                        & ", FullCostOil = " & .fullCostOil _
+                        & "', EmptyCostOil =" & .emptyCostOil.ToString(System.Globalization.CultureInfo.InvariantCulture) _
+                        & ", HalfCostOil = " & .halfCostOil.ToString(System.Globalization.CultureInfo.InvariantCulture) _
+                        & ", FullCostOil = " & .fullCostOil.ToString(System.Globalization.CultureInfo.InvariantCulture) _
                         & ", VehicleEnableState = '" & vi.VehicleEnableState _
                         & "' WHERe vehiclesn = " & vi.Vsn
             End With
@@ -744,9 +744,9 @@ Public Class ClassVehicleRegInfoManager
                                         & DateAdd(DateInterval.Year, 1, Now()) & "','" _
                                         & .SerVerCharge & "','" _
                                         & QuoteSqlText(.QueryPwd) & "','" _
-                                       & .emptyCostOil & "','" _
-                                       & .halfCostOil & "','" _
-                                      & .fullCostOil & "','" _
+                                       & .emptyCostOil.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" _
+                                       & .halfCostOil.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" _
+                                      & .fullCostOil.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" _
                                       & True & "')"
 
 
