@@ -433,8 +433,8 @@ Public Class ClassTangCiLogManager
                                     " tcName, lng, lat, isValid, tcState) " & _
                                     " VALUES  " & _
                                     " (" & tc.vehiclesn & ",'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & Replace(tc.zoneName, "'", "''") & "'," & zoneState & "," & tc.zoneSn & "," _
-                                    & tc.mile & "," & tc.oil & "," & tc.temp & "," & tc.voltage & ",'" & Replace(Trim(tc.OrderName), "'", "''") & "'," & tc.orderSn & ",'" _
-                                    & Replace(Trim(tc.tcName), "'", "''") & "'," & tc.lng & "," & tc.lat & "," & tc.isValid & ", " & tc.tcState & ") "
+                                    & tc.mile.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & tc.oil.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & tc.temp.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & tc.voltage.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & Replace(Trim(tc.OrderName), "'", "''") & "'," & tc.orderSn & ",'" _
+                                    & Replace(Trim(tc.tcName), "'", "''") & "'," & tc.lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & tc.lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & tc.isValid & ", " & tc.tcState & ") "
             Return ModuleSql.SqlExecuteNonQuery(sqlConn, sqlText)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassTangCiLogManager_ Insert")
@@ -465,9 +465,9 @@ Public Class ClassTangCiLogManager
             ' createDate ranges and orderings used by GetTransOrdersByDate.
             Dim sqlText As String = "UPDATE    TangCiLog  SET   vehiclesn =" & tc.vehiclesn & ", createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', " _
                                     & "zoneName ='" & Replace(tc.zoneName, "'", "''") & "', zoneState =" & zoneState & ", zoneSn =" & tc.zoneSn & ", " _
-                                    & "mile =" & tc.mile & ", oil =" & tc.oil & ", temp =" & tc.temp & ", voltage =" & tc.voltage & ", " _
+                                    & "mile =" & tc.mile.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", oil =" & tc.oil.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", temp =" & tc.temp.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", voltage =" & tc.voltage.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " _
                                     & "orderName='" & Replace(Trim(tc.OrderName), "'", "''") & "', orderSn= " & tc.orderSn & ",isValid= " & tc.isValid _
-                                    & " ,tcName= '" & Replace(Trim(tc.tcName), "'", "''") & "', lng= " & tc.lng & ", lat= " & tc.lat _
+                                    & " ,tcName= '" & Replace(Trim(tc.tcName), "'", "''") & "', lng= " & tc.lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", lat= " & tc.lat.ToString(System.Globalization.CultureInfo.InvariantCulture) _
                                     & " ,tcState= " & tc.tcState & " where logSn=" & tc.logSn
             Return ModuleSql.SqlExecuteNonQuery(sqlConn, sqlText)
         Catch ex As Exception
