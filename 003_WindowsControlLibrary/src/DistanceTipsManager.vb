@@ -326,7 +326,7 @@ Public Class DistanceTipsManager
         Try
             Dim newStr As String = "INSERT INTO distanceTipsLog " _
                                 & " (terminalID, batchTime, displayInfo, basicDistance) " _
-                                & "  VALUES ( '" & Replace(tid, "'", "''") & "','" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' ,'" & Replace(displayInfo, "'", "''") & "' ," & distance & ")"
+                                & "  VALUES ( '" & Replace(tid, "'", "''") & "','" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' ,'" & Replace(displayInfo, "'", "''") & "' ," & distance.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
             Return ModuleSql.SqlExecuteNonQuery(myConn, newStr)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "InsertDistanceTipsLog")
@@ -369,17 +369,17 @@ Public Class DistanceTipsManager
                                          & "intervalTime, batchType, basicTerminalDistance, distanceCorrect) " _
                                         & " VALUES('" _
                                              & Replace(.terminalID, "'", "''") _
-                                             & "', " & .basicDistance _
-                                             & ", " & .intervalDistance _
+                                             & "', " & .basicDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) _
+                                             & ", " & .intervalDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) _
                                              & ",'" & .batched _
                                              & "' ,'" & Replace(.displayInfo, "'", "''") _
                                              & "' ,'" & Now _
                                              & "' ,'" & .isPhoneTips _
                                              & "' ,'" & .basicDate _
-                                             & "' ," & .intervalTime _
+                                             & "' ," & .intervalTime.ToString(System.Globalization.CultureInfo.InvariantCulture) _
                                              & " ," & .batchType _
-                                             & " ," & .basicTerminalDistance _
-                                             & ", " & .distanceCorrect _
+                                             & " ," & .basicTerminalDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) _
+                                             & ", " & .distanceCorrect.ToString(System.Globalization.CultureInfo.InvariantCulture) _
                                              & ") "
 
                 Return ModuleSql.SqlExecuteNonQuery(myConn, newStr)
@@ -440,17 +440,17 @@ Public Class DistanceTipsManager
                 ' nothing.
                 Dim newStr As String = "UPDATE DistanceTips " _
                                             & " SET " _
-                                            & " basicDistance =" & .basicDistance _
-                                            & ", intervalDistance =" & .intervalDistance _
+                                            & " basicDistance =" & .basicDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) _
+                                            & ", intervalDistance =" & .intervalDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) _
                                             & ", batched ='" & .batched _
                                             & "', displayInfo ='" & Replace(.displayInfo, "'", "''") _
                                             & "', batchTime ='" & .batchTime _
                                             & "', isPhoneTips ='" & .isPhoneTips _
                                             & "', basicDate ='" & .basicDate _
-                                            & "', intervalTime =" & .intervalTime _
+                                            & "', intervalTime =" & .intervalTime.ToString(System.Globalization.CultureInfo.InvariantCulture) _
                                             & ", batchType =" & .batchType _
-                                            & ", distanceCorrect= " & .distanceCorrect _
-                                            & " ,basicTerminalDistance= " & .basicTerminalDistance _
+                                            & ", distanceCorrect= " & .distanceCorrect.ToString(System.Globalization.CultureInfo.InvariantCulture) _
+                                            & " ,basicTerminalDistance= " & .basicTerminalDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) _
                                         & " where terminalID='" & Replace(dt.terminalID, "'", "''") & "' and  sn=" & dt.sn
 
                 Return ModuleSql.SqlExecuteNonQuery(myConn, newStr)
