@@ -302,14 +302,14 @@ Public Class ClassMultiMediaRecordManager
                     " recDate,srcObjectID ,srcObjectType )" & _
                     " VALUES (@terminalid,'" & _
                                     Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'," & _
-                                    .lng & "," & _
-                                    .lat & "," & _
+                                    .lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
+                                    .lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
                                     CUInt(.speed) & "," & _
                                     CUInt(.altitude) & "," & _
                                     CByte(.isvalid) & "," & _
                                      CUInt(.angle) & "," & _
                                     CByte(.loadOn) & "," & _
-                                    .voltage & "," & _
+                                    .voltage.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
                                     CByte(.multiMediaType) & ",@multiMediaDir,@dstObjectID," & _
                                     CByte(.dstObjectType) & "," & _
                                     Trim(CByte(.userType)) & "," & _
@@ -360,10 +360,10 @@ Public Class ClassMultiMediaRecordManager
                 sqlStr = "UPDATE    " & _
                 "multiMediaRecord " & _
                 " SET  terminalid =@terminalid, createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & _
-                "', lng =" & .lng & ", lat =" & .lat & ", speed =" & CUInt(.speed) & _
+                "', lng =" & .lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", lat =" & .lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", speed =" & CUInt(.speed) & _
                 ", altitude =" & CUInt(.altitude) & ", isvalid =" & CByte(.isvalid) & _
                 ", angle =" & CUInt(.angle) & ", loadOn =" & CByte(.loadOn) & _
-                ", voltage =" & .voltage & ", multiMediaType =" & CByte(.multiMediaType) & _
+                ", voltage =" & .voltage.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", multiMediaType =" & CByte(.multiMediaType) & _
                 ", multiMediaDir =@multiMediaDir" & _
                 ", dstObjectID =@dstObjectID" & _
                 ", dstObjectType =" & CByte(.dstObjectType) & _
