@@ -304,7 +304,7 @@ Public Class ClassTaxiFeiRecordManager
 			With t
                 Dim sqlstr As String = "INSERT INTO TaxiFeiRecord " & _
                      " (TID, companyId, yuE, operateUser, oprDate, oprIp, fei, feiType, addr, callID) " & _
-                     " VALUES     (@tid,@companyId," & .yuE & ",@operateUser,'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "',@oprIp," & .fei & "," & .feiType & ",@addr," & .callID & ")"
+                     " VALUES     (@tid,@companyId," & .yuE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",@operateUser,'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "',@oprIp," & .fei.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .feiType & ",@addr," & .callID & ")"
                 Using cmd As New SqlCommand(sqlstr, sqlConn)
                     cmd.Parameters.AddWithValue("@tid", Trim(.tid))
                     cmd.Parameters.AddWithValue("@companyId", Trim(.companyId))
