@@ -145,10 +145,10 @@ Public Class ClassPlanetDataManager
                 Dim LL_Longitude As MMapPoint = EnvlopeList(0)
                 Dim UR_Longitude As MMapPoint = EnvlopeList(2)
 
-                ' Bounds are exclusive and are written into the SQL in the current culture's
+                ' Bounds are exclusive and are written into the SQL in the invariant culture's
                 ' number format. Only rows with IsNavigation = 1 in the unsuffixed PlanetData
                 ' table are searched.
-                Dim sqlstr As String = "SELECT     PlanetData.*, Vehicle.VehicleNO  FROM         PlanetData INNER JOIN  Vehicle ON PlanetData.VehicleSN = Vehicle.VehicleSN  where PlanetData.IsNavigation=1 and  planetdata.Longitude>" & LL_Longitude.X & " and planetdata.Longitude<" & UR_Longitude.X & " and planetdata.Latitude>" & UR_Longitude.Y & " and planetdata.Latitude< " & LL_Longitude.Y
+                Dim sqlstr As String = "SELECT     PlanetData.*, Vehicle.VehicleNO  FROM         PlanetData INNER JOIN  Vehicle ON PlanetData.VehicleSN = Vehicle.VehicleSN  where PlanetData.IsNavigation=1 and  planetdata.Longitude>" & LL_Longitude.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & " and planetdata.Longitude<" & UR_Longitude.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & " and planetdata.Latitude>" & UR_Longitude.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & " and planetdata.Latitude< " & LL_Longitude.Y.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                 Dim vehicleSMList As New List(Of ClassSendMsg)
                 Using sqlReader As SqlClient.SqlDataReader = SqlGetReader(sqlConn, sqlstr, "GetNearbySMlist")
@@ -877,8 +877,8 @@ Public Class ClassPlanetDataManager
         Try
             ' Sets the raw and the Big coordinates to the same values on every planetdata row of
             ' the vehicle, so isCorrect makes no difference to later reads of it. The numbers go
-            ' into the SQL in the current culture's format.
-            Dim sqlstr As String = String.Format("update planetdata set Longitude={0},Latitude={1},BigLatitude={1},BigLongitude={0} where vehiclesn={2}", lng, lat, vsn)
+            ' into the SQL in the invariant culture's format.
+            Dim sqlstr As String = String.Format(System.Globalization.CultureInfo.InvariantCulture, "update planetdata set Longitude={0},Latitude={1},BigLatitude={1},BigLongitude={0} where vehiclesn={2}", lng, lat, vsn)
             Return SqlExecuteNonQuery(sqlConn, sqlstr)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "UpdateLastPlanetdataByVsn")
