@@ -247,9 +247,9 @@ Public Class ClassZenrirenAutoUnloadConfigManager
                   " (projectName, delayInTime, delayOutTime, delayDistance, createDate, nameType) " & _
                   " VALUES " & _
                   " ('" & Replace(Trim(.projectName), "'", "''") & "'," & _
-                  .delayInTime & "," & _
-                  .delayOutTime & "," & _
-                  .delayDistance & ",'" & _
+                  .delayInTime.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
+                  .delayOutTime.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
+                  .delayDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & _
                   Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'," & _
                   .nameType & _
                   ")"
@@ -279,9 +279,9 @@ Public Class ClassZenrirenAutoUnloadConfigManager
             ' current time, so createDate holds the time of the last save, not the first.
             Dim sql As String = "UPDATE    ZenrirenAutoUnloadConfig  " & _
                 "SET  projectName ='" & Replace(Trim(t.projectName), "'", "''") & "', " & _
-                        "delayInTime =" & t.delayInTime & ", " & _
-                        "delayOutTime =" & t.delayOutTime & ", " & _
-                        "delayDistance =" & t.delayDistance & ",nameType=" & t.nameType & ", " & _
+                        "delayInTime =" & t.delayInTime.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & _
+                        "delayOutTime =" & t.delayOutTime.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & _
+                        "delayDistance =" & t.delayDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",nameType=" & t.nameType & ", " & _
                         "createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' where sn=" & t.sn
             Return SqlExecuteNonQuery(sqlConn, sql)
         Catch ex As Exception
