@@ -18,10 +18,10 @@ Partial Public Class ClassZenriRenManager
                         " category_Type= " & .category_Type & " , " & _
                         "item_desc ='" & Trim(.item_desc) & "', " & _
                         "Unit_Of_Measure ='" & Trim(.Unit_Of_Measure) & "'," & _
-                        "Require_Quantity =" & .Require_Quantity & ", " & _
-                        "Load_Amount =" & .Load_Amount & ", " & _
-                        "Receive_Amount =" & .Receive_Amount & ", " & _
-                        "Cancel_Quantity =" & .Cancel_Quantity & ", " & _
+                        "Require_Quantity =" & .Require_Quantity.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & _
+                        "Load_Amount =" & .Load_Amount.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & _
+                        "Receive_Amount =" & .Receive_Amount.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & _
+                        "Cancel_Quantity =" & .Cancel_Quantity.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & _
                         "Batch_Number ='" & Trim(.Batch_Number) & "', " & _
                         "Serial_Number ='" & Trim(.Serial_Number) & "', " & _
                         "blade_model ='" & Trim(.blade_model) & "', " & _
@@ -30,7 +30,7 @@ Partial Public Class ClassZenriRenManager
                         "remarks='" & .LINE_REMARK & "' ," & _
                         "CATEGORY_CODE= '" & .category_code & "' , " & _
                         "CATEGORY_DESCRIPTION='" & .category_description & "', " & _
-                        "CATEGORY_ID=" & .category_id & "," & _
+                        "CATEGORY_ID=" & .category_id.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
                         "unLoadDate='" & .unLoadDate & "', " & _
                         "unLoadImei='" & Trim(.unLoadImei) & "', " & _
                         "signDate='" & .signDate & "', " & _
@@ -94,9 +94,9 @@ Partial Public Class ClassZenriRenManager
                     " Validate_Result, Rcv_Inv_Loc_Name, Rcv_Sec_Inv, Line_Status_Code, ITEM_INV_CATEGORY, " & _
                     "ITEM_INV_CATE_DESC, LINE_REMARK, VOLUME, WEIGHT,rcv_loc,send_loc,ITEM_NUMBER,ITEM_DESCRIPTION" & _
                     ")VALUES (" & .Line_Id & ",'" & .Header_Id & "','" & Trim(.Line_Number) & "','" & Trim(.item_num) & "'," & .category_Type & " ,'" & Trim(.item_desc) & "'," & _
-                    "'" & Trim(.Unit_Of_Measure) & "'," & .Require_Quantity & ",'" & .Load_Amount & "','" & .Receive_Amount & "','" & .Cancel_Quantity & "','" & Trim(.Batch_Number) & "'," & _
+                    "'" & Trim(.Unit_Of_Measure) & "'," & .Require_Quantity.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & .Load_Amount.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" & .Receive_Amount.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" & .Cancel_Quantity.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" & Trim(.Batch_Number) & "'," & _
                     "'" & Trim(.Serial_Number) & "','" & Trim(.blade_model) & "','" & Trim(.machine_model) & "','" & Trim(.LINE_REMARK) & "'," & _
-                    " '" & Trim(.category_code) & "' , " & .category_id & ", '" & Trim(.category_description) & "'," & _
+                    " '" & Trim(.category_code) & "' , " & .category_id.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", '" & Trim(.category_description) & "'," & _
                     "'" & .unLoadDate & "','" & Trim(.unLoadImei) & "','" & .signDate & "','" & Trim(.signImei) & "','" & Trim(.unLoadMan) & "'," & _
                     "'" & Trim(.signMan) & "'," & .currentState & "," & .Validate_Result & ",'" & .Rcv_Inv_Loc_Name & "','" & .Rcv_Sec_Inv & "'," & _
                     "'" & Trim(.Line_Status_Code) & "','" & Trim(.ITEM_INV_CATEGORY) & "','" & Trim(.ITEM_INV_CATE_DESC) & "'," & _
