@@ -256,7 +256,7 @@ Namespace ZenriRen
                              " VALUES (" & .ID & "," & .PROJECT_ID & ",'" & Replace(Trim(.PROJECT_NAME), "'", "''") & "'," & .CARRIER_ID & ",'" & Replace(Trim(.CARRIER_NAME), "'", "''") & _
                              "'," & .PRICE_LETTER_ID & "," & .GOODS_ID & ",'" & _
                              Replace(Trim(.GOODS_NAME), "'", "''") & "','" & Replace(Trim(.GOODS_CATEGORY_NAME), "'", "''") & "','" & Replace(Trim(.SEND_COMPANY), "'", "''") & "','" & Replace(Trim(.SEND_SITE_NAME), "'", "''") & _
-                             "','" & Replace(Trim(.WEIGHT), "'", "''") & "'," & .QUANTITY & "," & .MILES & "," & .UNIT_PRICE & "," & .ALLOWANCE & "," & .SET_PRICE & ",'" & (.UpdateDate) & "')"
+                             "','" & Replace(Trim(.WEIGHT), "'", "''") & "'," & .QUANTITY & "," & .MILES.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .UNIT_PRICE.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .ALLOWANCE.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .SET_PRICE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & (.UpdateDate) & "')"
                     Return SqlExecuteNonQuery(sqlConn, sqlStr)
                 End With
             Catch ex As Exception
@@ -292,8 +292,8 @@ Namespace ZenriRen
                     ", PROJECT_NAME ='" & Replace(Trim(.PROJECT_NAME), "'", "''") & "', CARRIER_ID =" & .CARRIER_ID & _
                     ", CARRIER_NAME ='" & Replace(Trim(.CARRIER_NAME), "'", "''") & "', PRICE_LETTER_ID =" & .PRICE_LETTER_ID & ", GOODS_ID =" & .GOODS_ID & _
                     ", GOODS_NAME ='" & Replace(Trim(.GOODS_NAME), "'", "''") & "', GOODS_CATEGORY_NAME ='" & Replace(Trim(.GOODS_CATEGORY_NAME), "'", "''") & "',   SEND_COMPANY ='" & Replace(Trim(.SEND_COMPANY), "'", "''") & "', SEND_SITE_NAME ='" & Replace(Trim(.SEND_SITE_NAME), "'", "''") & _
-                    "', WEIGHT ='" & Replace(Trim(.WEIGHT), "'", "''") & "', QUANTITY =" & .QUANTITY & ", MILES =" & .MILES & ", UNIT_PRICE =" & .UNIT_PRICE & ", ALLOWANCE =" & .ALLOWANCE & _
-                    ", SET_PRICE =" & .SET_PRICE & ", UPDATED_At = '" & Now().ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' where id=" & .ID
+                    "', WEIGHT ='" & Replace(Trim(.WEIGHT), "'", "''") & "', QUANTITY =" & .QUANTITY & ", MILES =" & .MILES.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", UNIT_PRICE =" & .UNIT_PRICE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", ALLOWANCE =" & .ALLOWANCE.ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                    ", SET_PRICE =" & .SET_PRICE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", UPDATED_At = '" & Now().ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' where id=" & .ID
                     Return SqlExecuteNonQuery(sqlConn, sqlStr)
                 End With
             Catch ex As Exception
