@@ -500,7 +500,7 @@ Public Class ClassMMLineManager
             Dim sql As String = "INSERT INTO roadAlertSet " & _
             " (alertTime, alertDistance, roadsn, vsn , overspeed, TimeOutAlert ,staytime,alertToPhone) " & _
             "VALUES " & _
-            " ('" & SqlStr(m.AlertTimeStr) & "'," & m.Distance & "," & m.PtSn & "," & m.Vsn & "," & m.OverSpeed & "," & m.ZoneTimeOutAlert & "," & m.ZoneStayTime & ",'" & SqlStr(m.AlertToPhone) & "')"
+            " ('" & SqlStr(m.AlertTimeStr) & "'," & m.Distance.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & m.PtSn & "," & m.Vsn & "," & m.OverSpeed & "," & m.ZoneTimeOutAlert & "," & m.ZoneStayTime & ",'" & SqlStr(m.AlertToPhone) & "')"
             Return SqlExecuteNonQuery(sqlConn, sql)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "InsertRoadAlertSetOld")
@@ -522,7 +522,7 @@ Public Class ClassMMLineManager
         Try
 
             Dim sql As String = "UPDATE roadAlertSet" & _
-       " SET alertDistance = " & m.Distance & ", alertTime = '" & SqlStr(m.AlertTimeStr) & _
+       " SET alertDistance = " & m.Distance.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", alertTime = '" & SqlStr(m.AlertTimeStr) & _
        "', overspeed=" & m.OverSpeed & ",TimeOutAlert=" & m.ZoneTimeOutAlert & ",staytime=" & m.ZoneStayTime & ",alertToPhone='" & SqlStr(m.AlertToPhone) & "'" & _
        " WHERE alertSn = " & m.AlertSN & " and vsn= " & m.Vsn
             Return SqlExecuteNonQuery(sqlConn, sql)
@@ -552,7 +552,7 @@ Public Class ClassMMLineManager
             Dim sql As String = "INSERT INTO pointsAlertSet " & _
             " (alertTime, alertDistance, ptsn, vsn , overspeed , TimeOutAlert ,  staytime, alertToPhone ,zoneIn , zoneOut ,ZoneSort ,ShiGuQu ,isBusStation) " & _
             "VALUES " & _
-            " ('" & SqlStr(m.AlertTimeStr) & "'," & m.Distance & "," & m.PtSn & "," & m.Vsn & "," & m.OverSpeed & "," & m.ZoneTimeOutAlert & "," & m.ZoneStayTime & "," & "'" & SqlStr(m.AlertToPhone) & _
+            " ('" & SqlStr(m.AlertTimeStr) & "'," & m.Distance.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & m.PtSn & "," & m.Vsn & "," & m.OverSpeed & "," & m.ZoneTimeOutAlert & "," & m.ZoneStayTime & "," & "'" & SqlStr(m.AlertToPhone) & _
             "' , '" & m.ZoneIn & "','" & m.ZoneOut & "','" & m.IsZoneSort & "','" & m.IsShiGUQU & "','" & m.IsBusStation & "')"
             Return SqlExecuteNonQuery(sqlConn, sql)
         Catch ex As Exception
@@ -576,7 +576,7 @@ Public Class ClassMMLineManager
         Try
 
             Dim sql As String = "UPDATE pointsAlertSet" & _
-       " SET alertDistance = " & m.Distance & ", alertTime = '" & SqlStr(m.AlertTimeStr) & "', " & _
+       " SET alertDistance = " & m.Distance.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", alertTime = '" & SqlStr(m.AlertTimeStr) & "', " & _
        "overspeed =" & m.OverSpeed & ",TimeOutAlert=" & m.ZoneTimeOutAlert & ",staytime=" & m.ZoneStayTime & ",alertToPhone='" & SqlStr(m.AlertToPhone) & "'" & _
        " ,zoneIn='" & m.ZoneIn & "' ,zoneOut='" & m.ZoneOut & "', ZoneSort='" & m.IsZoneSort & "' ,ShiGuQu='" & m.IsShiGUQU & "' ,isBusStation='" & m.IsBusStation & "'" & _
        " WHERE alertSn = " & m.AlertSN & " and vsn=" & m.Vsn
@@ -1112,7 +1112,7 @@ Public Class ClassMMLineManager
     End Function
     Public Function CmdUpdateZoneOld(myconn As SqlConnection, centerX As Decimal, centerY As Decimal, sn As Integer) As Integer
         Try
-            Dim cmdTxt As String = "update Zone set centerX=" & centerX & " , centerY=" & centerY & " WHERE (ZoneSN = " & sn & ") "
+            Dim cmdTxt As String = "update Zone set centerX=" & centerX.ToString(System.Globalization.CultureInfo.InvariantCulture) & " , centerY=" & centerY.ToString(System.Globalization.CultureInfo.InvariantCulture) & " WHERE (ZoneSN = " & sn & ") "
             Return SqlExecuteNonQuery(myconn, cmdTxt)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdUpdateZoneOld")
@@ -1137,7 +1137,7 @@ Public Class ClassMMLineManager
             Dim result As String = SqlGetExecuteScalar(myconn, r)
             If Not result Is Nothing Then
                 r = "update Zone set zonePts='" & SqlStr(mml.points) & "' ,  ZoneName='" & SqlStr(mml.infoName) & "' , isVisible='" & mml.isVisible & "' ,lineColor=" & mml.LineColorInt & _
-                " ,lineType=" & mml.lineType & " ,lineWidth=" & mml.lineWidth & " , isShowAll='" & mml.IsShowAll & "' , displayContent='" & SqlStr(mml.DisplayContent) & "', centerx=" & mml.centerX & ",centery=" & mml.centerY & " WHERE (ZoneSN = " & mml.sn & ") AND (csn = " & csn & ")"
+                " ,lineType=" & mml.lineType & " ,lineWidth=" & mml.lineWidth & " , isShowAll='" & mml.IsShowAll & "' , displayContent='" & SqlStr(mml.DisplayContent) & "', centerx=" & mml.centerX.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",centery=" & mml.centerY.ToString(System.Globalization.CultureInfo.InvariantCulture) & " WHERE (ZoneSN = " & mml.sn & ") AND (csn = " & csn & ")"
                 Return SqlExecuteNonQuery(myconn, r)
             Else
                 Return -2
@@ -1175,7 +1175,7 @@ Public Class ClassMMLineManager
                 "VALUES  " & _
                 String.Format("('{0}','{1}',{2},'{3}',{4},{5},{6},'{7}','{8}','{9}','{10}')", _
                                SqlStr(mml.points), SqlStr(mml.infoName), csn, mml.isVisible, mml.lineColor.ToArgb, _
-                               mml.lineType, mml.lineWidth, mml.IsShowAll, SqlStr(mml.DisplayContent), mml.centerX, mml.centerY)
+                               mml.lineType, mml.lineWidth, mml.IsShowAll, SqlStr(mml.DisplayContent), mml.centerX.ToString(System.Globalization.CultureInfo.InvariantCulture), mml.centerY.ToString(System.Globalization.CultureInfo.InvariantCulture))
             Return SqlExecuteNonQuery(myconn, r)
 
         Catch ex As Exception
@@ -1312,7 +1312,7 @@ Public Class ClassMMLineManager
             Dim l As String = SqlGetExecuteScalar(myconn, r)
             If Not l Is Nothing Then
 
-                r = "update points set lng=" & pt.X & " , lat=" & pt.Y & " , ptName='" & _
+                r = "update points set lng=" & pt.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & " , lat=" & pt.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & " , ptName='" & _
                 SqlStr(pt.PtName) & "' , isVisible='" & pt.IsVisible & "' ,lineWidth=" & pt.LineWidth & " ,lineColor=" & pt.LineColorInt & " ,lineType=" & pt.PointType & " ,isShowAll='" & pt.IsShowAll & "' , displayContent='" & SqlStr(pt.DisplayContent) & "'where (ptsn = " & pt.LineSn & ") AND (csn = " & csn & ")"
                 result = SqlExecuteNonQuery(myconn, r)
                 Return result
@@ -1355,7 +1355,7 @@ Public Class ClassMMLineManager
 
             r = "INSERT INTO points ( lng , lat , ptName , csn ,isVisible ,lineWidth ,lineColor ,lineType , isShowAll ,displayContent )   " & _
                         "VALUES  ( " & _
-                pt.X & "," & pt.Y & ",'" & SqlStr(pt.PtName) & "'," & csn & ",'" & pt.IsVisible & "'," & pt.LineWidth & "," & _
+                pt.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & pt.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & SqlStr(pt.PtName) & "'," & csn & ",'" & pt.IsVisible & "'," & pt.LineWidth & "," & _
                 pt.LineColor.ToArgb & "," & pt.PointType & ",'" & pt.IsShowAll & "','" & SqlStr(pt.DisplayContent) & "' )"
 
             result = SqlExecuteNonQuery(myconn, r)
