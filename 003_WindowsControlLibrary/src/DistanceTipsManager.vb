@@ -373,7 +373,7 @@ Public Class DistanceTipsManager
                                              & ", " & .intervalDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) _
                                              & ",'" & .batched _
                                              & "' ,'" & Replace(.displayInfo, "'", "''") _
-                                             & "' ,'" & Now _
+                                             & "' ,'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) _
                                              & "' ,'" & .isPhoneTips _
                                              & "' ,'" & .basicDate _
                                              & "' ," & .intervalTime.ToString(System.Globalization.CultureInfo.InvariantCulture) _
@@ -490,7 +490,7 @@ Public Class DistanceTipsManager
             ' to bit by SQL Server.
             Dim newStr As String = "Update DistanceTips " _
                                         & " SET  " _
-                                                & " batchTime ='" & Now _
+                                                & " batchTime ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) _
                                                 & "', batched ='" & batched _
                                         & "' WHERE     (terminalID = '" & Replace(terminalID, "'", "''") & "') "
             Return ModuleSql.SqlExecuteNonQuery(myConn, newStr)
