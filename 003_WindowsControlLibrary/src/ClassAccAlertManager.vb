@@ -197,8 +197,8 @@ Public Class ClassAccAlertManager
                 ' Booleans are written as 'True'/'False', which SQL Server converts to bit. Dates
                 ' are written in invariant ISO 8601 form, so any client culture is read the same.
                 Dim sqlCmd As String = "UPDATE AccAlertSet SET" _
-                & " startDate ='" & aa.StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) _
-                & "', endDate ='" & aa.endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) _
+                & " startDate ='" & ToSqlDateText(aa.StartDate) _
+                & "', endDate ='" & ToSqlDateText(aa.endDate) _
                 & "', denyTime ='" & Replace(aa.DenyTime, "'", "''") _
                 & "', isEnabled ='" & aa.isEnabled _
                 & "', centersn =" & aa.centersn _
@@ -232,8 +232,8 @@ Public Class ClassAccAlertManager
                 If updateRes > 0 Then Return 1
                 Dim sqlCmd As String = "INSERT INTO AccAlertSet (vehiclesn, startDate, endDate, denyTime, isEnabled, centersn, accOnAlert, accOffAlert)" _
                     & "VALUES (" & aa.Vehiclesn _
-                    & ",'" & aa.StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) _
-                    & "','" & aa.endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) _
+                    & ",'" & ToSqlDateText(aa.StartDate) _
+                    & "','" & ToSqlDateText(aa.endDate) _
                     & "','" & Replace(aa.DenyTime, "'", "''") _
                     & "','" & aa.isEnabled _
                     & "'," & aa.centersn _

@@ -26,8 +26,8 @@ Public Class ClassAlertMsgManager
                 Dim cmdStr As String = ""
                 cmdStr = " SELECT  FiveData.Doc_Number,   FiveData.Car_Card_Number, FiveData.Carrier_Name, " & alertTblName & ".*  FROM         " + alertTblName + " INNER JOIN                       FiveData ON " &
                     alertTblName & ".TerminalID = FiveData.Gps_Num   where " & _
-                     alertTblName & ".date>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and " & _
-                      alertTblName & ".date<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' "
+                     alertTblName & ".date>='" & ToSqlDateText(startTime) & "' and " & _
+                      alertTblName & ".date<='" & ToSqlDateText(endTime) & "' "
                 Dim c As String = GetSQLStatementsSplitWithComma(cars)
                 If c.Length > 0 Then cmdStr &= " and FiveData.Car_Card_Number in (" & c & ") "
                 c = GetSQLStatementsSplitWithComma(carriers)
@@ -81,7 +81,7 @@ Public Class ClassAlertMsgManager
             Dim cmdStr As String
             '1-----------------------------------------oprLog表
             Dim alertTblName As String = "oprlog"
-            cmdStr = "SELECT * FROM " & alertTblName & " WHERE ( (oprDate > '" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') and  (oprDate < '" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') ) and  centersn=" & csn & "  order by oprDate asc"
+            cmdStr = "SELECT * FROM " & alertTblName & " WHERE ( (oprDate > '" & ToSqlDateText(startTime) & "') and  (oprDate < '" & ToSqlDateText(endTime) & "') ) and  centersn=" & csn & "  order by oprDate asc"
 
             Using reader As SqlDataReader = SqlGetReader(myConn, cmdStr, "GetOprLogList")
                 '-----------------------------------
@@ -296,7 +296,7 @@ Public Class ClassAlertMsgManager
                 End If
 
 
-                cmdStr = "SELECT a.*,b.vehicleno,b.vehiclesn FROM " & alertTblName & " as a,vehicle as b WHERE a.terminalid=b.terminalid and  a.message like '%" & Replace(zoneName, "'", "''") & "%' and ( (a.date > '" & [dim].StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') and  (a.date < '" & [dim].EndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') ) " & alertBitS
+                cmdStr = "SELECT a.*,b.vehicleno,b.vehiclesn FROM " & alertTblName & " as a,vehicle as b WHERE a.terminalid=b.terminalid and  a.message like '%" & Replace(zoneName, "'", "''") & "%' and ( (a.date > '" & ToSqlDateText([dim].StartDate) & "') and  (a.date < '" & ToSqlDateText([dim].EndDate) & "') ) " & alertBitS
                 If tid.Length > 0 Then cmdStr &= " and a.terminalid='" & Replace(tid, "'", "''") & "'"
 
                 orderStr = "  order by a.terminalid,a.date asc"
@@ -369,7 +369,7 @@ Public Class ClassAlertMsgManager
                     End If
                 End If
 
-                cmdStr = "SELECT * FROM " & alertTblName & " WHERE (TerminalID = '" & Replace(vi.TId, "'", "''") & "') AND ( (date > '" & [dim].StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') and  (date < '" & [dim].EndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') ) " & alertBitS & "  order by date asc"
+                cmdStr = "SELECT * FROM " & alertTblName & " WHERE (TerminalID = '" & Replace(vi.TId, "'", "''") & "') AND ( (date > '" & ToSqlDateText([dim].StartDate) & "') and  (date < '" & ToSqlDateText([dim].EndDate) & "') ) " & alertBitS & "  order by date asc"
                 rCmdTxt = cmdStr
 
                 '1-----------------------------------------alert表
@@ -419,7 +419,7 @@ Public Class ClassAlertMsgManager
                 Dim cmdStr As String = ""
                 If alertTypeStr.Length > 0 Then cmdStr = " and message like '%" & Replace(alertTypeStr, "'", "''") & "%'"
 
-                cmdStr = "SELECT * FROM " & alertTblName & " WHERE (TerminalID = '" & Replace(vi.TId, "'", "''") & "') AND ( (date > '" & [dim].StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') and  (date < '" & [dim].EndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') ) " & cmdStr & "  order by date asc"
+                cmdStr = "SELECT * FROM " & alertTblName & " WHERE (TerminalID = '" & Replace(vi.TId, "'", "''") & "') AND ( (date > '" & ToSqlDateText([dim].StartDate) & "') and  (date < '" & ToSqlDateText([dim].EndDate) & "') ) " & cmdStr & "  order by date asc"
 
                 Using reader As SqlDataReader = SqlGetReader(myConn, cmdStr, "GetAlertList")
                     '-----------------------------------
@@ -556,7 +556,7 @@ Public Class ClassAlertMsgManager
         Try
             Dim alertTblName As String = GetTableName(alertTime, EnumTableName.alert)
 
-            Dim cmdTxt As String = "UPDATE  " & alertTblName & " SET isBatched ='" & True & "', whoBatch ='" & Replace(Trim(whoBatch), "'", "''") & "', csn =" & csn & ", batchDate ='" & Now().ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', batchDetails ='" & Replace(Trim(batchDetails), "'", "''") & "', whyAlert ='" & Replace(Trim(whyAlert), "'", "''") & "' where TerminalID ='" & Replace(Trim(tid), "'", "''") & "' and  date ='" & alertTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            Dim cmdTxt As String = "UPDATE  " & alertTblName & " SET isBatched ='" & True & "', whoBatch ='" & Replace(Trim(whoBatch), "'", "''") & "', csn =" & csn & ", batchDate ='" & ToSqlDateText(Now()) & "', batchDetails ='" & Replace(Trim(batchDetails), "'", "''") & "', whyAlert ='" & Replace(Trim(whyAlert), "'", "''") & "' where TerminalID ='" & Replace(Trim(tid), "'", "''") & "' and  date ='" & ToSqlDateText(alertTime) & "'"
             Return SqlExecuteNonQuery(sqlConn, cmdTxt)
 
         Catch ex As Exception
@@ -584,7 +584,7 @@ Public Class ClassAlertMsgManager
         Try
             Dim alertTblName As String = GetTableName(alertTime, EnumTableName.alert)
 
-            Dim cmdTxt As String = "select * from " & alertTblName & " where TerminalID ='" & Replace(Trim(tid), "'", "''") & "' and date ='" & alertTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            Dim cmdTxt As String = "select * from " & alertTblName & " where TerminalID ='" & Replace(Trim(tid), "'", "''") & "' and date ='" & ToSqlDateText(alertTime) & "'"
 
             Using reader As SqlDataReader = SqlGetReader(sqlConn, cmdTxt, "GetAlertMsgByTidDate")
                 '-----------------------------------

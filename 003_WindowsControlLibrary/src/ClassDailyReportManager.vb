@@ -48,7 +48,7 @@ Public Class ClassDailyReportManager
             Dim tableName As String = GetTableName(dm.StartDate, EnumTableName.dailyReport)
             Dim strSql As String = "select " & tableName & ".*,vehicle.vehicleno from " & tableName & " INNER Join Vehicle ON " & tableName & _
             ".terminalid=vehicle.terminalid WHERE " & _
-             tableName & ".currentTime >= '" & dm.StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' AND " & tableName & ".currentTime < '" & dm.EndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+             tableName & ".currentTime >= '" & ToSqlDateText(dm.StartDate) & "' AND " & tableName & ".currentTime < '" & ToSqlDateText(dm.EndDate) & "'"
             If VsnList.Contains(",") Then
                 Dim tList() As String = VsnList.Split(",")
                 Dim strWhere As String = String.Empty
@@ -113,7 +113,7 @@ Public Class ClassDailyReportManager
     Public Function GetDailyReportByTid(ByVal tid As String, ByVal dbConn As SqlConnection, ByVal dm As DateInMonth) As List(Of ClassDailyReport)
         Try
             Dim tableName As String = GetTableName(dm.StartDate, EnumTableName.dailyReport)
-            Dim strSql As String = "select * from " & tableName & " WHERE systemtime >= '" & dm.StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' AND systemtime < '" & dm.EndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            Dim strSql As String = "select * from " & tableName & " WHERE systemtime >= '" & ToSqlDateText(dm.StartDate) & "' AND systemtime < '" & ToSqlDateText(dm.EndDate) & "'"
             If tid.Contains(",") Then
                 Dim tList() As String = tid.Split(",")
                 Dim strWhere As String = String.Empty

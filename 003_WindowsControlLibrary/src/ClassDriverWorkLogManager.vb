@@ -232,7 +232,7 @@ Public Class ClassDriverWorkLogManager
         Try
             Dim state As Byte = ws
             ' The >= and ascending order give the earliest matching record at or after endDate.
-            Dim sql As String = "select top 1 * from driverworklog where terminalid='" & SqlText(tid) & "' and  createDate>='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and workState=" & state & " and driverName='" & SqlText(driverName) & "' order by createdate asc"
+            Dim sql As String = "select top 1 * from driverworklog where terminalid='" & SqlText(tid) & "' and  createDate>='" & ToSqlDateText(endDate) & "' and workState=" & state & " and driverName='" & SqlText(driverName) & "' order by createdate asc"
             Using r As SqlDataReader = SqlGetReader(sqlConn, sql, "GetDriverNextWorkLogByTidState")
                 ' Return inside the loop yields the first row only. An empty result falls through
                 ' to Nothing.
@@ -266,7 +266,7 @@ Public Class ClassDriverWorkLogManager
         Try
             Dim state As Byte = ws
             ' The <= and descending order give the latest matching record at or before endDate.
-            Dim sql As String = "select top 1 * from driverworklog where terminalid='" & SqlText(tid) & "' and  createDate<='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and workState=" & state & " and driverName='" & SqlText(driverName) & "' order by createdate desc"
+            Dim sql As String = "select top 1 * from driverworklog where terminalid='" & SqlText(tid) & "' and  createDate<='" & ToSqlDateText(endDate) & "' and workState=" & state & " and driverName='" & SqlText(driverName) & "' order by createdate desc"
             Using r As SqlDataReader = SqlGetReader(sqlConn, sql, "GetDriverPreWorkLogByTidState")
                 While r.Read()
                     Return GetDriverWorkLogFromReader(r, False, False, "GetDriverPreWorkLogByTidState")
@@ -300,8 +300,8 @@ Public Class ClassDriverWorkLogManager
         Try
             Dim sql = "SELECT DriverWorkLog.*, GroupInfo.GroupName,Vehicle.simno FROM DriverWorkLog " & _
                 " INNER JOIN  Vehicle ON DriverWorkLog.terminalid = Vehicle.TerminalID INNER JOIN  _Grouping ON Vehicle.VehicleSN = _Grouping.VehicleSN " &
-                "INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID WHERE (DriverWorkLog.createDate > '" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')" &
-                " AND (DriverWorkLog.createDate < '" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') AND (DriverWorkLog.terminalid = '" & SqlText(Trim(tid)) & "')" &
+                "INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID WHERE (DriverWorkLog.createDate > '" & ToSqlDateText(st) & "')" &
+                " AND (DriverWorkLog.createDate < '" & ToSqlDateText(et) & "') AND (DriverWorkLog.terminalid = '" & SqlText(Trim(tid)) & "')" &
                 " and  GroupInfo.CenterSN=" & centersn &
                 " order by DriverWorkLog.createdate asc"
             Using r As SqlDataReader = SqlGetReader(sqlConn, sql, "GetDriverWorkLogListByTid")
@@ -336,8 +336,8 @@ Public Class ClassDriverWorkLogManager
         Try
             Dim sql = "SELECT  DriverWorkLog.*, GroupInfo.GroupName,Vehicle.simno FROM DriverWorkLog " & _
                 " INNER JOIN  Vehicle ON DriverWorkLog.terminalid = Vehicle.TerminalID INNER JOIN  _Grouping ON Vehicle.VehicleSN = _Grouping.VehicleSN " &
-                "INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID WHERE (DriverWorkLog.createDate > '" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')" &
-                " AND (DriverWorkLog.createDate < '" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') AND (DriverWorkLog.driverName = '" & SqlText(Trim(driverName)) & "')" &
+                "INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID WHERE (DriverWorkLog.createDate > '" & ToSqlDateText(st) & "')" &
+                " AND (DriverWorkLog.createDate < '" & ToSqlDateText(et) & "') AND (DriverWorkLog.driverName = '" & SqlText(Trim(driverName)) & "')" &
                 " and _Grouping.centersn=" & centersn &
                 " order by DriverWorkLog.createdate asc"
             Using r As SqlDataReader = SqlGetReader(sqlConn, sql, "GetDriverWorkLogListByDriverName")
@@ -407,7 +407,7 @@ Public Class ClassDriverWorkLogManager
     Public Function GetDriverLastWorkLogByTid(ByVal sqlConn As SqlConnection, ByVal tid As String, ByVal endDate As Date) As ClassDriverWorkLog
         Try
             ' Inclusive of endDate, so a record written at exactly endDate counts as the last one.
-            Dim sql As String = "select top 1 * from driverworklog where terminalid='" & SqlText(tid) & "' and  createDate<='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' order by createdate desc"
+            Dim sql As String = "select top 1 * from driverworklog where terminalid='" & SqlText(tid) & "' and  createDate<='" & ToSqlDateText(endDate) & "' order by createdate desc"
             Using r As SqlDataReader = SqlGetReader(sqlConn, sql, "GetDriverLastWorkLogByTid")
                 While r.Read()
                     Return GetDriverWorkLogFromReader(r, False, False, "GetDriverLastWorkLogByTid")
@@ -528,7 +528,7 @@ Public Class ClassDriverWorkLogManager
                 " INNER JOIN  Vehicle ON DriverWorkLog.terminalid = Vehicle.TerminalID " & _
                 "INNER JOIN  _Grouping ON Vehicle.VehicleSN = _Grouping.VehicleSN " & _
                 "INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID" & _
-                " where DriverWorkLog.createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and DriverWorkLog.createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'" & _
+                " where DriverWorkLog.createDate>='" & ToSqlDateText(startTime) & "' and DriverWorkLog.createDate<='" & ToSqlDateText(endTime) & "'" & _
                 "  and _Grouping.CenterSN=" & csn & " and "
             Dim sb As New StringBuilder
             sb.Append("(")
@@ -582,7 +582,7 @@ Public Class ClassDriverWorkLogManager
                 " INNER JOIN  Vehicle ON DriverWorkLog.terminalid = Vehicle.TerminalID " & _
                 "INNER JOIN  _Grouping ON Vehicle.VehicleSN = _Grouping.VehicleSN " & _
                 "INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID" & _
-                " where DriverWorkLog.createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and DriverWorkLog.createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                " where DriverWorkLog.createDate>='" & ToSqlDateText(startTime) & "' and DriverWorkLog.createDate<='" & ToSqlDateText(endTime) & "'"
             Dim ls As New List(Of ClassDriverWorkLog)
             Using r As SqlDataReader = SqlGetReader(sqlCon, sql, "SelectDriverWorkLogByTidList")
                 While r.Read()

@@ -19,8 +19,8 @@ Public Class ClassHistoryRoadInfoManager
         Try
             Dim cmdStr As String = "SELECT  historyRoadInfo.*, FiveData.Carrier_Name " & _
             " FROM         historyRoadInfo INNER JOIN" & _
-                  "   FiveData ON historyRoadInfo.roadName = FiveData.Doc_Number where historyRoadInfo.startDate>='" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and " & _
-            " historyRoadInfo.startDate<='" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' "
+                  "   FiveData ON historyRoadInfo.roadName = FiveData.Doc_Number where historyRoadInfo.startDate>='" & ToSqlDateText(st) & "' and " & _
+            " historyRoadInfo.startDate<='" & ToSqlDateText(et) & "' "
             Dim names As String = ""
             If rcvNames.Length > 0 Then
                 names = ModulePublicFunction.GetSQLStatementsSplitWithComma(rcvNames)

@@ -27,7 +27,7 @@ Public Class ClassMessagesManager
         Try
             ' Both time bounds are exclusive. The dates are written in ISO 8601 form, which the
             ' server reads the same way whatever the client or server language settings.
-            Dim sqlStr As String = "SELECT  *  FROM messages WHERE recdate>'" & startTime.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and recdate <'" & endTime.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' "
+            Dim sqlStr As String = "SELECT  *  FROM messages WHERE recdate>'" & ToSqlDateText(startTime) & "' and recdate <'" & ToSqlDateText(endTime) & "' "
             Dim tidArr() As String = tidList.Split(",")
             Dim sTmp As String = ""
             For Each tid As String In tidArr
@@ -82,7 +82,7 @@ Public Class ClassMessagesManager
 
     Public Function GetMessagesForZenriren(ByVal tidList As String, ByVal startTime As Date, ByVal endTime As Date, ByVal sqlConn As SqlConnection) As List(Of ClassSendMsg)
         Try
-            Dim sqlStr As String = "SELECT  *  FROM messages WHERE recdate>'" & startTime.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and recdate <'" & endTime.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' "
+            Dim sqlStr As String = "SELECT  *  FROM messages WHERE recdate>'" & ToSqlDateText(startTime) & "' and recdate <'" & ToSqlDateText(endTime) & "' "
             Dim tidArr() As String = tidList.Split(",")
             Dim sTmp As String = ""
             For Each tid As String In tidArr
@@ -143,7 +143,7 @@ Public Class ClassMessagesManager
     Public Function GetMessagesNormal(ByVal tidList As String, ByVal startTime As Date, ByVal endTime As Date, ByVal sqlConn As SqlConnection) As List(Of ClassSendMsg)
         Try
             ' The inner join drops any message whose terminal has no Vehicle row.
-            Dim sqlStr As String = "SELECT     Messages.*, Vehicle.VehicleNO ,Vehicle.VehicleSN, vehicle.SimNO  FROM  Messages INNER JOIN  Vehicle ON Messages.TerminalID = Vehicle.TerminalID  WHERE Messages.recdate>'" & startTime.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and Messages.recdate <'" & endTime.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' "
+            Dim sqlStr As String = "SELECT     Messages.*, Vehicle.VehicleNO ,Vehicle.VehicleSN, vehicle.SimNO  FROM  Messages INNER JOIN  Vehicle ON Messages.TerminalID = Vehicle.TerminalID  WHERE Messages.recdate>'" & ToSqlDateText(startTime) & "' and Messages.recdate <'" & ToSqlDateText(endTime) & "' "
             Dim tidArr() As String = tidList.Split(",")
             Dim sTmp As String = ""
             For Each tid As String In tidArr
@@ -197,7 +197,7 @@ Public Class ClassMessagesManager
         Try
             ' No terminal filter here: every joined message in the range is returned, oldest
             ' first.
-            Dim sqlStr As String = "SELECT  Messages.*, Vehicle.VehicleNO,Vehicle.VehicleSN,  vehicle.SimNO  FROM         Messages INNER JOIN  Vehicle ON Messages.TerminalID = Vehicle.TerminalID  WHERE Messages.recdate>'" & startTime.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and Messages.recdate <'" & endTime.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' order by messages.RecDate"
+            Dim sqlStr As String = "SELECT  Messages.*, Vehicle.VehicleNO,Vehicle.VehicleSN,  vehicle.SimNO  FROM         Messages INNER JOIN  Vehicle ON Messages.TerminalID = Vehicle.TerminalID  WHERE Messages.recdate>'" & ToSqlDateText(startTime) & "' and Messages.recdate <'" & ToSqlDateText(endTime) & "' order by messages.RecDate"
             Using sdr = SqlGetReader(sqlConn, sqlStr, "GetMessagesNormal")
                 If sdr Is Nothing Then
                     Return Nothing

@@ -207,7 +207,7 @@ Public Class ClassMultiMediaRecordManager
             Dim sqlStr As String
             ' Both ends of the range are inclusive. For example, a start and an end of the same
             ' midnight matches only records stamped exactly at that moment.
-            sqlStr = "select * from multiMediaRecord where terminalid=@terminalid and recDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and recDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            sqlStr = "select * from multiMediaRecord where terminalid=@terminalid and recDate>='" & ToSqlDateText(startTime) & "' and recDate<='" & ToSqlDateText(endTime) & "'"
             Using cmd As New SqlClient.SqlCommand(sqlStr, sqlConn)
                 cmd.Parameters.AddWithValue("@terminalid", Trim(tid))
                 Using rdr As SqlClient.SqlDataReader = cmd.ExecuteReader()
@@ -245,7 +245,7 @@ Public Class ClassMultiMediaRecordManager
     Public Function GetListByDstObjectIDDate(ByVal sqlConn As SqlClient.SqlConnection, ByVal tid As String, ByVal startTime As DateTime, ByVal endTime As DateTime) As System.Collections.Generic.List(Of ClassMultiMediaRecord)
         Try
             Dim sqlStr As String
-            sqlStr = "select * from multiMediaRecord where dstObjectID=@terminalid and recDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and recDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            sqlStr = "select * from multiMediaRecord where dstObjectID=@terminalid and recDate>='" & ToSqlDateText(startTime) & "' and recDate<='" & ToSqlDateText(endTime) & "'"
             Using cmd As New SqlClient.SqlCommand(sqlStr, sqlConn)
                 cmd.Parameters.AddWithValue("@terminalid", Trim(tid))
                 Using rdr As SqlClient.SqlDataReader = cmd.ExecuteReader()
@@ -301,7 +301,7 @@ Public Class ClassMultiMediaRecordManager
                     " multiMediaType, multiMediaDir, dstObjectID, dstObjectType, userType, deviceType, " & _
                     " recDate,srcObjectID ,srcObjectType )" & _
                     " VALUES (@terminalid,'" & _
-                                    Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'," & _
+                                    ToSqlDateText(Now) & "'," & _
                                     .lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
                                     .lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
                                     CUInt(.speed) & "," & _
@@ -314,7 +314,7 @@ Public Class ClassMultiMediaRecordManager
                                     CByte(.dstObjectType) & "," & _
                                     Trim(CByte(.userType)) & "," & _
                                     Trim(CByte(.deviceType)) & ",'" & _
-                                    .recDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "',@srcObjectID," & _
+                                    ToSqlDateText(.recDate) & "',@srcObjectID," & _
                                     CByte(.srcObjectType) & _
                    ")"
                 Using cmd As New SqlClient.SqlCommand(sqlStr, sqlConn)
@@ -359,7 +359,7 @@ Public Class ClassMultiMediaRecordManager
                 Dim sqlStr As String
                 sqlStr = "UPDATE    " & _
                 "multiMediaRecord " & _
-                " SET  terminalid =@terminalid, createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & _
+                " SET  terminalid =@terminalid, createDate ='" & ToSqlDateText(Now) & _
                 "', lng =" & .lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", lat =" & .lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", speed =" & CUInt(.speed) & _
                 ", altitude =" & CUInt(.altitude) & ", isvalid =" & CByte(.isvalid) & _
                 ", angle =" & CUInt(.angle) & ", loadOn =" & CByte(.loadOn) & _
@@ -369,7 +369,7 @@ Public Class ClassMultiMediaRecordManager
                 ", dstObjectType =" & CByte(.dstObjectType) & _
                 ",  userType =" & CByte(.userType) & _
                 ", deviceType =" & CByte(.deviceType) & _
-                ", recDate ='" & .recDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "',srcObjectID=@srcObjectID , srcObjectType=" & CByte(.srcObjectType) & _
+                ", recDate ='" & ToSqlDateText(.recDate) & "',srcObjectID=@srcObjectID , srcObjectType=" & CByte(.srcObjectType) & _
                 " where sn=" & t.sn
                 Using cmd As New SqlClient.SqlCommand(sqlStr, sqlConn)
                     cmd.Parameters.AddWithValue("@terminalid", Trim(.terminalid))

@@ -26,8 +26,8 @@ Public Class ClassOprEventLogManager
         Try
             ' st and et are written as ISO 8601 text, which SQL Server reads under any settings.
             Dim sqlstr As String = "select UserInfo.UserName,count(userinfo.username) as loginCount,userinfo.contactuser  from  ClientEvent INNER Join" & _
-                                 "   UserInfo ON ClientEvent.ClientUserName = UserInfo.UserName  where ClientEvent.logintime>='" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & _
-                                 "'  and ClientEvent.logintime<='" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' group by userinfo.username ,userinfo.contactuser "
+                                 "   UserInfo ON ClientEvent.ClientUserName = UserInfo.UserName  where ClientEvent.logintime>='" & ToSqlDateText(st) & _
+                                 "'  and ClientEvent.logintime<='" & ToSqlDateText(et) & "' group by userinfo.username ,userinfo.contactuser "
             Dim list As New List(Of ClassOprLog)
             Using reader As SqlDataReader = SqlGetReader(sqlConn, sqlstr, "GetLoginCountInfo")
                 Dim t As ClassOprLog
@@ -117,7 +117,7 @@ Public Class ClassOprEventLogManager
             Using sqlConn As New SqlClient.SqlConnection(dbStr)
                 sqlConn.Open()
                 Dim sqlstr As String = "SELECT SN, ClientUserName, ClientIP, ClientPort, LoginTime, LogoutTime, IsOnLine, centersn  FROM ClientEvent " & _
-                               " WHERE (centersn = " & csn & ") AND (LoginTime > '" & startDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' AND LoginTime < '" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
+                               " WHERE (centersn = " & csn & ") AND (LoginTime > '" & ToSqlDateText(startDate) & "' AND LoginTime < '" & ToSqlDateText(endDate) & "')"
                 Dim list As New List(Of ClassClientEventLog)
                 Using reader As SqlDataReader = SqlGetReader(sqlConn, sqlstr, "GetClientEventLog")
                     Dim t As ClassClientEventLog
@@ -176,7 +176,7 @@ Public Class ClassOprEventLogManager
     Public Function InsertEventLog(csn As Integer, isLogin As Boolean, userName As String, clientIP As String, clientPort As Integer, sqlconn As SqlConnection) As Boolean
         Try
             Dim sqlStr As String = "INSERT INTO ClientEvent (centersn,ClientUserName, ClientIP, ClientPort, LoginTime, LogoutTime, IsOnLine) " & _
-              "  VALUES (" & csn & ",@userName,@clientIP," & clientPort & ",'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & isLogin & "')"
+              "  VALUES (" & csn & ",@userName,@clientIP," & clientPort & ",'" & ToSqlDateText(Now) & "','" & ToSqlDateText(Now) & "','" & isLogin & "')"
             Dim tmp As Integer
             Using cmd As New SqlCommand(sqlStr, sqlconn)
                 ' A parameter whose value is Nothing counts as not supplied and fails the command,
@@ -212,7 +212,7 @@ Public Class ClassOprEventLogManager
     Public Function InsertOprLog(csn As Integer, oprLog As String, sqlconn As SqlConnection) As Boolean
         Try
             Dim sqlStr As String = "INSERT INTO oprLog (centersn, oprlog,oprDate) " & _
-               " VALUES (" & csn & ",@oprLog,'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
+               " VALUES (" & csn & ",@oprLog,'" & ToSqlDateText(Now) & "')"
 
             Dim tmp As Integer
             Using cmd As New SqlCommand(sqlStr, sqlconn)
@@ -245,7 +245,7 @@ Public Class ClassOprEventLogManager
         Try
             Dim list As New List(Of ClassOprLog)
             Dim sqlstr As String = "SELECT centersn, oprDate, oprlog, oprNum FROM oprLog " & _
-                                "WHERE (centersn = " & csn & ") AND (oprDate > '" & startDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' AND oprDate < '" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
+                                "WHERE (centersn = " & csn & ") AND (oprDate > '" & ToSqlDateText(startDate) & "' AND oprDate < '" & ToSqlDateText(endDate) & "')"
             Using reader As SqlDataReader = SqlGetReader(sqlConn, sqlstr, "GetOprLog")
                 Dim t As ClassOprLog
                 Do While reader.Read

@@ -111,7 +111,7 @@ Public Class ClassPhotoManager
             ' The string ends inside an open quote after endTime; every Case branch below must
             ' begin with "'" to close it. Both bounds are exclusive, and the table is chosen from
             ' startTime alone.
-            Dim sqlstr = "select * from " & tableName & " where vehiclesn= " & vsn & " and systemTime > '" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and systemtime < '" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture)
+            Dim sqlstr = "select * from " & tableName & " where vehiclesn= " & vsn & " and systemTime > '" & ToSqlDateText(startTime) & "' and systemtime < '" & ToSqlDateText(endTime)
             Dim sqlstr2 = String.Empty
             Select Case cameraNum
                 ' Camera 0 also matches rows with a null camerano; 99 means every camera.

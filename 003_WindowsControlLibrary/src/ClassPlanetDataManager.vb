@@ -95,7 +95,7 @@ Public Class ClassPlanetDataManager
                 ' Dates are written into the SQL as ISO 8601 text. The systemtime bounds are exclusive, so
                 ' rows exactly at StartDate or EndDate are left out. There is no vehicle filter;
                 ' every grouped vehicle is returned.
-                Dim sqlStr As String = "SELECT " & planetDataTableName & ".*,  GroupInfo.GroupName,   Vehicle.TerminalID, Vehicle.VehicleNO  FROM  " & planetDataTableName & " INNER JOIN  _Grouping ON " & planetDataTableName & ".VehicleSN = _Grouping.VehicleSN INNER JOIN  Vehicle ON _Grouping.VehicleSN = Vehicle.VehicleSN INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID  where " & planetDataTableName & ".systemtime>'" & onePDRange.StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and " & planetDataTableName & ".systemtime<'" & onePDRange.EndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                Dim sqlStr As String = "SELECT " & planetDataTableName & ".*,  GroupInfo.GroupName,   Vehicle.TerminalID, Vehicle.VehicleNO  FROM  " & planetDataTableName & " INNER JOIN  _Grouping ON " & planetDataTableName & ".VehicleSN = _Grouping.VehicleSN INNER JOIN  Vehicle ON _Grouping.VehicleSN = Vehicle.VehicleSN INNER JOIN  GroupInfo ON _Grouping.GroupID = GroupInfo.GroupID  where " & planetDataTableName & ".systemtime>'" & ToSqlDateText(onePDRange.StartDate) & "' and " & planetDataTableName & ".systemtime<'" & ToSqlDateText(onePDRange.EndDate) & "'"
 
                 Dim tmp As New List(Of ClassSendMsg)
                 Using sqlReader As SqlClient.SqlDataReader = SqlGetReader(sqlConn, sqlStr, "GetAllVehiclesPlanetdataInByCentersn")
@@ -374,9 +374,9 @@ Public Class ClassPlanetDataManager
         Try
             Dim planetDataTableName As String = GetTableName(dm.StartDate, EnumTableName.planetdata)
             ' By default, rows with speed 0 are left out; downZero keeps them.
-            Dim sqlStr As String = "SELECT " & planetDataTableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & planetDataTableName & " INNER JOIN  Vehicle ON " & planetDataTableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (" & planetDataTableName & ".VehicleSN = " & vsn & ") and " & planetDataTableName & ".systemtime> '" & dm.StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and " & planetDataTableName & ".systemtime<'" & dm.EndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and " & planetDataTableName & ".speed<>0 "
+            Dim sqlStr As String = "SELECT " & planetDataTableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & planetDataTableName & " INNER JOIN  Vehicle ON " & planetDataTableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (" & planetDataTableName & ".VehicleSN = " & vsn & ") and " & planetDataTableName & ".systemtime> '" & ToSqlDateText(dm.StartDate) & "' and " & planetDataTableName & ".systemtime<'" & ToSqlDateText(dm.EndDate) & "' and " & planetDataTableName & ".speed<>0 "
             If downZero Then
-                sqlStr = "SELECT " & planetDataTableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & planetDataTableName & " INNER JOIN  Vehicle ON " & planetDataTableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (" & planetDataTableName & ".VehicleSN = " & vsn & ") and " & planetDataTableName & ".systemtime> '" & dm.StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and " & planetDataTableName & ".systemtime<'" & dm.EndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'  "
+                sqlStr = "SELECT " & planetDataTableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & planetDataTableName & " INNER JOIN  Vehicle ON " & planetDataTableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (" & planetDataTableName & ".VehicleSN = " & vsn & ") and " & planetDataTableName & ".systemtime> '" & ToSqlDateText(dm.StartDate) & "' and " & planetDataTableName & ".systemtime<'" & ToSqlDateText(dm.EndDate) & "'  "
 
             End If
             ' Rows with IsNavigation 0 are dropped unless isContainsInvalid is set. This clause is
@@ -510,9 +510,9 @@ Public Class ClassPlanetDataManager
             ' Takes the top lastTopNum rows strictly before baseTime, newest first, from
             ' baseTime's month table only. Earlier months are not searched even when fewer rows
             ' are found. isHasSpeed keeps only rows with speed above 10.
-            Dim sqlStr As String = "SELECT  top " & lastTopNum & "  " & tableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (Vehicle.TerminalID = @p0) and SystemTime <'" & baseTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' order by systemtime desc "
+            Dim sqlStr As String = "SELECT  top " & lastTopNum & "  " & tableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (Vehicle.TerminalID = @p0) and SystemTime <'" & ToSqlDateText(baseTime) & "' order by systemtime desc "
             If isHasSpeed Then
-                sqlStr = "SELECT  top " & lastTopNum & "  " & tableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (Vehicle.TerminalID = @p0) and SystemTime <'" & baseTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and " & tableName & ".speed >10 order by systemtime desc "
+                sqlStr = "SELECT  top " & lastTopNum & "  " & tableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (Vehicle.TerminalID = @p0) and SystemTime <'" & ToSqlDateText(baseTime) & "' and " & tableName & ".speed >10 order by systemtime desc "
             End If
             err = sqlStr
             Using sqlreader As SqlClient.SqlDataReader = GetParameterizedReader(sqlConn, sqlStr, tid)
@@ -551,10 +551,10 @@ Public Class ClassPlanetDataManager
             Dim tableName As String = GetTableName(baseTime, EnumTableName.planetdata)
             ' Takes the top TopNum rows strictly after baseTime, oldest first, from baseTime's
             ' month table only. isHasSpeed keeps only rows with speed above 10.
-            Dim sqlStr As String = "SELECT  top " & TopNum & "  " & tableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (Vehicle.TerminalID = @p0) and SystemTime >'" & baseTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' order by systemtime asc "
+            Dim sqlStr As String = "SELECT  top " & TopNum & "  " & tableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (Vehicle.TerminalID = @p0) and SystemTime >'" & ToSqlDateText(baseTime) & "' order by systemtime asc "
             If isHasSpeed Then
 
-                sqlStr = "SELECT  top " & TopNum & "  " & tableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (Vehicle.TerminalID = @p0) and SystemTime >'" & baseTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and " & tableName & ".speed >10 order by systemtime asc "
+                sqlStr = "SELECT  top " & TopNum & "  " & tableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (Vehicle.TerminalID = @p0) and SystemTime >'" & ToSqlDateText(baseTime) & "' and " & tableName & ".speed >10 order by systemtime asc "
             End If
             err = sqlStr
             Using sqlreader As SqlClient.SqlDataReader = GetParameterizedReader(sqlConn, sqlStr, tid)
@@ -589,9 +589,9 @@ Public Class ClassPlanetDataManager
 
             Dim tableName As String = GetTableName(baseTime, EnumTableName.planetdata)
             ' baseTime itself is included here (<=), unlike the top-N queries.
-            Dim sqlStr As String = "SELECT  top 1 " & tableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (Vehicle.TerminalID = @p0) and SystemTime <='" & baseTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' order by systemtime desc "
+            Dim sqlStr As String = "SELECT  top 1 " & tableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (Vehicle.TerminalID = @p0) and SystemTime <='" & ToSqlDateText(baseTime) & "' order by systemtime desc "
             If isHasSpeed Then
-                sqlStr = "SELECT  top 1  " & tableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (Vehicle.TerminalID = @p0) and SystemTime <='" & baseTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and " & tableName & ".speed >10 order by systemtime desc "
+                sqlStr = "SELECT  top 1  " & tableName & ".*, Vehicle.VehicleNO, Vehicle.TerminalID FROM  " & tableName & " INNER JOIN  Vehicle ON " & tableName & ".VehicleSN = Vehicle.VehicleSN WHERE     (Vehicle.TerminalID = @p0) and SystemTime <='" & ToSqlDateText(baseTime) & "' and " & tableName & ".speed >10 order by systemtime desc "
 
             End If
             err = sqlStr

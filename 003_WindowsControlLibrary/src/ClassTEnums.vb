@@ -237,7 +237,7 @@ Public Class ClassTEnumsManager
                     .value & ",'" & _
                     .selected & "'," & _
                     .enumType & ",'" & _
-                    Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
+                    ToSqlDateText(Now) & "')"
                 Return SqlExecuteNonQuery(sqlConn, sqlStr)
             End With
         Catch ex As Exception
@@ -272,7 +272,7 @@ Public Class ClassTEnumsManager
                    "value =" & .value & ", " & _
                    "selected ='" & .selected & "', " & _
                    "enumType =" & .enumType & ", " & _
-                   "createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' where sn=" & t.sn
+                   "createDate ='" & ToSqlDateText(Now) & "' where sn=" & t.sn
                 Return SqlExecuteNonQuery(sqlConn, sqlStr)
             End With
         Catch ex As Exception

@@ -26,7 +26,7 @@ Public Class ClassTangCiLogManager
         Try
             ' Both bounds are exclusive, so a record stamped exactly at st or et is left out.
             ' Results run oldest first.
-            Dim sqlText As String = "select * from tangcilog where (createdate>'" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and createdate<'" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') and orderSn=" & orderSn & " order by createdate asc"
+            Dim sqlText As String = "select * from tangcilog where (createdate>'" & ToSqlDateText(st) & "' and createdate<'" & ToSqlDateText(et) & "') and orderSn=" & orderSn & " order by createdate asc"
 
             Dim rtList As New List(Of ClassTangCiLog)
             Using dr As SqlClient.SqlDataReader = ModuleSql.SqlGetReader(sqlCon, sqlText, "GetTransOrdersByDate")
@@ -61,7 +61,7 @@ Public Class ClassTangCiLogManager
             ' This returns every record of each trip name that logged at least once inside the
             ' window, including that trip's records outside it. If trip A logged at 08:00 and
             ' 12:00 and the window is 11:00 to 13:00, both records come back.
-            Dim sqlText As String = "select * from tangcilog where tcname in  (select distinct tcname from tangcilog where createdate>'" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and createdate<'" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') order by createdate asc"
+            Dim sqlText As String = "select * from tangcilog where tcname in  (select distinct tcname from tangcilog where createdate>'" & ToSqlDateText(st) & "' and createdate<'" & ToSqlDateText(et) & "') order by createdate asc"
 
             Dim rtList As New List(Of ClassTangCiLog)
             Using dr As SqlClient.SqlDataReader = ModuleSql.SqlGetReader(sqlCon, sqlText, "GetTransOrdersByDate")
@@ -432,7 +432,7 @@ Public Class ClassTangCiLogManager
                                     " (vehiclesn, createDate, zoneName, zoneState, zoneSn, mile, oil, temp, voltage, orderName, orderSn, " & _
                                     " tcName, lng, lat, isValid, tcState) " & _
                                     " VALUES  " & _
-                                    " (" & tc.vehiclesn & ",'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & Replace(tc.zoneName, "'", "''") & "'," & zoneState & "," & tc.zoneSn & "," _
+                                    " (" & tc.vehiclesn & ",'" & ToSqlDateText(Now) & "','" & Replace(tc.zoneName, "'", "''") & "'," & zoneState & "," & tc.zoneSn & "," _
                                     & tc.mile.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & tc.oil.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & tc.temp.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & tc.voltage.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & Replace(Trim(tc.OrderName), "'", "''") & "'," & tc.orderSn & ",'" _
                                     & Replace(Trim(tc.tcName), "'", "''") & "'," & tc.lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & tc.lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & tc.isValid & ", " & tc.tcState & ") "
             Return ModuleSql.SqlExecuteNonQuery(sqlConn, sqlText)
@@ -463,7 +463,7 @@ Public Class ClassTangCiLogManager
             ' Every column of row logSn is rewritten, and createDate is reset to Now rather than
             ' kept. An updated record therefore moves to its update time and shifts in the
             ' createDate ranges and orderings used by GetTransOrdersByDate.
-            Dim sqlText As String = "UPDATE    TangCiLog  SET   vehiclesn =" & tc.vehiclesn & ", createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', " _
+            Dim sqlText As String = "UPDATE    TangCiLog  SET   vehiclesn =" & tc.vehiclesn & ", createDate ='" & ToSqlDateText(Now) & "', " _
                                     & "zoneName ='" & Replace(tc.zoneName, "'", "''") & "', zoneState =" & zoneState & ", zoneSn =" & tc.zoneSn & ", " _
                                     & "mile =" & tc.mile.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", oil =" & tc.oil.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", temp =" & tc.temp.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", voltage =" & tc.voltage.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " _
                                     & "orderName='" & Replace(Trim(tc.OrderName), "'", "''") & "', orderSn= " & tc.orderSn & ",isValid= " & tc.isValid _

@@ -567,7 +567,7 @@ Public Class ClassTangCiSetManager
                 "INSERT INTO TangCiSet " _
                     & "    (vsn, orderSn, createDate, centersn, tcState, isAlwaysEnable, tcName) " _
                     & " VALUES " _
-                    & "    (" & .vsn & "," & .orderSn & ",'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'," & .centersn & ", " & CByte(.tcState) & ", '" & .isAlwaysEnable & "','" & Replace(Trim(.tcName), "'", "''") & "')"
+                    & "    (" & .vsn & "," & .orderSn & ",'" & ToSqlDateText(Now) & "'," & .centersn & ", " & CByte(.tcState) & ", '" & .isAlwaysEnable & "','" & Replace(Trim(.tcName), "'", "''") & "')"
                 Return SqlExecuteNonQuery(sqlConn, q)
             End With
         Catch ex As Exception
@@ -596,7 +596,7 @@ Public Class ClassTangCiSetManager
                 ' in t replaces the stored value.
                 Dim q As String = _
                 "UPDATE    TangCiSet " _
-                    & " SET vsn =" & .vsn & ", orderSn =" & .orderSn & ", createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', centersn =" & .centersn & ", tcState=" & CByte(.tcState) & ", isAlwaysEnable='" & .isAlwaysEnable & "',tcName='" & Replace(Trim(.tcName), "'", "''") & "' where tcSN=" & .tcSN
+                    & " SET vsn =" & .vsn & ", orderSn =" & .orderSn & ", createDate ='" & ToSqlDateText(Now) & "', centersn =" & .centersn & ", tcState=" & CByte(.tcState) & ", isAlwaysEnable='" & .isAlwaysEnable & "',tcName='" & Replace(Trim(.tcName), "'", "''") & "' where tcSN=" & .tcSN
                 Return SqlExecuteNonQuery(sqlConn, q)
             End With
         Catch ex As Exception

@@ -525,7 +525,7 @@ Public Class ClassTaxiCallMsgManager
     Public Function GetListByCallType(ByVal sqlConn As SqlConnection, ByVal callType As Integer, ByVal startTime As Date, ByVal endTime As Date) As List(Of ClassTaxiCallMsg)
         Try
             ' Both bounds are inclusive, so a record created exactly at endTime is returned.
-            Dim sqlstr1 As String = "select * from taxiCallMsg where callType=" & callType & " and createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "' and createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "'"
+            Dim sqlstr1 As String = "select * from taxiCallMsg where callType=" & callType & " and createDate>='" & ToSqlDateText(startTime) & "' and createDate<='" & ToSqlDateText(endTime) & "'"
             Dim x As List(Of ClassTaxiCallMsg) = New List(Of ClassTaxiCallMsg)
             Using sqlRead As SqlDataReader = SqlGetReader(sqlConn, sqlstr1, "GetListByCallType")
                 Dim t As ClassTaxiCallMsg
@@ -557,7 +557,7 @@ Public Class ClassTaxiCallMsgManager
     Public Function GetListByCallSrc(ByVal sqlConn As SqlConnection, ByVal callSrc As EnumAccessDeviceType, ByVal startTime As Date, ByVal endTime As Date, ByVal companyID As String) As List(Of ClassTaxiCallMsg)
         Try
             ' companyID is always part of the filter, whatever callSrc is.
-            Dim sqlstr1 As String = "select * from taxiCallMsg where createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "' and createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "' and companyID='" & SqlText(companyID) & "'"
+            Dim sqlstr1 As String = "select * from taxiCallMsg where createDate>='" & ToSqlDateText(startTime) & "' and createDate<='" & ToSqlDateText(endTime) & "' and companyID='" & SqlText(companyID) & "'"
             ' 所有 adds no callsrc condition, so every source is returned. Any other member filters
             ' on its value converted by CByte. A value outside 0 to 255 makes CByte throw
             ' OverflowException; that is logged and Nothing is returned.
@@ -635,7 +635,7 @@ Public Class ClassTaxiCallMsgManager
     Public Function GetListByCallPhone(ByVal sqlconn As SqlConnection, ByVal callPhone As String, ByVal startTime As Date, ByVal endTime As Date) As List(Of ClassTaxiCallMsg)
         Try
             ' The result is ordered newest createDate first. The overload above applies no order.
-            Dim sqlstr1 As String = "select * from taxiCallMsg where callPhone='" & SqlText(callPhone) & "' and createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "' and createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "' order by createDate desc"
+            Dim sqlstr1 As String = "select * from taxiCallMsg where callPhone='" & SqlText(callPhone) & "' and createDate>='" & ToSqlDateText(startTime) & "' and createDate<='" & ToSqlDateText(endTime) & "' order by createDate desc"
             Dim x As List(Of ClassTaxiCallMsg) = New List(Of ClassTaxiCallMsg)
             Using sqlRead As SqlDataReader = SqlGetReader(sqlconn, sqlstr1, "GetListByCallPhone")
                 Dim t As ClassTaxiCallMsg
@@ -735,8 +735,8 @@ Public Class ClassTaxiCallMsgManager
                      "callPhone ='" & SqlText(Trim(.callPhone)) & "', " & _
                      "callContent ='" & SqlText(Trim(.callContent)) & "', " & _
                      "callType =" & .callType & ", " & _
-                     "callDate ='" & .callDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "', " & _
-                     "createDate ='" & .createDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "', " & _
+                     "callDate ='" & ToSqlDateText(.callDate) & "', " & _
+                     "createDate ='" & ToSqlDateText(.createDate) & "', " & _
                      "callSrc =" & .callSrc & ", " & _
                      "callLng =" & Convert.ToString(.callLng, CultureInfo.InvariantCulture) & ", " & _
                      "callLat =" & Convert.ToString(.callLat, CultureInfo.InvariantCulture) & ", " & _
@@ -778,7 +778,7 @@ Public Class ClassTaxiCallMsgManager
             Dim sqlCmd As String = "UPDATE    taxiCallMsg " & _
                             " SET callID=" & callID & "," & _
                             "depAddr='" & SqlText(Trim(depAddr)) & "'," & _
-                            "createDate='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "'" & _
+                            "createDate='" & ToSqlDateText(Now) & "'" & _
                             " where  sn=" & sn
             Return SqlExecuteNonQuery(sqlConn, sqlCmd)
         Catch ex As Exception
@@ -814,7 +814,7 @@ Public Class ClassTaxiCallMsgManager
             ' is written as its numeric value, and companyId is overwritten along with the result.
             Dim sqlCmd As String = "UPDATE    taxiCallMsg " & _
                            " SET  isAcked=" & isAcked & "," & _
-                           "ackDate='" & ackDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "'," & _
+                           "ackDate='" & ToSqlDateText(ackDate) & "'," & _
                            "companyId='" & SqlText(companyId) & "'" & _
                            " where  callID=" & callID & " and callPhone='" & SqlText(callPhone) & "'"
             Return SqlExecuteNonQuery(sqlConn, sqlCmd)
@@ -841,7 +841,7 @@ Public Class ClassTaxiCallMsgManager
             ' unchanged.
             Dim sqlCmd As String = "UPDATE    taxiCallMsg " & _
                            " SET  isAcked=" & isAcked & "," & _
-                           "ackDate='" & ackDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", CultureInfo.InvariantCulture) & "'" & _
+                           "ackDate='" & ToSqlDateText(ackDate) & "'" & _
                            " where  sn=" & sn
             Return SqlExecuteNonQuery(sqlConn, sqlCmd)
         Catch ex As Exception

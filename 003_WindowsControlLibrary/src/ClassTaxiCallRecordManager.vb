@@ -210,7 +210,7 @@ Public Class ClassTaxiCallRecordManager
         Try
             ' BETWEEN includes both ends, so a row created exactly at endTime is returned. Both
             ' times are sent as text in the ISO 8601 date format.
-            commandText = "select * from taxiCallRecord where centersn=" & centersn & " and createDate between '" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "' and '" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "'"
+            commandText = "select * from taxiCallRecord where centersn=" & centersn & " and createDate between '" & ToSqlDateText(startTime) & "' and '" & ToSqlDateText(endTime) & "'"
             Return GetListCommon(sqlConn, commandText)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassTaxiCallRecordManager_GGetListByCentersnDate")

@@ -114,13 +114,13 @@ Public Class ClassTaxiDriverAckInfoManager
             ' SQL Server then returns the whole string.
             Dim sqlstr As String = "SELECT     TaxiDriverAckInfo.*  FROM         _Grouping INNER JOIN " & _
                                    " Vehicle ON _Grouping.VehicleSN = Vehicle.VehicleSN INNER JOIN " & _
-                                   " TaxiDriverAckInfo ON Vehicle.TerminalID = SUBSTRING( TaxiDriverAckInfo.ackTid,LEN(TaxiDriverAckInfo.ackTid)-11,12)  where _Grouping.CenterSN=" & csn & " and createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and callsrc=" & cs & " order by ackVno,createDate "
+                                   " TaxiDriverAckInfo ON Vehicle.TerminalID = SUBSTRING( TaxiDriverAckInfo.ackTid,LEN(TaxiDriverAckInfo.ackTid)-11,12)  where _Grouping.CenterSN=" & csn & " and createDate>='" & ToSqlDateText(startTime) & "' and createDate<='" & ToSqlDateText(endTime) & "' and callsrc=" & cs & " order by ackVno,createDate "
             ' 所有 means every call source. The whole query is replaced by one without the callsrc
             ' condition, keeping the same join and ordering.
             If callSrc = EnumAccessDeviceType.所有 Then
                 sqlstr = "SELECT     TaxiDriverAckInfo.*  FROM         _Grouping INNER JOIN " & _
                          " Vehicle ON _Grouping.VehicleSN = Vehicle.VehicleSN INNER JOIN " & _
-                         " TaxiDriverAckInfo ON Vehicle.TerminalID = SUBSTRING( TaxiDriverAckInfo.ackTid,LEN(TaxiDriverAckInfo.ackTid)-11,12)  where _Grouping.CenterSN=" & csn & " and createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'  order by ackVno,createDate "
+                         " TaxiDriverAckInfo ON Vehicle.TerminalID = SUBSTRING( TaxiDriverAckInfo.ackTid,LEN(TaxiDriverAckInfo.ackTid)-11,12)  where _Grouping.CenterSN=" & csn & " and createDate>='" & ToSqlDateText(startTime) & "' and createDate<='" & ToSqlDateText(endTime) & "'  order by ackVno,createDate "
             End If
 
             Using r As SqlDataReader = SqlGetReader(sqlConn, sqlstr, "GetAckInfoByCsnDateCallType")
@@ -158,7 +158,7 @@ Public Class ClassTaxiDriverAckInfoManager
         Try
             Dim sqlstr As String = "SELECT     TaxiDriverAckInfo.*  FROM         _Grouping INNER JOIN " & _
                                     " Vehicle ON _Grouping.VehicleSN = Vehicle.VehicleSN INNER JOIN " & _
-                                    " TaxiDriverAckInfo ON Vehicle.TerminalID = SUBSTRING( TaxiDriverAckInfo.ackTid,LEN(TaxiDriverAckInfo.ackTid)-11,12)  where  createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'  and _Grouping.CenterSN in "
+                                    " TaxiDriverAckInfo ON Vehicle.TerminalID = SUBSTRING( TaxiDriverAckInfo.ackTid,LEN(TaxiDriverAckInfo.ackTid)-11,12)  where  createDate>='" & ToSqlDateText(startTime) & "' and createDate<='" & ToSqlDateText(endTime) & "'  and _Grouping.CenterSN in "
             Dim ufmanager As New ClassUserInfoManager
             ' The IN list is built from the CenterSN of every user returned for csn. If none is
             ' returned, the text ends in "()", the query fails, and the method logs the error and
@@ -296,7 +296,7 @@ Public Class ClassTaxiDriverAckInfoManager
         Try
             Dim sqlstr As String = "SELECT     TaxiDriverAckInfo.*  FROM         _Grouping INNER JOIN " & _
                                    " Vehicle ON _Grouping.VehicleSN = Vehicle.VehicleSN INNER JOIN " & _
-                                   " TaxiDriverAckInfo ON Vehicle.TerminalID = SUBSTRING( TaxiDriverAckInfo.ackTid,LEN(TaxiDriverAckInfo.ackTid)-11,12)  where  createDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and createDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'  and _Grouping.CenterSN in "
+                                   " TaxiDriverAckInfo ON Vehicle.TerminalID = SUBSTRING( TaxiDriverAckInfo.ackTid,LEN(TaxiDriverAckInfo.ackTid)-11,12)  where  createDate>='" & ToSqlDateText(startTime) & "' and createDate<='" & ToSqlDateText(endTime) & "'  and _Grouping.CenterSN in "
             Dim ufmanager As New ClassUserInfoManager
             ' The same CenterSN list is built here, with the same outcome when no user comes back.
             Dim ul As List(Of ClassUserInfo) = ufmanager.GetAllUserinfoListInCentersn(sqlConn, csn, False)
@@ -528,7 +528,7 @@ Public Class ClassTaxiDriverAckInfoManager
         Try
             ' Both bounds here are exclusive, unlike the inclusive ranges in the report queries. A
             ' record created exactly at startTime or endTime is not returned.
-            Dim sqlstr As String = "select * from TaxiDriverAckInfo where ackTid=@tid and createDate>'" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and createDate<'" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            Dim sqlstr As String = "select * from TaxiDriverAckInfo where ackTid=@tid and createDate>'" & ToSqlDateText(startTime) & "' and createDate<'" & ToSqlDateText(endTime) & "'"
 
             Using cmd As New SqlCommand(sqlstr, sqlConn)
                 cmd.Parameters.AddWithValue("@tid", If(tid, ""))
@@ -606,7 +606,7 @@ Public Class ClassTaxiDriverAckInfoManager
                 Dim sqlstr As String = "INSERT INTO TaxiDriverAckInfo (ackTid, ackVno, ackDriverPhone, callId, companyID, " & _
                       "createDate, callPhoneNum, callSrc, ackLng, ackLat)" & _
                       "VALUES (@ackTid,@ackVno,@ackDriverPhone," & _
-                      .callId & ",@companyID,'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', @callPhoneNum," & _
+                      .callId & ",@companyID,'" & ToSqlDateText(Now) & "', @callPhoneNum," & _
                       .callSrc & "," & .ackLng.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .ackLat.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
                 Using cmd As New SqlCommand(sqlstr, sqlConn)
                     ' Nothing is replaced by an empty string because a parameter whose value is

@@ -245,7 +245,7 @@ Public Class ClassTaxiFeeSetManager
                 Dim sql = "INSERT INTO TaxiFeeSet " & _
                 " (terminalid, vehicleNo, feeSetJsonStr, createDate, updateDate, oprMan, isAcked) " & _
                 " VALUES     " & _
-                "('" & Replace(Trim(.terminalid), "'", "''") & "','" & Replace(Trim(.vehicleNo), "'", "''") & "','" & Replace(Trim(.feeSetJsonStr), "'", "''") & "','" & Now().ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & Now().ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & Replace(Trim(.oprMan), "'", "''") & "','" & Trim(CStr(.isAcked)) & "')"
+                "('" & Replace(Trim(.terminalid), "'", "''") & "','" & Replace(Trim(.vehicleNo), "'", "''") & "','" & Replace(Trim(.feeSetJsonStr), "'", "''") & "','" & ToSqlDateText(Now()) & "','" & ToSqlDateText(Now()) & "','" & Replace(Trim(.oprMan), "'", "''") & "','" & Trim(CStr(.isAcked)) & "')"
 
                 Dim reVal As Integer = ModuleSql.SqlExecuteNonQuery(sqlConn, sql)
                 Return reVal
@@ -283,7 +283,7 @@ Public Class ClassTaxiFeeSetManager
                 ' stores it trimmed.
                 Dim sql = "UPDATE   " & _
                 " TaxiFeeSet " & _
-                " SET feeSetJsonStr ='" & Replace(Trim(t.feeSetJsonStr), "'", "''") & "', updateDate ='" & Now().ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', oprMan ='" & Replace(.oprMan, "'", "''") & "' where terminalid='" & Replace(t.terminalid, "'", "''") & "'"
+                " SET feeSetJsonStr ='" & Replace(Trim(t.feeSetJsonStr), "'", "''") & "', updateDate ='" & ToSqlDateText(Now()) & "', oprMan ='" & Replace(.oprMan, "'", "''") & "' where terminalid='" & Replace(t.terminalid, "'", "''") & "'"
 
                 Dim reVal As Integer = ModuleSql.SqlExecuteNonQuery(sqlConn, sql)
                 Return reVal

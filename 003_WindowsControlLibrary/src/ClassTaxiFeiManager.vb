@@ -308,7 +308,7 @@ Public Class ClassTaxiFeiManager
         Try
 
             With t
-                Dim sqlstr As String = "INSERT INTO TaxiFei " & " (TID, companyId, yuE, operateUser, oprDate, oprIp) " & "  VALUES " & " ('" & Replace(Trim(.tid), "'", "''") & "','" & Replace(Trim(.companyId), "'", "''") & "'," & .yuE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & Replace(Trim(.operateUser), "'", "''") & "','" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & Replace(Trim(.oprIp), "'", "''") & "')"
+                Dim sqlstr As String = "INSERT INTO TaxiFei " & " (TID, companyId, yuE, operateUser, oprDate, oprIp) " & "  VALUES " & " ('" & Replace(Trim(.tid), "'", "''") & "','" & Replace(Trim(.companyId), "'", "''") & "'," & .yuE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & Replace(Trim(.operateUser), "'", "''") & "','" & ToSqlDateText(Now) & "','" & Replace(Trim(.oprIp), "'", "''") & "')"
                 Return SqlExecuteNonQuery(sqlConn, sqlstr)
             End With
         Catch ex As Exception
@@ -361,7 +361,7 @@ Public Class ClassTaxiFeiManager
     Public Function Update(ByVal sqlConn As SqlConnection, ByVal t As ClassTaxiFei) As Integer Implements InterfaceSqlCommon(Of ClassTaxiFei).Update
         Try
             With t
-                Dim sqlstr As String = "UPDATE    TaxiFei  SET  yuE =" & .yuE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", operateUser ='" & Replace(Trim(t.operateUser), "'", "''") & "', oprDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', oprIp ='" & Replace(Trim(.oprIp), "'", "''") & "' ,companyid='" & Replace(t.companyId, "'", "''") & "' where tid='" & Replace(Trim(.tid), "'", "''") & "'"
+                Dim sqlstr As String = "UPDATE    TaxiFei  SET  yuE =" & .yuE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", operateUser ='" & Replace(Trim(t.operateUser), "'", "''") & "', oprDate ='" & ToSqlDateText(Now) & "', oprIp ='" & Replace(Trim(.oprIp), "'", "''") & "' ,companyid='" & Replace(t.companyId, "'", "''") & "' where tid='" & Replace(Trim(.tid), "'", "''") & "'"
                 Return SqlExecuteNonQuery(sqlConn, sqlstr)
             End With
         Catch ex As Exception

@@ -86,7 +86,7 @@ Public Class ClassTaxiFeiRecordManager
                         " FROM         _Grouping INNER JOIN " & _
                          "  Vehicle ON _Grouping.VehicleSN = Vehicle.VehicleSN INNER JOIN " & _
                          "  TaxiFeiRecord ON Vehicle.TerminalID = TaxiFeiRecord.TID " & _
- " WHERE     (_Grouping.CenterSN = " & centersn & ") and (oprDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and oprDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
+ " WHERE     (_Grouping.CenterSN = " & centersn & ") and (oprDate>='" & ToSqlDateText(startTime) & "' and oprDate<='" & ToSqlDateText(endTime) & "')"
             Dim ftbyte As Byte = ft
             ' Only 充值 and 扣费 add a feiType filter. 所有, and any other value, return records of
             ' every type.
@@ -158,7 +158,7 @@ Public Class ClassTaxiFeiRecordManager
                         " FROM         _Grouping INNER JOIN " & _
                          "  Vehicle ON _Grouping.VehicleSN = Vehicle.VehicleSN INNER JOIN " & _
                          "  TaxiFeiRecord ON Vehicle.TerminalID = TaxiFeiRecord.TID " & _
-                         " WHERE     (_Grouping.CenterSN = " & centersn & ") and (oprDate>='" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and oprDate<='" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
+                         " WHERE     (_Grouping.CenterSN = " & centersn & ") and (oprDate>='" & ToSqlDateText(startTime) & "' and oprDate<='" & ToSqlDateText(endTime) & "')"
             Dim ftbyte As Byte = EnumTaxiFeiType.充值
             sqlStr &= " and TaxiFeiRecord.feiType=" & ftbyte
             Dim lst1 As New List(Of ClassTaxiFeiRecord)
@@ -304,7 +304,7 @@ Public Class ClassTaxiFeiRecordManager
 			With t
                 Dim sqlstr As String = "INSERT INTO TaxiFeiRecord " & _
                      " (TID, companyId, yuE, operateUser, oprDate, oprIp, fei, feiType, addr, callID) " & _
-                     " VALUES     (@tid,@companyId," & .yuE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",@operateUser,'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "',@oprIp," & .fei.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .feiType & ",@addr," & .callID & ")"
+                     " VALUES     (@tid,@companyId," & .yuE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",@operateUser,'" & ToSqlDateText(Now) & "',@oprIp," & .fei.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .feiType & ",@addr," & .callID & ")"
                 Using cmd As New SqlCommand(sqlstr, sqlConn)
                     cmd.Parameters.AddWithValue("@tid", Trim(.tid))
                     cmd.Parameters.AddWithValue("@companyId", Trim(.companyId))

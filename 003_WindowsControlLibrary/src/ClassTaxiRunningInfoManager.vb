@@ -24,7 +24,7 @@ Public Class ClassTaxiRunningInfoManager
                              tableName & ".*  FROM " & tableName & " INNER JOIN " & _
                              " taxiCallUserinfo AS taxiCallUserinfo_1 ON " & tableName & ".vehicleNo = taxiCallUserinfo_1.vno INNER JOIN " & _
                              " taxiCallUserinfo ON  " & tableName & ".zhiGeZheng = taxiCallUserinfo.phone " & _
-                            " WHERE     ( " & tableName & ".beginDate >= '" & beginDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND ( " & tableName & ".beginDate <= '" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND ( " & tableName & ".terminalID = '" & Replace(tid, "'", "''") & "') " & _
+                            " WHERE     ( " & tableName & ".beginDate >= '" & ToSqlDateText(beginDate) & "') AND ( " & tableName & ".beginDate <= '" & ToSqlDateText(endDate) & "') AND ( " & tableName & ".terminalID = '" & Replace(tid, "'", "''") & "') " & _
  " ORDER BY  " & tableName & ".vehicleNo,  " & tableName & ".beginDate"
                 Using r As SqlClient.SqlDataReader = SqlGetReader(sqlConn, sqlstr, "ClassTaxiRunningInfoManager_GetListByDateForWangYue")
                     While r.Read
@@ -65,7 +65,7 @@ Public Class ClassTaxiRunningInfoManager
             Dim lst As New List(Of ClassTaxiRunningInfo)
             For Each item As DateInMonth In lstDateInMonth
                 Dim tableName As String = GetTableName(item.StartDate, EnumTableName.TaxiRunningInfo)
-                Dim sqlstr As String = "select * from " & tableName & " where (beginDate > '" & item.StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND (beginDate < '" & item.EndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND (terminalID = '" & Replace(tid, "'", "''") & "') order by vehicleno asc ,begindate asc"
+                Dim sqlstr As String = "select * from " & tableName & " where (beginDate > '" & ToSqlDateText(item.StartDate) & "') AND (beginDate < '" & ToSqlDateText(item.EndDate) & "') AND (terminalID = '" & Replace(tid, "'", "''") & "') order by vehicleno asc ,begindate asc"
                 Using r As SqlClient.SqlDataReader = SqlGetReader(sqlConn, sqlstr, "ClassTaxiRunningInfoManager_GetListByDate")
                     While r.Read
                         Dim t As ClassTaxiRunningInfo = GetClassFromReader(r)
@@ -98,7 +98,7 @@ Public Class ClassTaxiRunningInfoManager
     Public Function GetClass(ByVal sqlConn As SqlClient.SqlConnection, ByVal dianZhaoID As UInt32, ByVal zhiGeZheng As String, ByVal beginDate As Date, ByVal endDate As Date, ByVal yingYunZheng As String, ByVal yingYunID As Integer) As ClassTaxiRunningInfo
         Try
             Dim tableName As String = GetTableName(beginDate, EnumTableName.TaxiRunningInfo)
-            Dim sqlstr As String = "select * from " & tableName & " where (beginDate >= '" & beginDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND (beginDate <= '" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND (zhiGeZheng = '" & Replace(zhiGeZheng, "'", "''") & _
+            Dim sqlstr As String = "select * from " & tableName & " where (beginDate >= '" & ToSqlDateText(beginDate) & "') AND (beginDate <= '" & ToSqlDateText(endDate) & "') AND (zhiGeZheng = '" & Replace(zhiGeZheng, "'", "''") & _
              "') and dianZhaoID=" & dianZhaoID & " and yingYunZheng='" & Replace(yingYunZheng, "'", "''") & "' and yingYunID=" & yingYunID
             Using r As SqlClient.SqlDataReader = SqlGetReader(sqlConn, sqlstr, "ClassTaxiRunningInfoManager_ GetClass1")
                 While r.Read
@@ -127,7 +127,7 @@ Public Class ClassTaxiRunningInfoManager
     Public Function Update(ByVal sqlConn As SqlClient.SqlConnection, ByVal dianZhaoID As UInt32, ByVal zhiGeZheng As String, ByVal beginDate As Date, ByVal endDate As Date, ByVal yingYunZheng As String, ByVal yingYunID As Integer, ByVal pingJia As EnumPingJiaQi) As Integer
         Try
             Dim tableName As String = GetTableName(beginDate, EnumTableName.TaxiRunningInfo)
-            Dim sqlstr As String = "update " & tableName & " set pingjia=" & pingJia & " where (beginDate >= '" & beginDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND (beginDate <= '" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND (zhiGeZheng = '" & Replace(zhiGeZheng, "'", "''") & _
+            Dim sqlstr As String = "update " & tableName & " set pingjia=" & pingJia & " where (beginDate >= '" & ToSqlDateText(beginDate) & "') AND (beginDate <= '" & ToSqlDateText(endDate) & "') AND (zhiGeZheng = '" & Replace(zhiGeZheng, "'", "''") & _
              "') and dianZhaoID=" & dianZhaoID & " and yingYunZheng='" & Replace(yingYunZheng, "'", "''") & "' and yingYunID=" & yingYunID
             Return SqlExecuteNonQuery(sqlConn, sqlstr)
         Catch ex As Exception
@@ -156,7 +156,7 @@ Public Class ClassTaxiRunningInfoManager
             GetMonthStr(startDate, endDate, lstDateInMonth)
             For Each item As DateInMonth In lstDateInMonth
                 Dim tableName As String = GetTableName(item.StartDate, EnumTableName.TaxiRunningInfo)
-                Dim sqlstr As String = "select * from " & tableName & " where (beginDate > '" & item.StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND (beginDate < '" & item.EndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND (zhiGeZheng = '" & Replace(zhiGeZheng, "'", "''") & _
+                Dim sqlstr As String = "select * from " & tableName & " where (beginDate > '" & ToSqlDateText(item.StartDate) & "') AND (beginDate < '" & ToSqlDateText(item.EndDate) & "') AND (zhiGeZheng = '" & Replace(zhiGeZheng, "'", "''") & _
                     "') and dianZhaoID=" & dianZhaoID & " and yingYunID=" & yingYunID
                 Using r As SqlClient.SqlDataReader = SqlGetReader(sqlConn, sqlstr, "ClassTaxiRunningInfoManager_ GetClass")
                     While r.Read
@@ -226,8 +226,8 @@ Public Class ClassTaxiRunningInfoManager
                 Dim sqlstr As String = "INSERT INTO " & tableName & _
                     " (terminalID, startLng, startLat, endLng, endLat, yingYunID, pingJiaID, pingJia, dianZhaoID, vehicleNo, yingYunZheng, zhiGeZheng, beginDate, endDate, "
                 sqlstr = sqlstr & " countDistance, loadOffDistance, extendFei, weiTimeSecond, tradeFei, currentCarNumber, tradeType, createDate) VALUES ('" & _
-                    Replace(.terminalID, "'", "''") & "'," & Convert.ToString(.startLng, Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(.startLat, Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(.endLng, Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(.endLat, Globalization.CultureInfo.InvariantCulture) & "," & .yingYunID & "," & .pingJiaID & "," & .pingJia & "," & .dianZhaoID & ",'" & Replace(.vehicleNo, "'", "''") & "','" & Replace(.yingYunZheng, "'", "''") & "','" & Replace(.zhiGeZheng, "'", "''") & "','" & .beginDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "','" & .endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "',"
-                sqlstr = sqlstr & Convert.ToString(.countDistance, Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(.loadOffDistance, Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(.extendFei, Globalization.CultureInfo.InvariantCulture) & "," & .weiTimeSecond & "," & Convert.ToString(.tradeFei, Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(.currentCarNumber, Globalization.CultureInfo.InvariantCulture) & "," & .tradeType & ",'" & .createDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "')"
+                    Replace(.terminalID, "'", "''") & "'," & Convert.ToString(.startLng, Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(.startLat, Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(.endLng, Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(.endLat, Globalization.CultureInfo.InvariantCulture) & "," & .yingYunID & "," & .pingJiaID & "," & .pingJia & "," & .dianZhaoID & ",'" & Replace(.vehicleNo, "'", "''") & "','" & Replace(.yingYunZheng, "'", "''") & "','" & Replace(.zhiGeZheng, "'", "''") & "','" & ToSqlDateText(.beginDate) & "','" & ToSqlDateText(.endDate) & "',"
+                sqlstr = sqlstr & Convert.ToString(.countDistance, Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(.loadOffDistance, Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(.extendFei, Globalization.CultureInfo.InvariantCulture) & "," & .weiTimeSecond & "," & Convert.ToString(.tradeFei, Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(.currentCarNumber, Globalization.CultureInfo.InvariantCulture) & "," & .tradeType & ",'" & ToSqlDateText(.createDate) & "')"
                 Return SqlExecuteNonQuery(sqlConn, sqlstr)
             End With
         Catch ex As Exception

@@ -99,7 +99,7 @@ Public Class ClassTaxiVoiceCallRecordManger
 
             ' The dates become invariant ISO 8601 text. Both bounds are strict, so a
             ' call exactly at st or et is left out.
-            sql += " where TaxiVoiceCallMsg.callDate>'" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and TaxiVoiceCallMsg.callDate<'" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'  " & _
+            sql += " where TaxiVoiceCallMsg.callDate>'" & ToSqlDateText(st) & "' and TaxiVoiceCallMsg.callDate<'" & ToSqlDateText(et) & "'  " & _
                    t & "  and (_Grouping.CenterSN = " & csn & ") "
 
             If Not c Is Nothing Then
@@ -175,7 +175,7 @@ Public Class ClassTaxiVoiceCallRecordManger
 
             ' Sorted by plate first, so each vehicle's calls stay together with the newest first.
             ' The plate is a substring match on the trimmed vno.
-            sql += " where TaxiVoiceCallMsg.callDate>'" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and TaxiVoiceCallMsg.callDate<'" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and TaxiCallAckSms.ackVno like '%" & Replace(Trim(vno), "'", "''") & "%' " & _
+            sql += " where TaxiVoiceCallMsg.callDate>'" & ToSqlDateText(st) & "' and TaxiVoiceCallMsg.callDate<'" & ToSqlDateText(et) & "' and TaxiCallAckSms.ackVno like '%" & Replace(Trim(vno), "'", "''") & "%' " & _
                    " and (_Grouping.CenterSN = " & csn & ") order by TaxiCallAckSms.ackVno asc,TaxiVoiceCallMsg.callDate desc"
 
             Using r As SqlDataReader = ModuleSql.SqlGetReader(sqlConn, sql, "GetRecordListByDateAckDriverVno")
@@ -239,7 +239,7 @@ Public Class ClassTaxiVoiceCallRecordManger
                   " Vehicle.TerminalID =right( TaxiCallAckSms.ackTid,12) "
             ' There is no order by here, so rows come back in whatever order the server returns
             ' them.
-            sql += " where TaxiVoiceCallMsg.callDate>'" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and TaxiVoiceCallMsg.callDate<'" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and TaxiVoiceCallMsg.callPhone like '%" & Replace(Trim(callPhone), "'", "''") & "%' and (_Grouping.CenterSN = " & csn & ")"
+            sql += " where TaxiVoiceCallMsg.callDate>'" & ToSqlDateText(st) & "' and TaxiVoiceCallMsg.callDate<'" & ToSqlDateText(et) & "' and TaxiVoiceCallMsg.callPhone like '%" & Replace(Trim(callPhone), "'", "''") & "%' and (_Grouping.CenterSN = " & csn & ")"
             Using r As SqlDataReader = ModuleSql.SqlGetReader(sqlConn, sql, "GetRecordListByDateCallPhone")
                 Dim ml As New List(Of ClassTaxiVoiceCallRecord)
                 Dim m As ClassTaxiVoiceCallRecord
@@ -299,7 +299,7 @@ Public Class ClassTaxiVoiceCallRecordManger
                 " TaxiCallAckSms ON TaxiVoiceCallMsg.callID = TaxiCallAckSms.callId AND TaxiVoiceCallMsg.callPhone = TaxiCallAckSms.callPhone ON  " & _
                 " Vehicle.TerminalID =right( TaxiCallAckSms.ackTid,12) "
 
-            sql += " where callDate>'" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and callDate<'" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and (_Grouping.CenterSN = " & csn & ")"
+            sql += " where callDate>'" & ToSqlDateText(st) & "' and callDate<'" & ToSqlDateText(et) & "' and (_Grouping.CenterSN = " & csn & ")"
             Using r As SqlDataReader = ModuleSql.SqlGetReader(sqlConn, sql, "GetRecordListByDate")
 
                 Dim ml As New List(Of ClassTaxiVoiceCallRecord)
@@ -355,7 +355,7 @@ Public Class ClassTaxiVoiceCallRecordManger
 
             ' One tid, matched as a substring of ackTid. Unlike the list version, no company
             ' filter is applied.
-            sql += " where callDate>'" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and callDate<'" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and (_Grouping.CenterSN = " & csn & ") and TaxiCallAckSms.ackTid like '%" & Replace(tid, "'", "''") & "%'"
+            sql += " where callDate>'" & ToSqlDateText(st) & "' and callDate<'" & ToSqlDateText(et) & "' and (_Grouping.CenterSN = " & csn & ") and TaxiCallAckSms.ackTid like '%" & Replace(tid, "'", "''") & "%'"
             Using r As SqlDataReader = ModuleSql.SqlGetReader(sqlConn, sql, "GetRecordListByDate")
 
                 sqlCmd = sql

@@ -67,7 +67,7 @@ Public Class ClassTaxiVoiceDatabaseManager
             ' the range, bounds included.
             cmdStr = " SELECT     voicen.* ,Vehicle.vehicleno FROM  " & tableName &
                 " as voicen INNER JOIN  UserInfo  ON UserInfo.ContactUser = voicen.userID INNER JOIN  Vehicle ON right( voicen.tid,12) = Vehicle.TerminalID " &
-                " WHERE  (UserInfo.Centersn = " & csn & ")  and ((startTime between '" & startTime.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and '" & endTime.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' ) or (endTime between '" & startTime.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and '" & endTime.ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'))"
+                " WHERE  (UserInfo.Centersn = " & csn & ")  and ((startTime between '" & ToSqlDateText(startTime) & "' and '" & ToSqlDateText(endTime) & "' ) or (endTime between '" & ToSqlDateText(startTime) & "' and '" & ToSqlDateText(endTime) & "'))"
 
             Using r As SqlDataReader = ModuleSql.SqlGetReader(sqlConn, cmdStr, "GetVoiceListByCsnTime")
                 ' sqlCmd is set only once the reader has opened; if that fails, the caller's

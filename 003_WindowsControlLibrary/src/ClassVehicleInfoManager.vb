@@ -122,8 +122,8 @@ Imports System.Data.SqlClient
                         "                      FROM          TaxiVoiceCallMsg INNER JOIN " &
                         "                                             TaxiDriverAckInfo ON TaxiVoiceCallMsg.callPhone = TaxiDriverAckInfo.callPhoneNum AND TaxiVoiceCallMsg.callID = TaxiDriverAckInfo.callId AND  " &
                         "                              TaxiVoiceCallMsg.companyID = TaxiDriverAckInfo.companyID " &
-                        "                      WHERE      (TaxiVoiceCallMsg.companyID = '" & SqlEscape(companyId) & "') AND (TaxiVoiceCallMsg.callDate >= '" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND " &
-                        "                              (TaxiVoiceCallMsg.callDate <= '" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND (TaxiVoiceCallMsg.callSrc = 1) AND (TaxiVoiceCallMsg.isAcked = 1)) AS p INNER JOIN " &
+                        "                      WHERE      (TaxiVoiceCallMsg.companyID = '" & SqlEscape(companyId) & "') AND (TaxiVoiceCallMsg.callDate >= '" & ToSqlDateText(startTime) & "') AND " &
+                        "                              (TaxiVoiceCallMsg.callDate <= '" & ToSqlDateText(endTime) & "') AND (TaxiVoiceCallMsg.callSrc = 1) AND (TaxiVoiceCallMsg.isAcked = 1)) AS p INNER JOIN " &
                          "                      Vehicle ON right(p.tid,12) = Vehicle.TerminalID " &
                           "WHERE     (p.tid NOT IN " &
                                            "(SELECT DISTINCT TaxiDriverAckInfo_1.ackTid AS tid " &
@@ -131,7 +131,7 @@ Imports System.Data.SqlClient
                                            "                                                      Vehicle AS Vehicle_1 ON _Grouping.VehicleSN = Vehicle_1.VehicleSN INNER JOIN " &
                                            "                                                      TaxiDriverAckInfo AS TaxiDriverAckInfo_1 ON Vehicle_1.TerminalID = SUBSTRING(TaxiDriverAckInfo_1.ackTid,  " &
                                            "                                                       LEN(TaxiDriverAckInfo_1.ackTid) - 11, 12) " &
-                                           "                           WHERE      (TaxiDriverAckInfo_1.createDate >= '" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND (TaxiDriverAckInfo_1.createDate <= '" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "') AND  " &
+                                           "                           WHERE      (TaxiDriverAckInfo_1.createDate >= '" & ToSqlDateText(startTime) & "') AND (TaxiDriverAckInfo_1.createDate <= '" & ToSqlDateText(endTime) & "') AND  " &
                                            "                                                      (_Grouping.CenterSN IN (" & centersn & "))))")
             Dim vehicleList As New List(Of ClassVehicleInfo)
             Dim vehicleInfo As ClassVehicleInfo

@@ -101,7 +101,7 @@ Public Class ClassWebCommandsManager
                           " (centersn, oprTime, oprCmd, ipAddress, computerName, userName, batched, cmdSrc, cmdResult) " & _
                                 " VALUES(" & _
                                    centersn & " ," & _
-                                          "'" & Now().ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' ," & _
+                                          "'" & ToSqlDateText(Now()) & "' ," & _
                                           "'" & Replace(oprCmd, "'", "''") & "' ," & _
                                           "'" & Replace(ipAddr, "'", "''") & "' ," & _
                                           "'" & Replace(computerName, "'", "''") & "' ," & _

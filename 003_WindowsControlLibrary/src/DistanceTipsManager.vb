@@ -269,8 +269,8 @@ Public Class DistanceTipsManager
             Dim sql As String = "SELECT distanceTipsLog.*, Vehicle.VehicleNO " _
                 & " FROM  distanceTipsLog INNER JOIN  Vehicle ON distanceTipsLog.terminalID = Vehicle.TerminalID " _
                     & "INNER JOIN  _Grouping ON Vehicle.VehicleSN = _Grouping.VehicleSN" _
-                & " WHERE (_Grouping.CenterSN = " & csn & ") AND (distanceTipsLog.batchTime > '" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') " _
-                    & "AND (distanceTipsLog.batchTime < '" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
+                & " WHERE (_Grouping.CenterSN = " & csn & ") AND (distanceTipsLog.batchTime > '" & ToSqlDateText(st) & "') " _
+                    & "AND (distanceTipsLog.batchTime < '" & ToSqlDateText(et) & "')"
             ' tidList must not be Nothing. An empty string skips the terminal filter and returns
             ' every log of the centre in the time window. Empty items, as in "A,,B", are skipped.
             If tidList.Length > 0 Then
@@ -326,7 +326,7 @@ Public Class DistanceTipsManager
         Try
             Dim newStr As String = "INSERT INTO distanceTipsLog " _
                                 & " (terminalID, batchTime, displayInfo, basicDistance) " _
-                                & "  VALUES ( '" & Replace(tid, "'", "''") & "','" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' ,'" & Replace(displayInfo, "'", "''") & "' ," & distance.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
+                                & "  VALUES ( '" & Replace(tid, "'", "''") & "','" & ToSqlDateText(Now) & "' ,'" & Replace(displayInfo, "'", "''") & "' ," & distance.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
             Return ModuleSql.SqlExecuteNonQuery(myConn, newStr)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "InsertDistanceTipsLog")
@@ -373,7 +373,7 @@ Public Class DistanceTipsManager
                                              & ", " & .intervalDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) _
                                              & ",'" & .batched _
                                              & "' ,'" & Replace(.displayInfo, "'", "''") _
-                                             & "' ,'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) _
+                                             & "' ,'" & ToSqlDateText(Now) _
                                              & "' ,'" & .isPhoneTips _
                                              & "' ,'" & .basicDate _
                                              & "' ," & .intervalTime.ToString(System.Globalization.CultureInfo.InvariantCulture) _
@@ -490,7 +490,7 @@ Public Class DistanceTipsManager
             ' to bit by SQL Server.
             Dim newStr As String = "Update DistanceTips " _
                                         & " SET  " _
-                                                & " batchTime ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) _
+                                                & " batchTime ='" & ToSqlDateText(Now) _
                                                 & "', batched ='" & batched _
                                         & "' WHERE     (terminalID = '" & Replace(terminalID, "'", "''") & "') "
             Return ModuleSql.SqlExecuteNonQuery(myConn, newStr)

@@ -31,6 +31,14 @@ Public Module ModulePublicFunction
     End Function
 
     ''' <summary>
+    ''' d as ISO 8601 text for a SQL literal, which SQL Server reads the same under any culture
+    ''' or language setting, with its milliseconds.
+    ''' </summary>
+    Public Function ToSqlDateText(ByVal d As Date) As String
+        Return d.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>
     ''' 把 st 到 et 按自然月切成段，每段的 EndDate 是下一段的 StartDate，最后一段止于 et
     ''' </summary>
     Public Sub GetMonthStr(ByVal st As Date, ByVal et As Date, ByVal list As List(Of DateInMonth))

@@ -188,7 +188,7 @@ Public Class ClassTransOrdersManager
                 Dim sqlstr As String
 
                 sqlstr = "INSERT INTO transOrders  (vehicleNo, departAddr, destAddr, orderNo, createDate)  " & _
-                     " VALUES     ('" & Replace(Trim(.vehicleNo), "'", "''") & "','" & Replace(Trim(.departAddr), "'", "''") & "','" & Replace(Trim(.destAddr), "'", "''") & "','" & Replace(Trim(.orderNo), "'", "''") & "','" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
+                     " VALUES     ('" & Replace(Trim(.vehicleNo), "'", "''") & "','" & Replace(Trim(.departAddr), "'", "''") & "','" & Replace(Trim(.destAddr), "'", "''") & "','" & Replace(Trim(.orderNo), "'", "''") & "','" & ToSqlDateText(Now) & "')"
                 Return SqlExecuteNonQuery(sqlConn, sqlstr)
             End With
 

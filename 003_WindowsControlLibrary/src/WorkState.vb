@@ -46,7 +46,7 @@ Public Class ClassWorkStateManager
             Dim monthTableName As String = GetTableName(dm.StartDate, EnumTableName.workState)
             ' A record is returned only if it lies wholly inside the slice. One that starts before
             ' the slice or ends after it is left out.
-            Dim sqlstr As String = "SELECT *  FROM  " & monthTableName & " where beginDate>='" & dm.StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and endDate<='" & dm.EndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and "
+            Dim sqlstr As String = "SELECT *  FROM  " & monthTableName & " where beginDate>='" & ToSqlDateText(dm.StartDate) & "' and endDate<='" & ToSqlDateText(dm.EndDate) & "' and "
 
             If tidList.Count > 0 Then
                 Dim tidstr As String = ""
@@ -105,7 +105,7 @@ Public Class ClassWorkStateManager
             ' in the table for the month it is inserted.
             Dim tableName As String = GetTableName(Now, EnumTableName.workState)
             With ws
-                Dim sqlstr As String = "INSERT INTO " & tableName & " (tid, beginDate, endDate, currentWorkState, speed, IsPowerOn, BeginLng, BeginLat, EndLng, EndLat, BeginDistance, EndDistance, BeginOil, EndOil)VALUES ('" & Replace(.Tid, "'", "''") & "','" & .BeginDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & .EndDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'," & CStr(.CurrentWorkState) & "," & .speed & "," & CStr(.IsPowerOn) & "," & .BeginLng.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .BeginLat.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .EndLng.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .EndLat.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .BeginDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .EndDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .BeginOil.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .EndOil.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
+                Dim sqlstr As String = "INSERT INTO " & tableName & " (tid, beginDate, endDate, currentWorkState, speed, IsPowerOn, BeginLng, BeginLat, EndLng, EndLat, BeginDistance, EndDistance, BeginOil, EndOil)VALUES ('" & Replace(.Tid, "'", "''") & "','" & ToSqlDateText(.BeginDate) & "','" & ToSqlDateText(.EndDate) & "'," & CStr(.CurrentWorkState) & "," & .speed & "," & CStr(.IsPowerOn) & "," & .BeginLng.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .BeginLat.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .EndLng.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .EndLat.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .BeginDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .EndDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .BeginOil.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .EndOil.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
                 Return SqlExecuteNonQuery(sqlConn, sqlstr)
             End With
         Catch ex As Exception
@@ -184,7 +184,7 @@ Public Class ClassWorkStateManager
             ' This filters on createDate, while the list query filters on beginDate and endDate. A
             ' record counts only if it was created strictly inside the slice. Each record
             ' contributes its length in seconds.
-            sb.Append(" select DATEDIFF(second,beginDate,endDate) as stateTime  from " & monthTable & "  where tid='" & Replace(tid, "'", "''") & "'  and currentWorkState=" & CStr(workState) & "  and createDate>'" & startTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and createDate<'" & endTime.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' ")
+            sb.Append(" select DATEDIFF(second,beginDate,endDate) as stateTime  from " & monthTable & "  where tid='" & Replace(tid, "'", "''") & "'  and currentWorkState=" & CStr(workState) & "  and createDate>'" & ToSqlDateText(startTime) & "' and createDate<'" & ToSqlDateText(endTime) & "' ")
             sb.Append(" ) ")
             sb.Append(" select  SUM(stateTime) from tmp ")
             Dim sqlCmd As New SqlClient.SqlCommand

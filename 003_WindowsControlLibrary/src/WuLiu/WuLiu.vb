@@ -178,7 +178,7 @@ Public Class ClassWuLiuStoreManager
                 ' and sn is not part of the insert. Trim turns a Nothing field into an empty
                 ' string.
                 Dim sql As String = "INSERT INTO WuLiuStore ( storeId, storeDesc, lng, lat, createDate, other) " _
-                                    & " VALUES ('" & EscapeSql(Trim(.storeId)) & "','" & EscapeSql(Trim(.storeDesc)) & "'," & .lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & EscapeSql(Trim(.other)) & "')"
+                                    & " VALUES ('" & EscapeSql(Trim(.storeId)) & "','" & EscapeSql(Trim(.storeDesc)) & "'," & .lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & ToSqlDateText(Now) & "','" & EscapeSql(Trim(.other)) & "')"
                 Return SqlExecuteNonQuery(sqlConn, sql)
             End With
         Catch ex As Exception

@@ -85,7 +85,7 @@ Public Class ClassZenriRenCategoryManager
             & " ,goods_id=" & "'" & SqlText(sc.goods_id) & "'" _
             & ", goods_code=" & "'" & SqlText(sc.goods_code) & "'" _
             & ", goods_description=" & "'" & SqlText(sc.goods_description) & "'" _
-            & ", createDate=" & "'" & Now().ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'" _
+            & ", createDate=" & "'" & ToSqlDateText(Now()) & "'" _
             & ", deleted=" & "'" & sc.deleted & "'" _
             & ",category_name=" & "'" & SqlText(Trim(sc.category_name)) & "'" _
             & " where id =" & sc.id _

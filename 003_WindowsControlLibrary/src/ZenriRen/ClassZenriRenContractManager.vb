@@ -458,7 +458,7 @@ Public Class ClassZenriRenContractManager
                 ' language and date settings.
                 Dim sqlstr As String = "UPDATE ZenriRenContract SET  Rcv_Name ='" & Replace(Trim(t.Rcv_Name), "'", "''") & _
                          "', machine_model ='" & Replace(Trim(t.machine_model), "'", "''") & "',  quantity =" & t.quantity & _
-                         " ,createDate='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & _
+                         " ,createDate='" & ToSqlDateText(Now) & _
                          "' where project_no ='" & Replace(Trim(t.project_no), "'", "''") & _
                          "' and blade_model ='" & Replace(Trim(t.blade_model), "'", "''") & "' and machine_model= '" & Replace(Trim(t.machine_model), "'", "''") & "'"
                 Return SqlExecuteNonQuery(sqlConn, sqlstr)

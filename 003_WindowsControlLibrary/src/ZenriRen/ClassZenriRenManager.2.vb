@@ -344,7 +344,7 @@ Namespace ZenriRen
                 ' hours whatever its state. With Now at 10:00, the window runs from 10:00 the
                 ' previous day inclusive to 10:00 now exclusive. Now is read twice, so the two
                 ' bounds can differ by a few ticks. Both dates go into the SQL as text.
-                Dim sqlCommand As String = "SELECT FiveData.*  FROM  FiveData INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id  WHERE  ( FiveDetailData.currentState <>" & CInt(ZenrirenShipMainStates.ShipWaitingForRcvDone) & " and FiveDetailData.currentState <>" & CInt(ZenrirenShipMainStates.ReceiptConfirmed) & " and FiveDetailData.currentState <>" & CByte(10) & " ) or (FiveDetailData.signDate>='" & DateAdd(DateInterval.Day, -1, Now).ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and FiveDetailData.signDate < '" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
+                Dim sqlCommand As String = "SELECT FiveData.*  FROM  FiveData INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id  WHERE  ( FiveDetailData.currentState <>" & CInt(ZenrirenShipMainStates.ShipWaitingForRcvDone) & " and FiveDetailData.currentState <>" & CInt(ZenrirenShipMainStates.ReceiptConfirmed) & " and FiveDetailData.currentState <>" & CByte(10) & " ) or (FiveDetailData.signDate>='" & ToSqlDateText(DateAdd(DateInterval.Day, -1, Now)) & "' and FiveDetailData.signDate < '" & ToSqlDateText(Now) & "')"
                 Return GetFivedataListFilterd(sqlConn, sqlCommand)
             Catch ex As Exception
                 My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetAllUnsignedAndFinishedInOneDay")

@@ -7,7 +7,7 @@ Partial Public Class ClassZenriRenManager
                                                ByVal workState As EnumFiveDataState, ByVal sqlConn As SqlConnection) As List(Of ClassFiveData)
         Try
             Dim cmdTxt As String = "select * from FiveData " & _
-                                    " where createdate>='" & startDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and createDate<='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                                    " where createdate>='" & ToSqlDateText(startDate) & "' and createDate<='" & ToSqlDateText(endDate) & "'"
             Dim workStateNum As Byte = [Enum].Parse(GetType(EnumFiveDataState), workState)
 
             Select Case workState
@@ -18,21 +18,21 @@ Partial Public Class ClassZenriRenManager
                     cmdTxt = "SELECT FiveData.*  FROM  FiveData " & _
                                 " INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id " & _
                                 " WHERE  (FiveDetailData.currentState = " & workStateNum & ") and " & _
-                                " (FiveData.createdate>='" & startDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and FiveData.createDate<='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
+                                " (FiveData.createdate>='" & ToSqlDateText(startDate) & "' and FiveData.createDate<='" & ToSqlDateText(endDate) & "')"
                 Case EnumFiveDataState.PartialReceive
                 Case EnumFiveDataState.WaitReceive
                     cmdTxt = "SELECT FiveData.*  FROM  FiveData " & _
                                 " INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id " & _
                                 " WHERE (FiveDetailData.currentState<>" & EnumFiveDataState.ReceiveGoods & " and " & _
                                 "FiveDetailData.currentState<>" & EnumFiveDataState.SupervisorConfirm & ") and " & _
-                                " (FiveData.createdate>='" & startDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and FiveData.createDate<='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
+                                " (FiveData.createdate>='" & ToSqlDateText(startDate) & "' and FiveData.createDate<='" & ToSqlDateText(endDate) & "')"
                 Case EnumFiveDataState.NotAllReceived
                     cmdTxt = "SELECT FiveData.*  FROM  FiveData " & _
                                 " INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id " & _
                                 " WHERE (FiveDetailData.currentState<>" & EnumFiveDataState.ReceiveGoods & " and " & _
                                                                 "FiveDetailData.currentState<>" & EnumFiveDataState.SupervisorConfirm & " and " & _
                                                                 "FiveDetailData.currentState<>" & EnumFiveDataState.RejectSucess & ") and " & _
-                                " (FiveData.createdate>='" & startDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and FiveData.createDate<='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
+                                " (FiveData.createdate>='" & ToSqlDateText(startDate) & "' and FiveData.createDate<='" & ToSqlDateText(endDate) & "')"
             End Select
             Return GetFivedataListFilterd(sqlConn, cmdTxt)
 
@@ -219,7 +219,7 @@ Partial Public Class ClassZenriRenManager
     Public Function GetFiveDataByDocNumberByDate(ByVal sqlConn As SqlConnection, ByVal startDate As DateTime, ByVal endDate As DateTime) As List(Of ClassFiveData)
         Try
             Dim cmdTxt As String = "select * from FiveData " & _
-                                    " where begindate>='" & startDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and enddate<='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' "
+                                    " where begindate>='" & ToSqlDateText(startDate) & "' and enddate<='" & ToSqlDateText(endDate) & "' "
             Dim clist As List(Of ClassFiveData) = GetFiveDataByCmdTxt(sqlConn, cmdTxt)
             For Each fditem As ClassFiveData In clist
                 Dim fdDetails As List(Of ClassFiveDetailData) = GetFiveDetailDataByDocNumber(fditem.Doc_Number, sqlConn)

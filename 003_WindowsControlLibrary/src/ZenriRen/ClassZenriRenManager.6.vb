@@ -65,7 +65,7 @@ Partial Public Class ClassZenriRenManager
                 " AND FiveDetailData.blade_model = ZenriRenContract.blade_model AND  FiveDetailData.machine_model = ZenriRenContract.machine_model " & _
                 " WHERE (ZenriRenContract.project_no = '" & Replace(projNo, "'", "''") & "') " & _
                  " AND ( FiveData.currentState <> " & 0 & " and  FiveData.currentState <> " & 23 & " )" & _
-                " AND (FiveData.beginDate >= '" & startDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' AND FiveData.beginDate <='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')" & _
+                " AND (FiveData.beginDate >= '" & ToSqlDateText(startDate) & "' AND FiveData.beginDate <='" & ToSqlDateText(endDate) & "')" & _
                 " and fivedetaildata.blade_model='" & Replace(blade_model, "'", "''") & "' and fivedetaildata.machine_model='" & Replace(machine_model, "'", "''") & "' "
 
             Return GetFiveDetailDataCommon(cmdTxt, sqlConn)
@@ -99,7 +99,7 @@ Partial Public Class ClassZenriRenManager
                 " zenrirenproject ON FiveData.Rcv_Name = zenrirenproject.project_name INNER JOIN  ZenriRenContract ON zenrirenproject.project_no = ZenriRenContract.project_no " & _
                 " AND FiveDetailData.blade_model = ZenriRenContract.blade_model AND  FiveDetailData.machine_model = ZenriRenContract.machine_model " & _
                 " WHERE (ZenriRenContract.project_no = '" & Replace(projNo, "'", "''") & "') " & _
-                " AND (FiveData.beginDate >= '" & startDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' AND FiveData.beginDate <='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') " & _
+                " AND (FiveData.beginDate >= '" & ToSqlDateText(startDate) & "' AND FiveData.beginDate <='" & ToSqlDateText(endDate) & "') " & _
                 " and fivedetaildata.blade_model='" & Replace(blade_model, "'", "''") & "' and fivedetaildata.machine_model='" & Replace(machine_model, "'", "''") & "' "
 
             Return GetFiveDetailDataCommon(cmdTxt, sqlConn)
@@ -136,7 +136,7 @@ Partial Public Class ClassZenriRenManager
                 " AND (FiveDetailData.currentState = " & 7 & " or FiveDetailData.currentState = " & 2 & "  or FiveDetailData.currentState = " & 8 & " " & _
                 " or FiveDetailData.currentState = " & 6 & "  or FiveDetailData.currentState = " & 21 & "  or FiveDetailData.currentState = " & 22 & " " & _
                 " or FiveDetailData.currentState = " & 41 & "  or FiveDetailData.currentState = " & 42 & "  or FiveDetailData.currentState = " & 31 & " " & _
-                " or FiveDetailData.currentState = " & 32 & " ) AND (FiveData.endDate >= '" & startDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' AND FiveData.endDate <='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "') " & _
+                " or FiveDetailData.currentState = " & 32 & " ) AND (FiveData.endDate >= '" & ToSqlDateText(startDate) & "' AND FiveData.endDate <='" & ToSqlDateText(endDate) & "') " & _
                 " and fivedetaildata.blade_model='" & Replace(blade_model, "'", "''") & "' and fivedetaildata.machine_model='" & Replace(machine_model, "'", "''") & "' "
 
             Return GetFiveDetailDataCommon(cmdTxt, sqlConn)

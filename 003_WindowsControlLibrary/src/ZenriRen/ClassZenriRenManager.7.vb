@@ -26,7 +26,7 @@ Partial Public Class ClassZenriRenManager
                         "Serial_Number ='" & Trim(.Serial_Number) & "', " & _
                         "blade_model ='" & Trim(.blade_model) & "', " & _
                         "machine_model ='" & Trim(.machine_model) & "', " & _
-                        "createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'," & _
+                        "createDate ='" & ToSqlDateText(Now) & "'," & _
                         "remarks='" & .LINE_REMARK & "' ," & _
                         "CATEGORY_CODE= '" & .category_code & "' , " & _
                         "CATEGORY_DESCRIPTION='" & .category_description & "', " & _

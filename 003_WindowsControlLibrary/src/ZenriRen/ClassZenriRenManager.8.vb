@@ -110,7 +110,7 @@ Partial Public Class ClassZenriRenManager
     Public Function UpdateProject(proj As ClassZenriRenProject, sqlConn As SqlClient.SqlConnection) As Integer
         Try
             With proj
-                Dim sql As String = "UPDATE ZenriRenProject  SET  project_name ='" + Replace(Trim(.project_name), "'", "''") + "', region ='" + Replace(Trim(.region), "'", "''") + "', status ='" + Replace(Trim(.status), "'", "''") + "', person_cn_charge_account ='" + Replace(Trim(.person_cn_charge_account), "'", "''") + "', person_cn_charge_name = '" + Replace(Trim(.person_cn_charge_name), "'", "''") + "', createTime='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'   WHERE (project_no = '" + Replace(Trim(proj.project_no), "'", "''") + "')"
+                Dim sql As String = "UPDATE ZenriRenProject  SET  project_name ='" + Replace(Trim(.project_name), "'", "''") + "', region ='" + Replace(Trim(.region), "'", "''") + "', status ='" + Replace(Trim(.status), "'", "''") + "', person_cn_charge_account ='" + Replace(Trim(.person_cn_charge_account), "'", "''") + "', person_cn_charge_name = '" + Replace(Trim(.person_cn_charge_name), "'", "''") + "', createTime='" & ToSqlDateText(Now) & "'   WHERE (project_no = '" + Replace(Trim(proj.project_no), "'", "''") + "')"
                 Return SqlExecuteNonQuery(sqlConn, sql)
             End With
         Catch ex As Exception
@@ -292,7 +292,7 @@ Partial Public Class ClassZenriRenManager
                 sendSiteCondition = " and (" & sendSiteCondition & ")"
             End If
             '暂时屏蔽掉sendSite的条件
-            Dim cmdText As String = "SELECT * FROM  FiveData  WHERE (Rcv_Name = '" + Replace(projName, "'", "''") + "') AND  beginDate>='" & beginDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and beginDate<='" & endDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            Dim cmdText As String = "SELECT * FROM  FiveData  WHERE (Rcv_Name = '" + Replace(projName, "'", "''") + "') AND  beginDate>='" & ToSqlDateText(beginDate) & "' and beginDate<='" & ToSqlDateText(endDate) & "'"
 
             Dim retLst = GetFiveDataByCmdTxt(sqlConn, cmdText)
             For Each fiveData In retLst
@@ -323,7 +323,7 @@ Partial Public Class ClassZenriRenManager
         Try
 
 
-            Dim cmdText As String = "SELECT * FROM  FiveData  WHERE (Rcv_Name = '" + Replace(projName, "'", "''") + "') AND (Send_Site_Name = '" + Replace(sendSite, "'", "''") + "') and beginDate>'" & beginDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and currentState=2"
+            Dim cmdText As String = "SELECT * FROM  FiveData  WHERE (Rcv_Name = '" + Replace(projName, "'", "''") + "') AND (Send_Site_Name = '" + Replace(sendSite, "'", "''") + "') and beginDate>'" & ToSqlDateText(beginDate) & "' and currentState=2"
 
             Dim retLst As New List(Of ClassFiveData)
             Using reader = SqlGetReader(sqlConn, cmdText, "GetFiveDataListByProjectNameSendSite")

@@ -21,7 +21,7 @@ Public Class ClassZenriRenTransitCategoryManager
             Dim cmdTxt As String = "SELECT     ZenriRenTransitCategory.*,FiveDetailData.* , fivedata.*  FROM         ZenriRenTransitCategory INNER JOIN  FiveDetailData ON ZenriRenTransitCategory.Line_Id = FiveDetailData.Line_Id" &
                 " AND ZenriRenTransitCategory.Header_id = FiveDetailData.Header_Id  INNER JOIN" &
                                    " FiveData ON FiveDetailData.Header_Id = FiveData.Header_Id " &
-            " where ZenriRenTransitCategory.InTransitUnloadDate>='" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and ZenriRenTransitCategory.InTransitUnloadDate<='" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+            " where ZenriRenTransitCategory.InTransitUnloadDate>='" & ToSqlDateText(st) & "' and ZenriRenTransitCategory.InTransitUnloadDate<='" & ToSqlDateText(et) & "'"
             Dim strTemp = GetSQLStatementsSplitWithComma(carriersListStr)
             If strTemp.Length > 0 Then cmdTxt += " and (ZenriRenTransitCategory.TransitCarrier in(" & strTemp & ") or ZenriRenTransitCategory.OutTransitCarrier in(" & strTemp & ") )"
             strTemp = GetSQLStatementsSplitWithComma(projectListStr)
@@ -233,10 +233,10 @@ Public Class ClassZenriRenTransitCategoryManager
                 " StationUnloadImei, CurrentState, TransitType, createDate, isTransitStart) " &
                 " VALUES  ('" & EscapeSql(.rec_Name) & "','" & EscapeSql(.doc_number) & "','" & EscapeSql(.Line_Id) & "','" & EscapeSql(.Header_Id) & "','" & EscapeSql(.InTransitCarrier) & "','" &
                         .InTransitDate & "','" & .InTransitUnloadDate & "','" & EscapeSql(.InTransitUnloadMan) & "','" & EscapeSql(.InTransitUnloadImei) & "','" & EscapeSql(.TransitCarrier) & "'," &
-                        "'" & .TransitStoreDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & EscapeSql(.TransitStoreMan) & "','" & EscapeSql(.TransitStoreImei) & "','" & EscapeSql(.OutTransitCarrier) & "','" & .OutTransitDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'," &
+                        "'" & ToSqlDateText(.TransitStoreDate) & "','" & EscapeSql(.TransitStoreMan) & "','" & EscapeSql(.TransitStoreImei) & "','" & EscapeSql(.OutTransitCarrier) & "','" & ToSqlDateText(.OutTransitDate) & "'," &
                         "'" & EscapeSql(.OutTransitMan) & "','" & EscapeSql(.OutTransitImei) & "','" & EscapeSql(.OutTransitVehicleNo) & "','" & EscapeSql(.OutTransitTerminalid) & "','" &
-                        .StationUnloadDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & EscapeSql(.StationUnloadMan) & "'," &
-                        "'" & EscapeSql(.StationUnloadImei) & "'," & .currentState & "," & .TransitType & ",'" & .createDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "','" & .isTransitStart & "')"
+                        ToSqlDateText(.StationUnloadDate) & "','" & EscapeSql(.StationUnloadMan) & "'," &
+                        "'" & EscapeSql(.StationUnloadImei) & "'," & .currentState & "," & .TransitType & ",'" & ToSqlDateText(.createDate) & "','" & .isTransitStart & "')"
                 Return SqlExecuteNonQuery(sqlConn, cmdText)
             End With
         Catch ex As Exception
@@ -326,7 +326,7 @@ Public Class ClassZenriRenTransitCategoryManager
                         Return Insert(sqlConn, obj)
                     Else
                         Dim cmdText As String = "UPDATE    ZenriRenTransitCategory  SET TransitCarrier ='" & EscapeSql(Trim(carrier)) &
-                        "', TransitStoreDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', TransitStoreMan ='" & EscapeSql(Trim(oprMan)) &
+                        "', TransitStoreDate ='" & ToSqlDateText(Now) & "', TransitStoreMan ='" & EscapeSql(Trim(oprMan)) &
                         "', TransitStoreImei ='" & EscapeSql(Trim(tidImei)) & "' , CurrentState =" & currentState & " where sn=" & obj.sn
                         Return SqlExecuteNonQuery(sqlConn, cmdText)
                     End If
@@ -334,7 +334,7 @@ Public Class ClassZenriRenTransitCategoryManager
                 Case EnumFiveDataState.StationIsLoadOver
                     If Not obj Is Nothing Then
                         Dim cmdText As String = "UPDATE    ZenriRenTransitCategory  SET OutTransitCarrier ='" & EscapeSql(Trim(carrier)) &
-                        "', OutTransitDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', OutTransitMan ='" & EscapeSql(Trim(oprMan)) &
+                        "', OutTransitDate ='" & ToSqlDateText(Now) & "', OutTransitMan ='" & EscapeSql(Trim(oprMan)) &
                         "', OutTransitImei ='" & EscapeSql(Trim(tidImei)) &
                         "',OutTransitVehicleNo='" & EscapeSql(Trim(OutTransitVehicleNo)) & "' ,OutTransitTerminalid='" & EscapeSql(Trim(OutTransitTerminalid)) &
                         "', isTransitStart='" & True &
@@ -343,7 +343,7 @@ Public Class ClassZenriRenTransitCategoryManager
                     End If
                 Case EnumFiveDataState.StationIsUnloaded
                     If Not obj Is Nothing Then
-                        Dim cmdText As String = "UPDATE    ZenriRenTransitCategory  SET StationUnloadDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) &
+                        Dim cmdText As String = "UPDATE    ZenriRenTransitCategory  SET StationUnloadDate ='" & ToSqlDateText(Now) &
                         "', StationUnloadMan ='" & EscapeSql(Trim(oprMan)) &
                         "', StationUnloadImei ='" & EscapeSql(Trim(tidImei)) &
                         "', CurrentState =" & currentState & " where sn=" & obj.sn
@@ -382,16 +382,16 @@ Public Class ClassZenriRenTransitCategoryManager
         Try
             With t
                 Dim cmdText As String = "UPDATE    ZenriRenTransitCategory  SET rec_Name ='" & EscapeSql(Trim(.rec_Name)) & "', doc_number ='" & EscapeSql(Trim(.doc_number)) & "', Line_Id ='" & EscapeSql(Trim(.Line_Id)) &
-                    "', Header_id ='" & EscapeSql(Trim(.Header_Id)) & "', InTransitCarrier ='" & EscapeSql(Trim(.InTransitCarrier)) & "', InTransitDate ='" & .InTransitDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) &
-                     "', InTransitUnloadDate ='" & .InTransitUnloadDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', InTransitUnloadMan ='" & EscapeSql(Trim(.InTransitUnloadMan)) &
+                    "', Header_id ='" & EscapeSql(Trim(.Header_Id)) & "', InTransitCarrier ='" & EscapeSql(Trim(.InTransitCarrier)) & "', InTransitDate ='" & ToSqlDateText(.InTransitDate) &
+                     "', InTransitUnloadDate ='" & ToSqlDateText(.InTransitUnloadDate) & "', InTransitUnloadMan ='" & EscapeSql(Trim(.InTransitUnloadMan)) &
                       "', InTransitUnloadImei ='" & EscapeSql(Trim(.InTransitUnloadImei)) & "', TransitCarrier ='" & EscapeSql(Trim(.TransitCarrier)) &
-                              "', TransitStoreDate ='" & .TransitStoreDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', TransitStoreMan ='" & EscapeSql(Trim(.TransitStoreMan)) &
+                              "', TransitStoreDate ='" & ToSqlDateText(.TransitStoreDate) & "', TransitStoreMan ='" & EscapeSql(Trim(.TransitStoreMan)) &
                                "', TransitStoreImei ='" & EscapeSql(Trim(.TransitStoreImei)) & "', OutTransitCarrier ='" & EscapeSql(Trim(.OutTransitCarrier)) &
-                       "', OutTransitDate ='" & .OutTransitDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', OutTransitMan ='" & EscapeSql(Trim(.OutTransitMan)) &
+                       "', OutTransitDate ='" & ToSqlDateText(.OutTransitDate) & "', OutTransitMan ='" & EscapeSql(Trim(.OutTransitMan)) &
                       "', OutTransitImei ='" & EscapeSql(Trim(.OutTransitImei)) & "', OutTransitVehicleNo='" & EscapeSql(Trim(.OutTransitVehicleNo)) &
-                       "' ,OutTransitTerminalid='" & EscapeSql(Trim(.OutTransitTerminalid)) & "' , StationUnloadDate ='" & .StationUnloadDate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) &
+                       "' ,OutTransitTerminalid='" & EscapeSql(Trim(.OutTransitTerminalid)) & "' , StationUnloadDate ='" & ToSqlDateText(.StationUnloadDate) &
                        "', StationUnloadMan ='" & EscapeSql(Trim(.StationUnloadMan)) & "', StationUnloadImei ='" & EscapeSql(Trim(.StationUnloadImei)) & "', CurrentState =" & .currentState &
-                       ", TransitType =" & .TransitType & ", createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "',isTransitStart='" & .isTransitStart &
+                       ", TransitType =" & .TransitType & ", createDate ='" & ToSqlDateText(Now) & "',isTransitStart='" & .isTransitStart &
                        "' where sn=" & t.sn
 
                 Return SqlExecuteNonQuery(sqlConn, cmdText)
@@ -471,35 +471,35 @@ Public Class ClassZenriRenTransitCategoryManager
             Select Case currentState
                 Case EnumFiveDataState.InTransitIsSealed
                     cmdText = "UPDATE    ZenriRenTransitCategory  SET InTransitCarrier ='" & EscapeSql(Trim(carrierName)) &
-                        "', InTransitDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', InTransitUnloadDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) &
+                        "', InTransitDate ='" & ToSqlDateText(Now) & "', InTransitUnloadDate ='" & ToSqlDateText(Now) &
                         "', InTransitUnloadMan ='" & EscapeSql(Trim(oprMan)) &
                         "', InTransitUnloadImei ='" & EscapeSql(Trim(oprImei)) & "', CurrentState =" & currentState & " where Line_Id='" & EscapeSql(Trim(lineID)) & "'"
                     Return SqlExecuteNonQuery(sqlConn, cmdText)
                 Case EnumFiveDataState.SystemArchive
-                    cmdText = "UPDATE    ZenriRenTransitCategory  SET TransitStoreDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) &
+                    cmdText = "UPDATE    ZenriRenTransitCategory  SET TransitStoreDate ='" & ToSqlDateText(Now) &
                        "', TransitStoreMan ='" & EscapeSql(Trim(oprMan)) &
                        "', TransitStoreImei ='" & EscapeSql(Trim(oprImei)) & "', CurrentState =" & currentState & " where Line_Id='" & EscapeSql(Trim(lineID)) & "'"
                     Return SqlExecuteNonQuery(sqlConn, cmdText)
                 Case EnumFiveDataState.InTransitWaitForSealing, EnumFiveDataState.InTransitWaitForOut
                     cmdText = "UPDATE    ZenriRenTransitCategory  SET InTransitCarrier ='" & EscapeSql(Trim(carrierName)) &
-                      "', InTransitDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', InTransitUnloadDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) &
+                      "', InTransitDate ='" & ToSqlDateText(Now) & "', InTransitUnloadDate ='" & ToSqlDateText(Now) &
                       "', InTransitUnloadMan ='" & EscapeSql(Trim(oprMan)) &
                       "', InTransitUnloadImei ='" & EscapeSql(Trim(oprImei)) & "', CurrentState =" & currentState & " where Line_Id='" & EscapeSql(Trim(lineID)) & "'"
                     Return SqlExecuteNonQuery(sqlConn, cmdText)
                 Case EnumFiveDataState.StationIsLoadOver, EnumFiveDataState.StationIsLoading
                     cmdText = "UPDATE    ZenriRenTransitCategory  SET OutTransitCarrier ='" & EscapeSql(Trim(carrierName)) &
-                     "', OutTransitDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "', OutTransitMan ='" & EscapeSql(Trim(oprMan)) &
+                     "', OutTransitDate ='" & ToSqlDateText(Now) & "', OutTransitMan ='" & EscapeSql(Trim(oprMan)) &
                      "', OutTransitImei ='" & EscapeSql(Trim(oprImei)) &
                      "',isTransitStart='" & True &
                       "', CurrentState =" & currentState & " where Line_Id='" & EscapeSql(Trim(lineID)) & "'"
                     Return SqlExecuteNonQuery(sqlConn, cmdText)
                 Case EnumFiveDataState.StationIsUnloadOver, EnumFiveDataState.InTransitWaitForStore
-                    cmdText = "UPDATE    ZenriRenTransitCategory  SET TransitStoreDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) &
+                    cmdText = "UPDATE    ZenriRenTransitCategory  SET TransitStoreDate ='" & ToSqlDateText(Now) &
                         "', TransitStoreMan ='" & EscapeSql(Trim(oprMan)) &
                         "', TransitStoreImei ='" & EscapeSql(Trim(oprImei)) & "', CurrentState =" & currentState & " where Line_Id='" & EscapeSql(Trim(lineID)) & "'"
                     Return SqlExecuteNonQuery(sqlConn, cmdText)
                 Case EnumFiveDataState.StationIsUnloaded
-                    cmdText = "UPDATE    ZenriRenTransitCategory  SET StationUnloadDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) &
+                    cmdText = "UPDATE    ZenriRenTransitCategory  SET StationUnloadDate ='" & ToSqlDateText(Now) &
                         "', StationUnloadMan ='" & EscapeSql(Trim(oprMan)) &
                         "', StationUnloadImei ='" & EscapeSql(Trim(oprImei)) &
                         "', CurrentState =" & currentState & " where Line_Id='" & EscapeSql(Trim(lineID)) & "'"
@@ -868,7 +868,7 @@ Public Class ClassZenriRenTransitCategoryManager
                 Case EnumZenriRenTransitCategorySearchType.序列号
                     findText = " and FiveDetailData.Serial_Number like '%" & EscapeSql(Trim(searchTxt)) & "%'"
                 Case EnumZenriRenTransitCategorySearchType.卸货时间
-                    findText = " and ZenriRenTransitCategory.TransitStoreDate>='" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and ZenriRenTransitCategory.TransitStoreDate<='" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"
+                    findText = " and ZenriRenTransitCategory.TransitStoreDate>='" & ToSqlDateText(st) & "' and ZenriRenTransitCategory.TransitStoreDate<='" & ToSqlDateText(et) & "'"
             End Select
             If findText.Length > 0 Then
                 cmdText += findText

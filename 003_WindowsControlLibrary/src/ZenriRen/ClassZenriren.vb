@@ -250,7 +250,7 @@ Public Class ClassZenrirenAutoUnloadConfigManager
                   .delayInTime.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
                   .delayOutTime.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
                   .delayDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & _
-                  Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'," & _
+                  ToSqlDateText(Now) & "'," & _
                   .nameType & _
                   ")"
                 Return SqlExecuteNonQuery(sqlConn, sql)
@@ -282,7 +282,7 @@ Public Class ClassZenrirenAutoUnloadConfigManager
                         "delayInTime =" & t.delayInTime.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & _
                         "delayOutTime =" & t.delayOutTime.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & _
                         "delayDistance =" & t.delayDistance.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",nameType=" & t.nameType & ", " & _
-                        "createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' where sn=" & t.sn
+                        "createDate ='" & ToSqlDateText(Now) & "' where sn=" & t.sn
             Return SqlExecuteNonQuery(sqlConn, sql)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenrirenAutoUnloadConfigManager_ Update")

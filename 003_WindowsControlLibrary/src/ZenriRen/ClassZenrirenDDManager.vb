@@ -260,7 +260,7 @@ Public Class ClassZenrirenDDManager
             ' item still holding sn = -1 from its constructor matches no loaded row.
             Dim sqlstr As String = "UPDATE ZenrirenDD SET " &
             " DISPATCHER_LONGIN_NAME ='" & Replace(Trim(t.DISPATCHER_LONGIN_NAME), "'", "''") & "',dispatcher_Type=" & t.DISPATCHER_TYPE & _
-            " , createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'" & _
+            " , createDate ='" & ToSqlDateText(Now) & "'" & _
               " where sn=" & t.sn
             Return SqlExecuteNonQuery(sqlConn, sqlstr)
 

@@ -293,7 +293,7 @@ Namespace ZenriRen
                     ", CARRIER_NAME ='" & Replace(Trim(.CARRIER_NAME), "'", "''") & "', PRICE_LETTER_ID =" & .PRICE_LETTER_ID & ", GOODS_ID =" & .GOODS_ID & _
                     ", GOODS_NAME ='" & Replace(Trim(.GOODS_NAME), "'", "''") & "', GOODS_CATEGORY_NAME ='" & Replace(Trim(.GOODS_CATEGORY_NAME), "'", "''") & "',   SEND_COMPANY ='" & Replace(Trim(.SEND_COMPANY), "'", "''") & "', SEND_SITE_NAME ='" & Replace(Trim(.SEND_SITE_NAME), "'", "''") & _
                     "', WEIGHT ='" & Replace(Trim(.WEIGHT), "'", "''") & "', QUANTITY =" & .QUANTITY & ", MILES =" & .MILES.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", UNIT_PRICE =" & .UNIT_PRICE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", ALLOWANCE =" & .ALLOWANCE.ToString(System.Globalization.CultureInfo.InvariantCulture) & _
-                    ", SET_PRICE =" & .SET_PRICE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", UPDATED_At = '" & Now().ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' where id=" & .ID
+                    ", SET_PRICE =" & .SET_PRICE.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", UPDATED_At = '" & ToSqlDateText(Now()) & "' where id=" & .ID
                     Return SqlExecuteNonQuery(sqlConn, sqlStr)
                 End With
             Catch ex As Exception

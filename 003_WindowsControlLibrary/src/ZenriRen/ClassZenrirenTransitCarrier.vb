@@ -265,7 +265,7 @@ Public Class ClassZenrirenTransitCarrierManager
                 Dim sqlStr As String = "INSERT INTO ZenrirenTransitCarrier " & _
                     " (projectName, carrier, createDate) " & _
                     " VALUES " & _
-                    " ('" & Trim(.ProjectName).Replace("'", "''") & "','" & Trim(.Carrier).Replace("'", "''") & "','" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "')"
+                    " ('" & Trim(.ProjectName).Replace("'", "''") & "','" & Trim(.Carrier).Replace("'", "''") & "','" & ToSqlDateText(Now) & "')"
                 Return SqlExecuteNonQuery(sqlConn, sqlStr)
             End With
         Catch ex As Exception
@@ -290,7 +290,7 @@ Public Class ClassZenrirenTransitCarrierManager
                 Dim sqlStr As String = "UPDATE    ZenrirenTransitCarrier " & _
                                         " SET projectName ='" & Trim(.ProjectName).Replace("'", "''") & "', " & _
                                                 "carrier ='" & Trim(.Carrier).Replace("'", "''") & "', " & _
-                                                "createDate ='" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' where sn=" & t.Sn
+                                                "createDate ='" & ToSqlDateText(Now) & "' where sn=" & t.Sn
                 Return SqlExecuteNonQuery(sqlConn, sqlStr)
             End With
         Catch ex As Exception

@@ -49,7 +49,7 @@ Public Class ClassZenrirenYujingSmsManager
 
     Public Function GetList(sqlConn As SqlClient.SqlConnection, st As Date, et As Date, rcvNamesListStr As String, carriersListStr As String, docsListStr As String) As List(Of ClassZenrirenYujingSms)
         Try
-            Dim strCmd As String = "SELECT     ZenrirenYujingSms.*, FiveData.Carrier_Name, FiveData.Send_Site_Name, FiveData.Rcv_Name  FROM  ZenrirenYujingSms INNER JOIN    FiveData ON ZenrirenYujingSms.doc_Number = FiveData.Doc_Number  where ZenrirenYujingSms.createDate>='" & st.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and ZenrirenYujingSms.createDate<='" & et.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' "
+            Dim strCmd As String = "SELECT     ZenrirenYujingSms.*, FiveData.Carrier_Name, FiveData.Send_Site_Name, FiveData.Rcv_Name  FROM  ZenrirenYujingSms INNER JOIN    FiveData ON ZenrirenYujingSms.doc_Number = FiveData.Doc_Number  where ZenrirenYujingSms.createDate>='" & ToSqlDateText(st) & "' and ZenrirenYujingSms.createDate<='" & ToSqlDateText(et) & "' "
             Dim tempStr As String = GetSQLStatementsSplitWithComma(rcvNamesListStr)
             If (tempStr.Length > 0) Then
                 strCmd += " and  FiveData.Rcv_Name in (" & tempStr & ")"
