@@ -32,9 +32,11 @@ Public Module ModulePublicFunction
 
     ''' <summary>
     ''' d as ISO 8601 text for a SQL literal, which SQL Server reads the same under any culture
-    ''' or language setting, with its milliseconds.
+    ''' or language setting, with its milliseconds. A date that was never set (Nothing) gives its
+    ''' time alone, as CStr does, which SQL Server stores as 1900-01-01.
     ''' </summary>
     Public Function ToSqlDateText(ByVal d As Date) As String
+        If d.Date = Nothing Then Return d.ToString("HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
         Return d.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture)
     End Function
 
