@@ -23,6 +23,7 @@ Public Class ClassMapAbcApi
     ''' Key is longitude and Value is latitude. The timer handler reads them in that order.
     ''' </summary>
     Private requestCache As New Queue(Of KeyValuePair(Of Double, Double))
+    Private ReadOnly requestCacheLock As New Object
     Public Sub New(key As String)
         MapAbcKey = key
         requestCache.Clear()
@@ -38,12 +39,14 @@ Public Class ClassMapAbcApi
             If (lng <= 0 Or lat <= 0) Then
                 Exit Sub
             End If
-            requestCache.Enqueue(New KeyValuePair(Of Double, Double)(lng, lat))
-            ' The timer turns itself off once the queue is empty, so each new entry has to switch
-            ' it back on.
-            If checkTimer.Enabled = False Then
-                checkTimer.Enabled = True
-            End If
+            SyncLock requestCacheLock
+                requestCache.Enqueue(New KeyValuePair(Of Double, Double)(lng, lat))
+                ' The timer turns itself off once the queue is empty, so each new entry has to switch
+                ' it back on.
+                If checkTimer.Enabled = False Then
+                    checkTimer.Enabled = True
+                End If
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetMapAbcAddr")
         End Try
@@ -68,11 +71,11 @@ Public Class ClassMapAbcApi
             Using resp As New IO.StreamReader(req.EndGetResponse(ir).GetResponseStream, True)
                 Dim text As String = resp.ReadToEnd()
                 ' Mid is 1-based, so indexBegin points at the first "{" itself. The length passed
-                ' is the 0-based index of the last "}". For example, "({a})" gives start 2 and
+                ' spans from the first "{" to the last "}". For example, "({a})" gives start 2 and
                 ' length 3, which yields "{a}".
                 Dim indexBegin As Integer = text.IndexOf("{") + 1
                 Dim indexEnd As Integer = text.LastIndexOf("}")
-                text = Mid(text, indexBegin, indexEnd)
+                text = Mid(text, indexBegin, indexEnd - indexBegin + 2)
                 Dim MapAbcAddrResult As MapAbcAddrResult = Newtonsoft.Json.JsonConvert.DeserializeObject(Of MapAbcAddrResult)(text)
                 Dim recommandStr As String = ""
                 ' The summary stays empty when the count is zero. Only the first list entry feeds
@@ -130,13 +133,15 @@ Public Class ClassMapAbcApi
     Public Event recMapAbcAddrRow(o As Object, MapAbcAddrResult As MapAbcAddrResult, lng As Double, lat As Double, recommandStr As String, rowIndex As Integer)
     Private Sub checkTimer_Elapsed(sender As Object, e As System.Timers.ElapsedEventArgs) Handles checkTimer.Elapsed
         Try
-            If requestCache.Count > 0 Then
-                ' The queue is dequeued in the same order it was filled, one pair per tick.
-                Dim kvp As KeyValuePair(Of Double, Double) = requestCache.Dequeue
-                BatchGetMapAbcAddr(kvp.Key, kvp.Value)
-            Else
-                checkTimer.Enabled = False
-            End If
+            SyncLock requestCacheLock
+                If requestCache.Count > 0 Then
+                    ' The queue is dequeued in the same order it was filled, one pair per tick.
+                    Dim kvp As KeyValuePair(Of Double, Double) = requestCache.Dequeue
+                    BatchGetMapAbcAddr(kvp.Key, kvp.Value)
+                Else
+                    checkTimer.Enabled = False
+                End If
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "checkTimer_Elapsed")
         End Try
