@@ -32,6 +32,7 @@ Namespace Mapx
                     Dim tx As Single
                     Dim ty As Single
                     pts.Clear()
+                    MMSubLineListValue.Clear()
                     For Each pt In oneptStrs
                         Try
                             ptary = pt.Split(ptSplit, StringSplitOptions.RemoveEmptyEntries)
@@ -129,8 +130,8 @@ Namespace Mapx
             Dim pt As New MMapPoint()
             Dim ptstr As String = Me.points
             Dim ptsigle() As Char = {"/"c}
-            Dim ptary() As String = ptstr.Split(ptsigle)
-            If ptary.Length > 0 Then
+            Dim ptary() As String = ptstr.Split(ptsigle, StringSplitOptions.RemoveEmptyEntries)
+            If ptary.Length >= 2 Then
                 pt.X = CType(ptary(0), Single)
                 pt.Y = CType(ptary(1), Single)
                 Return pt
@@ -203,7 +204,10 @@ Namespace Mapx
                     If ptlist.Length = 3 Then
                         Dim mtx As New MMapPoint
                         mtx.MSet(CSng(ptlist(0)), CSng(ptlist(2)))
-                        pts.Add(New KeyValuePair(Of Single, Single)(mtx.X, mtx.Y), mtx)
+                        Dim myPair As New KeyValuePair(Of Single, Single)(mtx.X, mtx.Y)
+                        If Not pts.ContainsKey(myPair) Then
+                            pts.Add(myPair, mtx)
+                        End If
                     End If
                 Next
             Catch ex As Exception
@@ -342,16 +346,24 @@ Namespace Mapx
         ''' <returns>距离</returns>
         ''' <remarks></remarks>
         Public Function GetPointToRegionDistance(ByVal p As MMapPoint) As Double
-            '将点集合加入连接线
+            '将首尾点连接以闭合区域，区域内的点返回0
             Dim allpts() As MMapPoint = GetPts()
-            For Each onePt In allpts
-                Me.AddPt(onePt)
-            Next
-            If MMSubLineListValue.Count = 0 Then
+            If IsPointInPolyGon(p) Then
+                Return 0
+            End If
+            Dim regionLines As New List(Of MMSubLine)(MMSubLineListValue.Values)
+            If allpts.Length > 2 Then
+                Dim closeLn As New MMSubLine
+                closeLn.P1 = allpts(allpts.Length - 1)
+                closeLn.P2 = allpts(0)
+                closeLn.LnSN = regionLines.Count
+                regionLines.Add(closeLn)
+            End If
+            If regionLines.Count = 0 Then
                 Return -1
             End If
             Dim dbList As New List(Of Double)()
-            For Each line In MMSubLineListValue.Values
+            For Each line In regionLines
                 Dim isOn As Boolean = IsPointInLine(p, line)
                 If isOn Then
                     Return 0
@@ -456,7 +468,7 @@ Namespace Mapx
             End If
             Dim k1 As Single = GetK(line.P1, p)
             Dim k2 As Single = GetK(p, line.P2)
-            If k1 = k2 Then
+            If k1 = k2 AndAlso p.X >= Math.Min(line.P1.X, line.P2.X) AndAlso p.X <= Math.Max(line.P1.X, line.P2.X) AndAlso p.Y >= Math.Min(line.P1.Y, line.P2.Y) AndAlso p.Y <= Math.Max(line.P1.Y, line.P2.Y) Then
                 Return True
             End If
             Return False
@@ -479,7 +491,7 @@ Namespace Mapx
                 Next
                 roadpoints = RemoveSamePoints(roadpoints)
 
-                Return th.infoName & "," & th.points & "," & th.csn & "," & _
+                Return th.infoName & "," & If(mapxpoints.Length > 0, roadpoints, th.points) & "," & th.csn & "," & _
                     ConvertBooleanToByte(th.isVisible) & "," & th.lineColor.ToArgb & "," & th.sn & "," & th.lineType & "," & th.lineWidth & "," & _
                     CInt(th.infoType) & "," & ConvertBooleanToByte(th.IsShowAll) & "," & th.DisplayContent
             Catch ex As Exception
