@@ -165,10 +165,12 @@ Namespace Mapx
                             .DisplayContent = str(i)
                         End If
 
+                    Else
+                        Return False
                     End If
 
-                    ' With two fields or fewer nothing is assigned, so a PtName still Nothing
-                    ' throws here and the result is also False.
+                    ' With two fields or fewer nothing is assigned and False is returned above. A
+                    ' PtName still Nothing throws here and the result is also False.
                     If .PtName.Length = 0 Then Return False
 
                 End With
