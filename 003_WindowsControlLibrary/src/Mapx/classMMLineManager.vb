@@ -478,9 +478,9 @@ Public Class ClassMMLineManager
 
     ''由服务器获取zone到point的报警设置
     Public Function CmdGetZoneAlertSetByVsnPtSnOld(sqlConn As SqlConnection, vsn As Integer, ptSn As Integer) As List(Of ClassZoneAlertSet)
-        Dim sql As String = "Select *" & _
-               " FROM  zoneAlertSet" & _
-               " WHERE  vsn = " & vsn & " AND zonesn = " & ptSn
+        Dim sql As String = "SELECT ZoneAlertSet.*, Zone.ZoneName " & _
+               " FROM  Zone INNER JOIN ZoneAlertSet ON Zone.ZoneSN = ZoneAlertSet.ZoneSn" & _
+               " WHERE  ZoneAlertSet.vsn = " & vsn & " AND ZoneAlertSet.zonesn = " & ptSn
         Return GetZoneAlertSetListBasic(sqlConn, sql, False)
     End Function
     Public Function InsertRoadAlertSetOld(dbStr As String, m As ClassZoneAlertSet) As Integer
@@ -862,9 +862,9 @@ Public Class ClassMMLineManager
     End Function
 
     Public Function CmdGetPointAlertSetByVsnPtSnOld(sqlConn As SqlConnection, vsn As Integer, ptSn As Integer) As List(Of ClassZoneAlertSet)
-        Dim sql As String = "Select *" & _
-               " FROM  pointsAlertSet" & _
-               " WHERE  vsn = " & vsn & " AND ptsn = " & ptSn
+        Dim sql As String = "SELECT pointsAlertSet.*, points.ptName " & _
+               " FROM  pointsAlertSet INNER JOIN  points ON pointsAlertSet.ptsn = points.ptsn" & _
+               " WHERE  pointsAlertSet.vsn = " & vsn & " AND pointsAlertSet.ptsn = " & ptSn
         Return GetPointAlertSetListBasic(sqlConn, sql, False)
     End Function
     Public Function CmdGetPointAlertSetTmpOld(dbStr As String) As List(Of ClassZoneAlertSet)
@@ -1202,7 +1202,7 @@ Public Class ClassMMLineManager
             Dim result As Integer = 0
             r = "SELECT * FROM ROAD  WHERE (roadSn = '" & mline.sn & "') AND (csn = " & csn & ")"
 
-            Dim tm As New MMLine
+            Dim tm As MMLine = Nothing
             Using sqlReader As SqlDataReader = SqlGetReader(sqlCon, r, "")
                 While sqlReader.Read
                     tm = GetRoadFromReader(sqlReader)
@@ -2199,6 +2199,7 @@ Public Class ClassMMLineManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeleteMMLineBySn")
         End Try
+        Return -1
     End Function
     Public Function DeleteMMLineBySn(csn As Integer, sqlConn As SqlConnection, mml As MMLine) As Integer
         Try
@@ -2220,6 +2221,7 @@ Public Class ClassMMLineManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "UpdateMMLineBySn")
         End Try
+        Return -1
     End Function
 
     Public Function UpdateMMLineBySn(csn As Integer, sqlConn As SqlConnection, mml As MMLine) As Integer
@@ -2239,6 +2241,7 @@ Public Class ClassMMLineManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "UpdateMMLineBySn")
         End Try
+        Return -1
     End Function
 
 
