@@ -22,8 +22,11 @@ Namespace MelmeMex
         Public Function GetResult(monitorLine As Integer) As ClassMelmeMexCommands
             Try
                 _monitorLine = monitorLine
-                ' The WaitOne result is not checked; on timeout the last _cmds stored is returned.
-                sp.WaitOne(20000)
+                sp.Reset()
+                ' On timeout a new, unsuccessful ClassMelmeMexCommands is returned.
+                If Not sp.WaitOne(20000) Then
+                    Return New ClassMelmeMexCommands
+                End If
                 Return _cmds
 
             Catch ex As Exception
@@ -46,9 +49,7 @@ Namespace MelmeMex
                         sp.Set()
                     End If
                 Else
-                    ' With no row for the sn the waiter is released and _cmds keeps its earlier
-                    ' value.
-                    sp.Set()
+                    ' With no row for the sn yet the waiter keeps waiting.
                 End If
 
             Catch ex As Exception
