@@ -29,9 +29,12 @@ Public Class ClassMelmeMexManager
 
 
     Public Function GetSerialNo() As UInt16
-        System.Threading.Interlocked.Add(serialNo, 1)
-        If serialNo > 65530 Then serialNo = 0
-        Return CType(serialNo, UInt16)
+        Dim v As Integer = System.Threading.Interlocked.Increment(serialNo) And &H7FFFFFFF
+        Return CType(v Mod 65531, UInt16)
+    End Function
+
+    Private Function ToInt16Bits(ByVal v As UInt16) As Int16
+        Return BitConverter.ToInt16(BitConverter.GetBytes(v), 0)
     End Function
 
     Public Sub BatchRecData(ByVal data() As Byte, ByVal itcp As TITCP, ByVal para As Object, ByVal trackManager As ClassTrackTidManager)
@@ -150,8 +153,8 @@ Public Class ClassMelmeMexManager
                         RaiseEvent StateUploadEvent(Me, mc, itcp, deviceDate, controlID, deviceSt, alertSt, resState, stateUploadReason, recBytes)
                         Exit Select
                     Case EnumMelmeMexUploadMsgID.分服务器发送心跳
-                        RaiseEvent RecServerClientHeart(Me, itcp, mc.TerminalID, CType(mc.pass, Int32))
-                        itcp.Send(GetServerHeartAckData(mc.TerminalID, CType(mc.pass, UInteger), CType(GetSerialNo(), Int16)))
+                        RaiseEvent RecServerClientHeart(Me, itcp, mc.TerminalID, BitConverter.ToInt32(BitConverter.GetBytes(CType(mc.pass, UInt32)), 0))
+                        itcp.Send(GetServerHeartAckData(mc.TerminalID, CType(mc.pass, UInteger), ToInt16Bits(GetSerialNo())))
                         Exit Select
                     Case EnumMelmeMexUploadMsgID.主服务器心跳确认
                         RaiseEvent RecServerHeartAck(Me, .TerminalID)
@@ -198,7 +201,7 @@ Public Class ClassMelmeMexManager
     Public Event RecServerCommandAck(ByVal sender As Object, ByVal tid As String, ByVal dstTid As String, ByVal dstCmd As EnumMelmeMexUploadMsgID, ByVal oriSerialNo As UInt16)
     Public Function GetServerHeart(ByVal tid As String, ByVal pass As UInt32) As Byte()
         Dim para(-1) As Byte
-        Return GetClientServerSendData(tid, pass, EnumMelmeMexDownloadMsgID.分服务器发送心跳, para, CType(GetSerialNo(), Int16))
+        Return GetClientServerSendData(tid, pass, EnumMelmeMexDownloadMsgID.分服务器发送心跳, para, ToInt16Bits(GetSerialNo()))
     End Function
 
     Public Function GetServerCommandData(ByVal tid As String, ByVal pass As UInt32, ByVal dstTid As String, ByVal dstCmd As EnumMelmeMexDownloadMsgID, ByVal para() As Byte, ByVal serialNo As Int16) As Byte()
@@ -229,7 +232,7 @@ Public Class ClassMelmeMexManager
         pos += 1
         tidResultArr = CType(ConvertShortToArray(srcSerialNo), Byte())
         Array.Copy(tidResultArr, 0, mainBody, pos, tidResultArr.Length)
-        Return GetClientServerSendData(tid, pass, EnumMelmeMexDownloadMsgID.分服务器回复下发命令确认, mainBody, CType(GetSerialNo(), Int16))
+        Return GetClientServerSendData(tid, pass, EnumMelmeMexDownloadMsgID.分服务器回复下发命令确认, mainBody, ToInt16Bits(GetSerialNo()))
     End Function
 
     Public Event RecServerCommandData(ByVal sender As Object, ByVal dstTid As String, ByVal dstCmd As EnumMelmeMexDownloadMsgID, ByVal dstCmdData() As Byte)
@@ -426,7 +429,7 @@ Public Class ClassMelmeMexManager
             Dim data(19 + msgBody.Length - 1) As Byte
             data(pos) = ver : pos += 1
             Dim tmp() As Byte
-            tmp = CType(ConvertShortToArray(CType(serialNo, UInt16)), Byte())
+            tmp = CType(ConvertShortToArray(BitConverter.ToUInt16(BitConverter.GetBytes(serialNo), 0)), Byte())
             Array.Copy(tmp, 0, data, pos, tmp.Length)
             pos += tmp.Length
             tmp = CType(GetBCDArray(tid, 16, ""), Byte())
@@ -513,6 +516,7 @@ Public Class ClassMelmeMexManager
 
     Private Function GetEscapeBasicPacket(ByVal packetBody() As Byte, ByVal headFlag As Byte, ByVal replaceFlag As Byte) As Byte()
         Try
+            Dim xorb As Byte = GetXorCrcBasic(packetBody)
             Escap(packetBody, 0, headFlag, replaceFlag)
             Dim data(1 + 1 + packetBody.Length) As Byte
             Dim pos As Integer = 0
@@ -521,16 +525,10 @@ Public Class ClassMelmeMexManager
             pos += packetBody.Length
             pos += 1
             data(pos) = headFlag
-            pos = 2
-            Dim xorb As Byte = data(1)
-            While pos < data.Length - 2
-                xorb = CType(xorb Xor data(pos), Byte)
-                pos += 1
-            End While
-            If xorb = &H7E Then
+            If xorb = headFlag OrElse xorb = replaceFlag Then
                 Array.Resize(data, data.Length + 1)
-                data(data.Length - 3) = &H7D
-                data(data.Length - 2) = 2
+                data(data.Length - 3) = replaceFlag
+                data(data.Length - 2) = CType(IIf(xorb = headFlag, 2, 1), Byte)
             Else
                 data(data.Length - 2) = xorb
             End If
