@@ -34,9 +34,10 @@ Public Class ClassPhoto
         Me.total = total
 
 
-        ' Only the packet whose index equals total starts assembly. Held packets are joined in
-        ' ascending index order, so 3-byte and 2-byte packets give 5 bytes.
-        If index = total Then
+        ' Assembly starts once the held indices run without a gap up to total, whatever order
+        ' they arrived in. Held packets are joined in ascending index order, so 3-byte and
+        ' 2-byte packets give 5 bytes.
+        If photoPackets.Keys(photoPackets.Count - 1) = total AndAlso photoPackets.Count = total - photoPackets.Keys(0) + 1 AndAlso photoPackets.Count >= total Then
             Dim i1 As Integer
             Dim bytePhoto As Byte() = New Byte(0) {}
             System.Array.Resize(bytePhoto, 0)
@@ -47,6 +48,8 @@ Public Class ClassPhoto
             Next
             My.Application.Log.WriteEntry(String.Format("RaiseEvent photo ,tid:{0},index:{1},total:{2},packet:{3}", tid, index, total, BitConverter.ToString(packet)))
             RaiseEvent RecEntirePhoto(New Object, tid, bytePhoto)
+            ' The next photo of this tid starts from an empty set.
+            photoPackets.Clear()
         End If
 
         ' Updated on every packet, so IsExpired measures the time since the last one.
