@@ -48,11 +48,13 @@ Namespace MelmeMex
                 ' Expired entries are collected first, because removing from the table while
                 ' enumerating Values would break the loop.
                 Dim list As New List(Of ClassPhoto)
-                For Each phoneClass As ClassPhoto In photosHash.Values
-                    If phoneClass.IsExpired Then
-                        list.Add(phoneClass)
-                    End If
-                Next
+                SyncLock photosHash.SyncRoot
+                    For Each phoneClass As ClassPhoto In photosHash.Values
+                        If phoneClass.IsExpired Then
+                            list.Add(phoneClass)
+                        End If
+                    Next
+                End SyncLock
                 For Each phoneClass As ClassPhoto In list
                     photosHash.Remove(phoneClass.tid)
                 Next
