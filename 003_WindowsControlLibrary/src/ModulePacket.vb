@@ -288,7 +288,7 @@ Public Module ModulePacket
             Dim tmp(length - 1) As Byte
             Array.Copy(bcd, index, tmp, 0, tmp.Length)
             ' The two year bytes are joined as text, so 0x12 0x34 gives "1234" before conversion.
-            Dim d As DateTime = New DateTime(Hex(tmp(0)) + Hex(tmp(1)), Hex(tmp(2)), Hex(tmp(3)), Hex(tmp(4)), Hex(tmp(5)), 0)
+            Dim d As DateTime = New DateTime(Hex(tmp(0)) + tmp(1).ToString("X2"), Hex(tmp(2)), Hex(tmp(3)), Hex(tmp(4)), Hex(tmp(5)), 0)
             Return d
 
         Catch ex As Exception
@@ -439,7 +439,7 @@ Public Module ModulePacket
         Return BitConverter.GetBytes(s)
     End Function
     Public Function GetDoubleFromArray(b() As Byte, i As Integer) As Double
-        Return BitConverter.ToSingle(b, i)
+        Return BitConverter.ToDouble(b, i)
     End Function
 
     ''' <summary>
@@ -567,7 +567,7 @@ Public Module ModulePacket
         Return d
     End Function
     Public Function GetDWordFromByteUlong(tmpBytes() As Byte, j As Integer) As UInt64
-        Dim d As Integer = 0
+        Dim d As UInt64 = 0
         d = tmpBytes(j)
         j += 1
         d = (d << 8) + tmpBytes(j)
@@ -651,7 +651,7 @@ Public Module ModulePacket
             bcd(bc.Length - i - 1) = bc(i)
             i += 1
         End While
-        Return BitConverter.ToInt64(bcd, 0)
+        Return BitConverter.ToUInt64(bcd, 0)
     End Function
 
     Public Function StrDup(convertInt As Integer, len As Integer) As String
@@ -706,19 +706,20 @@ Public Module ModulePacket
         Return d
     End Function
     Public Function ConvertBcdHexToDateFullYear(bcd() As Byte) As DateTime
-        ' ToString("d2") followed by Hex turns each year byte back into its two BCD digits, which
-        ' are then concatenated: 0x12 0x34 gives year 1234.
-        Dim d As DateTime = New DateTime(Hex(bcd(0).ToString("d2")) + Hex(bcd(1).ToString("d2")), Hex(bcd(2)), Hex(bcd(3)), Hex(bcd(4)), Hex(bcd(5)), Hex(bcd(6)))
+        ' ToString("d2") followed by Hex turns the first year byte back into its BCD digits, and
+        ' ToString("X2") keeps both digits of the second; they are then concatenated: 0x12 0x34
+        ' gives year 1234.
+        Dim d As DateTime = New DateTime(Hex(bcd(0).ToString("d2")) + bcd(1).ToString("X2"), Hex(bcd(2)), Hex(bcd(3)), Hex(bcd(4)), Hex(bcd(5)), Hex(bcd(6)))
         Return d
     End Function
     Public Function ConvertBcdHexToDateYYYYMMDD(bcd() As Byte) As DateTime
-        Dim d As DateTime = New DateTime(Hex(bcd(0).ToString("d2")) + Hex(bcd(1).ToString("d2")), Hex(bcd(2)), Hex(bcd(3)))
+        Dim d As DateTime = New DateTime(Hex(bcd(0).ToString("d2")) + bcd(1).ToString("X2"), Hex(bcd(2)), Hex(bcd(3)))
         Return d
     End Function
     Public Function ConvertBcdHexToDateFullYear(recBytes() As Byte, startIndex As Integer) As DateTime
         Dim st(6) As Byte
         Array.Copy(recBytes, startIndex, st, 0, st.Length)
-        Dim d As DateTime = New DateTime(Hex(st(0).ToString("d2")) + Hex(st(1).ToString("d2")), Hex(st(2)), Hex(st(3)), Hex(st(4)), Hex(st(5)), Hex(st(6)))
+        Dim d As DateTime = New DateTime(Hex(st(0).ToString("d2")) + st(1).ToString("X2"), Hex(st(2)), Hex(st(3)), Hex(st(4)), Hex(st(5)), Hex(st(6)))
         Return d
     End Function
     Public Function ConvertBcdHexToDateFullYear(bcdStr As String) As DateTime
@@ -726,7 +727,7 @@ Public Module ModulePacket
             Dim b(bcdStr.Length / 2 - 1) As Byte
             Dim i As Integer = 0
             While i < b.Length
-                b(i) = CByte(Mid(bcdStr, i * 2 + 1, 2))
+                b(i) = Convert.ToByte(Mid(bcdStr, i * 2 + 1, 2), 16)
                 i += 1
             End While
             Return ConvertBcdHexToDateFullYear(b)
@@ -740,7 +741,7 @@ Public Module ModulePacket
             Dim b(bcdStr.Length / 2 - 1) As Byte
             Dim i As Integer = 0
             While i < b.Length
-                b(i) = CByte(Mid(bcdStr, i * 2 + 1, 2))
+                b(i) = Convert.ToByte(Mid(bcdStr, i * 2 + 1, 2), 16)
                 i += 1
             End While
             Return ConvertBcdHexToDate(b)
@@ -885,7 +886,7 @@ Public Module ModulePacket
             ' the pair in b.
             Array.Copy(b, index + 2, re, index + 1, re.Length - index - 1)
             b = re
-            UnEscap(b, searchFlag, replaceFlag, index + 2)
+            UnEscap(b, searchFlag, replaceFlag, index + 1)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "UnEscap")
         End Try
