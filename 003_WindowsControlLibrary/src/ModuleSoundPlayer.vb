@@ -6,7 +6,7 @@ Module ModuleSoundPlayer
             .Filter = "*.wav|*.wav"
             ' Cleared so an earlier pick is not preselected when the dialog reopens.
             .FileName = ""
-            .DefaultExt = "*.wav"
+            .DefaultExt = "wav"
             .InitialDirectory = Application.StartupPath
             If .ShowDialog(f) = DialogResult.OK Then
                 displayTextBox.Text = .FileName
