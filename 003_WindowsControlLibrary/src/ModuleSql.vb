@@ -12,9 +12,8 @@ Public Module ModuleSql
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "SqlGetExecuteScalar1")
+            Throw
         End Try
-        ' Nothing also comes back when the query yields no rows, so a failure looks like an empty
-        ' result.
         Return Nothing
     End Function
 
@@ -31,6 +30,7 @@ Public Module ModuleSql
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "SqlGetExecuteScalar")
+            Throw
         End Try
         Return Nothing
     End Function
