@@ -159,6 +159,7 @@ Public Module ModuleTerminalCommand
     End Function
 
     Public Function GetCmdCut(ByVal csn As Integer, ByVal tid As String, ByVal subCmd As EnumCmdCutMode, ByVal vno As String) As String
+        If IsValidTid(tid) = False Then Return Nothing
         Dim subCmdInt As Integer = CType(subCmd, Integer)
         Return String.Format("cmdcut,{0},{1},{2},{3};", csn, tid, subCmdInt, vno)
     End Function
