@@ -159,9 +159,9 @@ Public Module ModuleZip
                         zipStream.Write(sBytes, 0, sBytes.Length)
                     End Using
                     stream.Position = 0
-                    Dim compressed(stream.Length) As Byte
+                    Dim compressed(stream.Length - 1) As Byte
                     stream.Read(compressed, 0, compressed.Length)
-                    Dim zipBuffer(compressed.Length + 3 + 1) As Byte
+                    Dim zipBuffer(compressed.Length + 3) As Byte
                     System.Buffer.BlockCopy(compressed, 0, zipBuffer, 4, compressed.Length)
                     System.Buffer.BlockCopy(BitConverter.GetBytes(sBytes.Length), 0, zipBuffer, 0, 4)
                     result = Convert.ToBase64String(zipBuffer)
