@@ -60,7 +60,6 @@ Public Class YGroupBox
 
     Private LG As LinearGradientBrush
 
-    Private textValue As String = String.Empty ' Control.Text 不返回 Nothing
     Protected Overrides Sub OnPaintBackground(ByVal pevent As System.Windows.Forms.PaintEventArgs)
 
         MyBase.OnPaintBackground(pevent)
@@ -73,11 +72,12 @@ Public Class YGroupBox
 
     Public Overrides Property Text() As String
         Get
-            Return DirectCast(textValue, String)
+            Return MyBase.Text
         End Get
 
         Set(value As String)
-            textValue = value
+            MyBase.Text = value
+            Me.Invalidate()
         End Set
     End Property
 
@@ -125,7 +125,7 @@ Public Class YTabControl
     Protected Overrides Sub OnDrawItem(ByVal e As DrawItemEventArgs)
 
         ' Choose colors based on page selected or not.
-        If e.State = DrawItemState.Selected Then
+        If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
 
             ' Fill background with the solid brush.
             e.Graphics.FillRectangle(Me.lgSolidBrush, e.Bounds)
@@ -153,7 +153,9 @@ Public Class YTabControl
         End Try
 
         ' Draw the tab text.
-        e.Graphics.DrawString(Me.TabPages(e.Index).Text, Me.Font, Me.pen.Brush, e.Bounds.X + Me.Margin.Left, e.Bounds.Y + Me.Margin.Top)
+        Using textBrush As Brush = Me.pen.Brush
+            e.Graphics.DrawString(Me.TabPages(e.Index).Text, Me.Font, textBrush, e.Bounds.X + Me.Margin.Left, e.Bounds.Y + Me.Margin.Top)
+        End Using
 
 
         MyBase.OnDrawItem(e)
