@@ -17,8 +17,7 @@ Public Class PCodeManager
                     '打开文件
                     Dim strArr() As String = {","}
 
-                    Dim MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(currentDir, System.Text.Encoding.Unicode)
-                    MyReader = .OpenTextFieldParser(currentDir, strArr)
+                    Using MyReader As Microsoft.VisualBasic.FileIO.TextFieldParser = .OpenTextFieldParser(currentDir, strArr)
                     '直接使用Microsoft.VisualBasic.FileIO.FileSystem.OpenTextFieldParser也是一样的
                     MyReader.TrimWhiteSpace = True
 
@@ -35,7 +34,7 @@ Public Class PCodeManager
                             Exit While
                         End If
                     End While
-                    MyReader.Close()
+                    End Using
                 End If
             End With
         Catch ex As Exception
