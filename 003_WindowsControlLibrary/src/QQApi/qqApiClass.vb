@@ -106,12 +106,14 @@ Public Class ClassQQApi
         Try
             If lng <= 0 Or lat <= 0 Then Return
 
-            requestCache.Enqueue(New KeyValuePair(Of Double, Double)(lng, lat))
-            ' The timer stops itself once the queue is empty, so each new request has to start it
-            ' again.
-            If checkTimer.Enabled = False Then
-                checkTimer.Enabled = True
-            End If
+            SyncLock requestCache
+                requestCache.Enqueue(New KeyValuePair(Of Double, Double)(lng, lat))
+                ' The timer stops itself once the queue is empty, so each new request has to start it
+                ' again.
+                If checkTimer.Enabled = False Then
+                    checkTimer.Enabled = True
+                End If
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetQQAddr")
         End Try
@@ -178,12 +180,17 @@ Public Class ClassQQApi
     ''' </summary>
     Private Sub checkTimer_Elapsed(sender As Object, e As System.Timers.ElapsedEventArgs) Handles checkTimer.Elapsed
         Try
-            If requestCache.Count > 0 Then
-                Dim qq = requestCache.Dequeue
-                BatchGetQQAddr(qq.Key, qq.Value)
-            Else
-                checkTimer.Enabled = False
-            End If
+            Dim qq As KeyValuePair(Of Double, Double)
+            Dim hasReq As Boolean = False
+            SyncLock requestCache
+                If requestCache.Count > 0 Then
+                    qq = requestCache.Dequeue
+                    hasReq = True
+                Else
+                    checkTimer.Enabled = False
+                End If
+            End SyncLock
+            If hasReq Then BatchGetQQAddr(qq.Key, qq.Value)
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "checkTimer_Elapsed")
