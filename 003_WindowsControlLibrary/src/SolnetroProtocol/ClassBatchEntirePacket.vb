@@ -63,7 +63,7 @@ Public Class ClassBatchEntirePacket
                                     End If
 
                                 Else
-                                    If myrecBytes(startIndex + extendLen) = flag Then
+                                    If startIndex + extendLen < myrecBytes.Length AndAlso myrecBytes(startIndex + extendLen) = flag Then
                                         Dim newpack(extendLen - 1) As Byte
                                         Array.Copy(myrecBytes, startIndex, newpack, 0, newpack.Length)
                                         RaiseEvent recEntirePacket(myrecBytes, newpack, flag, itcp)
