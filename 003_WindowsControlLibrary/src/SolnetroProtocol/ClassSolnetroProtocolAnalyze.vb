@@ -360,9 +360,9 @@ Namespace SolnetroProtocol
                 graph3 = Hex(myRecBytes(myi))
                 myi += 1
                 graph3 = graph3 * 100 + Hex(myRecBytes(myi))
-                ' The divisor is 60 × 10^(digit count of graph3): 1234 divides by 600000, while
-                ' 123 (from 01 23) divides by 60000.
-                graph1 += graph3 / (60 * Math.Pow(10, graph3.ToString.Length))
+                ' The fraction always has four digits, so the divisor is 60 × 10^4: 1234 and
+                ' 0123 both divide by 600000.
+                graph1 += graph3 / (60 * Math.Pow(10, 4))
                 myi += 1
                 t = myRecBytes(myi)
                 t = t >> 4
@@ -387,7 +387,7 @@ Namespace SolnetroProtocol
                 ' of 18), minutes 31 (low nibble of 18, high nibble of 19), fraction 2345 (low
                 ' nibble of 19, byte 20, high nibble of 21), so 113 + 31/60 + 2345/600000, about
                 ' 113.5206.
-                graph2 += (graph3 / 60) + (graph4 / (60 * Math.Pow(10, graph4.ToString.Length)))
+                graph2 += (graph3 / 60) + (graph4 / (60 * Math.Pow(10, 4)))
 
                 dirByteTmp = myRecBytes(myi)
                 gpstj = (dirByteTmp >> 1) And &H1
@@ -424,7 +424,7 @@ Namespace SolnetroProtocol
                 End If
                 ' Only a non-Nothing result from the manager is escaped, wrapped under "tkepho"
                 ' and raised; other calls only feed the manager.
-                photoBytes = photoManager.Add(photoSim, t, cameraNo, imgNo, photoBytes, EmptyFlag.FF, Now, graph2, graph1, photoDirection)
+                photoBytes = photoManager.Add(photoSim, t, cameraNo, imgNo, photoBytes, EmptyFlag.FF, photoDate, graph2, graph1, photoDirection)
                 If photoBytes IsNot Nothing Then
                     photoBytes = commDataManager.GetEscap(photoBytes)
                     photoBytes = ModuleFuctions.GetBinarySendBytes("tkepho", photoBytes)
@@ -442,7 +442,7 @@ Namespace SolnetroProtocol
         ''' reassembler, 38 '&amp;' is a mileage and fuel frame, 42 '*' goes to the "*HQ"
         ''' reassembler, and anything else is split as comma text and raised as RecControlMessage.
         ''' Empty input is ignored. The one-byte reply 170 (0xAA) is sent only after 36, 38 and 42
-        ''' are handled; an exception skips it and is swallowed without a log.
+        ''' are handled; an exception skips it and is logged.
         ''' </summary>
         Public Sub BatchTcp(ByVal itcp As TITCP, ByVal myRecBytes() As Byte)
             Dim iResponse() As Byte
@@ -577,7 +577,7 @@ Namespace SolnetroProtocol
                 End Select
 
             Catch ex As Exception
-
+                My.Application.Log.WriteException(ex, TraceEventType.Critical, "BatchTcp")
             End Try
         End Sub
 
@@ -623,10 +623,11 @@ Namespace SolnetroProtocol
                                 ' Raised before parsing, so isValide still holds its default value
                                 ' here.
                                 RaiseEvent NeedUpdateTerminalManager(entirePacket, recPacketStr, itcp, isValide)
-                                BatchForV1Standard(recArr, recPacketStr, itcp, entirePacket, sm, isValide)
-                                If sm Is Nothing Then
+                                Dim psm As ClassSendMsg = sm
+                                BatchForV1Standard(recArr, recPacketStr, itcp, entirePacket, psm, isValide)
+                                If psm Is Nothing Then
                                 Else
-                                    RaiseEvent RecPosition(itcp, entirePacket, sm)
+                                    RaiseEvent RecPosition(itcp, entirePacket, psm)
                                 End If
                                 recArr = Nothing
 
@@ -806,6 +807,7 @@ Namespace SolnetroProtocol
             Catch ex As Exception
 
                 My.Application.Log.WriteException(ex, TraceEventType.Critical, "BatchForV1Standard" & If(ex.InnerException IsNot Nothing, ex.InnerException.Message, ex.Message))
+                sendmsg1 = Nothing
             End Try
 
         End Sub
@@ -1204,7 +1206,7 @@ Namespace SolnetroProtocol
                             Dim end1 As Integer = GetCharIndex(recBytes, start1, ",")
                             Dim ordBuffer() As Byte
                             ReDim ordBuffer(end1 - start1 - 1)
-                            Array.Resize(ordBuffer, 0)
+                            Array.Resize(ordBuffer, end1 - start1)
                             Array.Copy(recBytes, start1, ordBuffer, 0, ordBuffer.Length)
                             Dim ordStr As String = System.Text.Encoding.GetEncoding("GB2312").GetString(ordBuffer)
                             Dim sim As String
@@ -1929,7 +1931,7 @@ Namespace SolnetroProtocol
         ''' <summary>
         ''' Common part of V1 and V10 frames: time, validity, position, speed, heading and, for
         ''' BatchForV1 only, the status field. Returns Nothing on empty input, a non-numeric date or
-        ''' time, or any exception, which is not logged.
+        ''' time, or any exception, which is logged.
         ''' </summary>
         Private Function BatchForBasic(ByVal recArray() As String, ByVal tId As String, ByVal tip As String, ByVal recBytesTotal As Integer, _
                        ByVal ti As TITCP, ByVal recBytes() As Byte, ByVal t As ExtendErrType) As ClassSendMsg
@@ -1998,7 +2000,7 @@ Namespace SolnetroProtocol
                 End With
                 Return sendmsg1
             Catch ex As Exception
-
+                My.Application.Log.WriteException(ex, TraceEventType.Critical, "BatchForBasic")
             End Try
             Return Nothing
         End Function
@@ -2230,12 +2232,13 @@ Namespace SolnetroProtocol
                     If Not tid Is Nothing Then
                         '终端强行连到服务器时，itcp为nothing
                         recV = (Convert.ToByte(myrecArr(1), 16) * 255) + Convert.ToByte(myrecArr(2), 16)
-                        BatchForV1Standard(myrecArr, tid, itcp, tmp, sm, isValide)
+                        Dim psm As ClassSendMsg = sm
+                        BatchForV1Standard(myrecArr, tid, itcp, tmp, psm, isValide)
                         RaiseEvent NeedUpdateTerminalManager(myrecArr, tid, itcp, isValide)
-                        If sm Is Nothing Then
+                        If psm Is Nothing Then
                             Exit Sub
                         End If
-                        RaiseEvent RecPosition(itcp, tmp, sm)
+                        RaiseEvent RecPosition(itcp, tmp, psm)
 
                     End If
                 End Using
@@ -2264,9 +2267,10 @@ Namespace SolnetroProtocol
                         If (direct And &H1) = 1 Then
                             speed *= -1
                         End If
-                        BatchForV1Standard(myRecArr, tid, itcp, entirePacket, sm, isValide)
-                        If Not sm Is Nothing Then
-                            RaiseEvent RecPosition(itcp, entirePacket, sm)
+                        Dim psm As ClassSendMsg = sm
+                        BatchForV1Standard(myRecArr, tid, itcp, entirePacket, psm, isValide)
+                        If Not psm Is Nothing Then
+                            RaiseEvent RecPosition(itcp, entirePacket, psm)
                         End If
 
                         RaiseEvent NeedUpdateTerminalManager(myRecArr, tid, itcp, isValide)
