@@ -1,4 +1,5 @@
 Imports System.Threading
+Imports System.Runtime.CompilerServices
 
 Namespace TELVILIN
 Public Class ClassTELVILIN
@@ -7,6 +8,7 @@ Public Class ClassTELVILIN
     Private WithEvents timeOutTimer As New Timers.Timer
     Private timeOut As Integer = 60
     Private dzSeq As Integer = 0
+    Private loggedIn As New ConditionalWeakTable(Of TITCP, Object)
     Public Sub New(ByVal username As String, ByVal password As String, ByVal tOut As Integer)
         loginUserName = username
         loginPassword = password
@@ -231,11 +233,17 @@ Public Class ClassTELVILIN
                             pointer += 8
 
                             If Trim(mqc) = loginUserName And Trim(mqp) = loginPassword Then
+                                loggedIn.GetValue(itcp, Function(k) New Object())
                                 itcp.Send(GetLoginResult(seq, EnumErrorCode.成功))
                             Else
+                                loggedIn.Remove(itcp)
                                 itcp.Send(GetLoginResult(seq, EnumErrorCode.查询失败))
                             End If
                         Case EnumMsgID.订单请求下发
+                            Dim loginState As Object = Nothing
+                            If Not loggedIn.TryGetValue(itcp, loginState) Then
+                                Exit Sub
+                            End If
                             Dim dz As New ClassDianZhaoInfo
                             With dz
                                 .scheduleId = System.Text.Encoding.ASCII.GetString(packet, pointer, 16)
@@ -305,11 +313,15 @@ Public Class ClassTELVILIN
                                 .taxiId = taxiId
                                 .DianZhaoSerialNo = seq
                                 .Itcp = itcp
-                                .CreateDate = DateAdd(DateInterval.Second, timeOut, Now)
+                                .CreateDate = Now
 
                             End With
                             Interlocked.CompareExchange(dzSeq, 0, &HFF)
                             SyncLock dianZhaoHash.SyncRoot
+                                Do While dianZhaoHash.ContainsKey(CInt(dzSeq)) AndAlso dianZhaoHash.Count < &HFF
+                                    Interlocked.Increment(dzSeq)
+                                    Interlocked.CompareExchange(dzSeq, 0, &HFF)
+                                Loop
                                 dianZhaoHash.Add(CInt(dzSeq), dz)
                             End SyncLock
 
@@ -334,8 +346,9 @@ Public Class ClassTELVILIN
                 Dim h = New Hashtable()
                 For Each de As DictionaryEntry In dianZhaoHash
                     If DateDiff(DateInterval.Second, CDate(de.Value.CreateDate), Now) > timeOut Then
-                        Dim r() As Byte = GetDianZhaoResult(0, de.Value.DianZhaoSerialNo, de.Value.scheduleId)
+                        Dim r() As Byte = GetDianZhaoResult(0, 0, de.Value.scheduleId)
                         If r IsNot Nothing Then
+                            Array.Copy(ModulePacket.ConvertInt32ToArray(de.Value.DianZhaoSerialNo), 0, r, 8, 4)
                             de.Value.Itcp.Send(r)
                         End If
                         h.Add(de.Key, de.Value)
@@ -344,10 +357,10 @@ Public Class ClassTELVILIN
                 For Each de As DictionaryEntry In h
                     dianZhaoHash.Remove(de.Key)
                 Next
+                If dianZhaoHash.Count = 0 Then
+                    timeOutTimer.Stop()
+                End If
             End SyncLock
-            If dianZhaoHash.Count = 0 Then
-                timeOutTimer.Stop()
-            End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "timeOutTimer_Elapsed")
         End Try
