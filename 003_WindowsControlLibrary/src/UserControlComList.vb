@@ -177,10 +177,10 @@ Public Class UserControlComList
     ''' <remarks></remarks>
     Private Sub portValue_DataReceived(ByVal sender As Object, ByVal e As IO.Ports.SerialDataReceivedEventArgs) Handles portValue.DataReceived
         With portValue
-            Dim str(4095) As Byte
+            Dim str(Math.Max(.BytesToRead, 4096) - 1) As Byte
             ' SerialPort raises DataReceived on a worker thread. Subscribers to portDataReceived
             ' must marshal to the UI thread before touching controls.
-            Dim count As Integer = .Read(str, 0, .BytesToRead)
+            Dim count As Integer = .Read(str, 0, Math.Min(.BytesToRead, str.Length))
             ' The buffer is trimmed to the bytes actually read, for example 10 waiting bytes give
             ' a 10-element array.
             Array.Resize(str, count)
