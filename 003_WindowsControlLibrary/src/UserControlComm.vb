@@ -8,10 +8,9 @@ Public Class UserControlComm
     'DBPass属性设置
     Private Sub TextBoxDBPass_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxDBPass.TextChanged
         Try
-            ' Trimming and then setting the property writes the text back into the box, which
-            ' raises this handler again. The round trip stops once the box already holds the
-            ' trimmed text.
-            DBPass = Trim(TextBoxDBPass.Text)
+            ' The trimmed text goes to the backing field only, so the box keeps what was typed
+            ' and the caret stays where it is.
+            dbPassValue = Trim(TextBoxDBPass.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -19,7 +18,7 @@ Public Class UserControlComm
     'CommAddr属性设置
     Private Sub TextBoxCommAddr_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxCommAddr.TextChanged
         Try
-            CommAddr = Trim(TextBoxCommAddr.Text)
+            commAddrValue = Trim(TextBoxCommAddr.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -27,7 +26,7 @@ Public Class UserControlComm
     'DBAddr属性设置
     Private Sub TextBoxDBAddr_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxDBAddr.TextChanged
         Try
-            DBAddr = Trim(TextBoxDBAddr.Text)
+            dbAddrValue = Trim(TextBoxDBAddr.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -35,7 +34,7 @@ Public Class UserControlComm
     'DBUsername属性设置
     Private Sub TextBoxDBUsername_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxDBUsername.TextChanged
         Try
-            DBUsername = Trim(TextBoxDBUsername.Text)
+            dbUsernameValue = Trim(TextBoxDBUsername.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -43,9 +42,9 @@ Public Class UserControlComm
     'CommPort属性设置
     Private Sub TextBoxCommPort_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxCommPort.TextChanged
         Try
-            ' The trimmed text is converted to Integer here. A conversion failure lands in the
-            ' catch and shows the error box instead of updating the port.
-            CommPort = Trim(TextBoxCommPort.Text)
+            ' The trimmed text is converted to Integer here. Text that is not a number stores 0
+            ' so the stored port always follows the box.
+            Integer.TryParse(Trim(TextBoxCommPort.Text), commPortValue)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -53,7 +52,7 @@ Public Class UserControlComm
     'DBPort属性设置
     Private Sub TextBoxDBPort_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxDBPort.TextChanged
         Try
-            DBPort = Trim(TextBoxDBPort.Text)
+            Integer.TryParse(Trim(TextBoxDBPort.Text), dbPortValue)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
