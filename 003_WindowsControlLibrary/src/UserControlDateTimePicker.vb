@@ -139,13 +139,13 @@ Public Class UserControlDateTimePicker
                     Me.StartTime = GetStartTime(D)
                     Me.EndTime = GetEndTime(D)
                 Case EnumDateSelect.最近三天
-                    ' Minus two days plus today gives three calendar days; minus seven in the week
-                    ' case gives eight.
+                    ' Minus two days plus today gives three calendar days; minus six in the week
+                    ' case gives seven.
                     Dim D As Date = DateAdd(DateInterval.Day, -2, Now)
                     Me.StartTime = GetStartTime(D)
                     Me.EndTime = GetEndTime(Now)
                 Case EnumDateSelect.最近一周
-                    Dim D As Date = DateAdd(DateInterval.Day, -7, Now)
+                    Dim D As Date = DateAdd(DateInterval.Day, -6, Now)
                     Me.StartTime = GetStartTime(D)
                     Me.EndTime = GetEndTime(Now)
                 Case EnumDateSelect.本月
@@ -169,9 +169,9 @@ Public Class UserControlDateTimePicker
 
     Public Function GetStartTime(ByVal d As Date) As Date
         Dim dPar As Date
-        ' Starts one second after midnight, so a record stamped exactly 00:00:00 falls outside the
+        ' Starts at midnight, so a record stamped exactly 00:00:00 falls inside the
         ' range.
-        dPar = New System.DateTime(d.Year, d.Month, d.Day, 0, 0, 1)
+        dPar = New System.DateTime(d.Year, d.Month, d.Day, 0, 0, 0)
         Return dPar
     End Function
     Public Function GetEndTime(ByVal d As Date) As Date
