@@ -121,12 +121,17 @@ Public Class UserControlGate
                     .Text = "确定"
                     SetModiState(True)
                 Case "确定"
-                    ' The caption is reset before collecting values, so if SetValue throws on a
-                    ' bad port, the button shows 修改 while the fields stay enabled.
+                    ' The caption is reset only after the values are collected, so a bad port
+                    ' leaves the button showing 确定 while the fields stay enabled.
+                    Try
+                        ' The button is passed on as the event sender, and handlers run before the
+                        ' fields are disabled.
+                        SetValue(sender)
+                    Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
+                        RaiseEvent ValueChangedError(sender, ex.Message)
+                        Return
+                    End Try
                     .Text = "修改"
-                    ' The button is passed on as the event sender, and handlers run before the
-                    ' fields are disabled.
-                    SetValue(sender)
                     SetModiState(False)
             End Select
         End With
