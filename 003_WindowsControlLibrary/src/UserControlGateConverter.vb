@@ -13,6 +13,10 @@ Public Class UserControlGateConverter
                 ButtonModify.Text = "保存"
 
             Case "保存"
+                Dim p As Integer
+                If Not Integer.TryParse(MaskedTextBoxListenPort.Text, p) OrElse
+                   Not Integer.TryParse(MaskedTextBoxTmTransPort.Text, p) OrElse
+                   Not Integer.TryParse(MaskedTextBoxTransPort.Text, p) Then Return
                 SetEnableState(False)
                 ButtonModify.Text = "修改"
                 Dim sv As New StruGateConverterValue
