@@ -64,7 +64,7 @@ Public Class UserControlLongTimeControl
     End Function
     Public Function GetTimeStringFromMaskedTextBox(ByVal msk As MaskedTextBox) As String
         Dim s As String
-        s = msk.Text.Replace(":", "")
+        s = msk.MaskedTextProvider.ToString(True, False).Replace(msk.PromptChar, "0"c)
         Return s
     End Function
     Public Function GetHHmmDDMMyy(ByVal dt As DateTimePicker) As String
