@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Settings panel whose public properties mirror its text boxes. Each setter writes its box, and
-''' each box's TextChanged handler writes back the trimmed text, so the two stay in step.
+''' each box's TextChanged handler stores the trimmed text, so the two stay in step.
 ''' </summary>
 Public Class UserControlTransmit
     Public Sub New()
@@ -22,7 +22,7 @@ Public Class UserControlTransmit
     Private Sub TextBoxDBPass_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxDBPass.TextChanged
         Try
             '修改相应的属性
-            Me.DBPass = Trim(Me.TextBoxDBPass.Text)
+            dbPassValue = Trim(Me.TextBoxDBPass.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -31,7 +31,7 @@ Public Class UserControlTransmit
     Private Sub TextBoxCommAddr_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxCommAddr.TextChanged
         Try
             '修改相应的属性
-            Me.CommAddr = Trim(Me.TextBoxCommAddr.Text)
+            commAddrValue = Trim(Me.TextBoxCommAddr.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -40,7 +40,7 @@ Public Class UserControlTransmit
     Private Sub TextBoxDBAddr_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxDBAddr.TextChanged
         Try
             '修改相应的属性
-            Me.DBAddr = Trim(Me.TextBoxDBAddr.Text)
+            dbAddrValue = Trim(Me.TextBoxDBAddr.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -49,17 +49,17 @@ Public Class UserControlTransmit
     Private Sub TextBoxDBUsername_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxDBUsername.TextChanged
         Try
             '修改相应的属性
-            Me.DBUsername = Trim(Me.TextBoxDBUsername.Text)
+            dbUsernameValue = Trim(Me.TextBoxDBUsername.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
     End Sub
     Private Sub TextBoxCommPort_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxCommPort.TextChanged
-        ' An empty box makes CInt throw, so clearing a port field shows the error box and leaves
-        ' the port property at its last value. The other port handlers behave the same way.
+        ' Text that is not a number stores 0, so the stored port always follows the box. The
+        ' other port handlers behave the same way.
         Try
             '修改相应的属性
-            Me.CommPort = CInt(Trim(Me.TextBoxCommPort.Text))
+            Integer.TryParse(Trim(Me.TextBoxCommPort.Text), commPortValue)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -67,7 +67,7 @@ Public Class UserControlTransmit
     Private Sub TextBoxDBPort_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxDBPort.TextChanged
         Try
             '修改相应的属性
-            Me.DBPort = CInt(Trim(Me.TextBoxDBPort.Text))
+            Integer.TryParse(Trim(Me.TextBoxDBPort.Text), dbPortValue)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -194,10 +194,9 @@ Public Class UserControlTransmit
             Return dbPassValue
         End Get
         Set(ByVal value As String)
-            ' Setting the box raises TextBoxDBPass_TextChanged, which calls this setter again with
-            ' the trimmed text. Example: " ab " stores " ab ", then the handler stores "ab". The
-            ' next pass assigns the same text, so no further event fires and the loop ends. The
-            ' other string properties behave the same way.
+            ' Setting the box raises TextBoxDBPass_TextChanged, which stores the trimmed text in
+            ' the backing field. Example: " ab " stores " ab ", then the handler stores "ab". The
+            ' box keeps the text as given. The other string properties behave the same way.
             dbPassValue = value
             Me.TextBoxDBPass.Text = value
         End Set
@@ -287,17 +286,17 @@ Public Class UserControlTransmit
     Private Sub TextBoxTransmitServerIP_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxTransmitServerIP.TextChanged
         Try
             '修改相应的属性
-            Me.TransmitserverIP = Trim(Me.TextBoxTransmitServerIP.Text)
+            transmitserverIPValue = Trim(Me.TextBoxTransmitServerIP.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
     End Sub
     Private Sub MaskedTextBoxTransmitServerTCP1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MaskedTextBoxTransmitServerTCP1.TextChanged
         ' The mask admits at most five digits, so the parsed value lies between 0 and 99999 and
-        ' CInt cannot overflow.
+        ' cannot overflow.
         Try
             '修改相应的属性
-            Me.TransmitServerTcp1 = CInt(Trim(Me.MaskedTextBoxTransmitServerTCP1.Text))
+            Integer.TryParse(Trim(Me.MaskedTextBoxTransmitServerTCP1.Text), transmitServerTcp1Value)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -306,7 +305,7 @@ Public Class UserControlTransmit
     Private Sub MaskedTextBoxTransmitServerTCP2_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MaskedTextBoxTransmitServerTCP2.TextChanged
         Try
             '修改相应的属性
-            Me.TransmitserverTcp2 = CInt(Trim(Me.MaskedTextBoxTransmitServerTCP2.Text))
+            Integer.TryParse(Trim(Me.MaskedTextBoxTransmitServerTCP2.Text), transmitserverTcp2Value)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -314,7 +313,7 @@ Public Class UserControlTransmit
     Private Sub TextBoxClientID_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxClientID.TextChanged
         Try
             '修改相应的属性
-            Me.ClientID = Trim(Me.TextBoxClientID.Text)
+            clientIDValue = Trim(Me.TextBoxClientID.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -322,7 +321,7 @@ Public Class UserControlTransmit
     Private Sub TextBoxClientPass_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxClientPass.TextChanged
         Try
             '修改相应的属性
-            Me.ClientPass = Trim(Me.TextBoxClientPass.Text)
+            clientPassValue = Trim(Me.TextBoxClientPass.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
