@@ -401,10 +401,9 @@ Public Class ClassAndroidUdpClientCallMsg
     ''' tidList show up here. A second save for the same index replaces the earlier list.
     ''' </summary>
     Sub SaveDriverListSendedTo(ByVal callIndex As UInt16, ByVal tidList As List(Of String))
-        ' The Hashtable indexer yields Nothing for an absent key instead of throwing, and that
-        ' result decides between Add and replacing the entry.
-        Dim timeObj As List(Of String) = DriverListSendedToHash(callIndex)
-        If timeObj Is Nothing Then DriverListSendedToHash.Add(callIndex, tidList) Else DriverListSendedToHash(callIndex) = tidList
+        ' Setting through the Hashtable indexer adds the entry or replaces it, so two saves for
+        ' the same new index cannot both try to Add it.
+        DriverListSendedToHash(callIndex) = tidList
     End Sub
     ''' <summary>
     ''' Removes only the first entry equal to tid. An unknown index, or a tid not in the list,
