@@ -36,9 +36,12 @@ Public Class ClassAndroidUdpCompanyManager
                 My.Application.Log.WriteEntry(String.Format("GetAndroidUdpComany comanyHash is nothing,companyID:{0}", companyID))
                 Return Nothing
             End If
+            SyncLock comanyHash.SyncRoot
             ccp = comanyHash.Item(companyID)
 
             If ccp Is Nothing = False Then
+                RemoveHandler ccp.NeedSendTimeOut, AddressOf NeedSendTimeOut
+                AddHandler ccp.NeedSendTimeOut, AddressOf NeedSendTimeOut
                 Return ccp
             Else
                 ccp = New ClassAndroidUdpCompany
@@ -56,6 +59,7 @@ Public Class ClassAndroidUdpCompanyManager
 
                 Return ccp
             End If
+            End SyncLock
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetAndroidUdpComany" & ex.StackTrace)
@@ -213,7 +217,7 @@ Public Class ClassAndroidUdpCompany
             Dim sm1 As ClassSendMsg
             sm1 = Me.driverClientHash.Item(sm.MyTerminalID)
             If sm1 Is Nothing Then
-                Me.driverClientHash.Add(sm.MyTerminalID, sm)
+                Me.driverClientHash.Item(sm.MyTerminalID) = sm
             Else
                 driverClientHash.Item(sm.MyTerminalID) = sm
             End If
@@ -394,10 +398,12 @@ Public Class ClassAndroidUdpCompany
 
             '检查队列是否为空
 
+            SyncLock Me.callIndexHash.SyncRoot
             If Me.callIndexHash.Count = 0 Then
                 Me.checkTimer.Stop()
                 My.Application.Log.WriteEntry("checkTimer stop")
             End If
+            End SyncLock
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassAndroidUdpCompany_ checkTimer_Elapsed" & ex.StackTrace)
