@@ -49,8 +49,9 @@ Public Class ClassTaxiCallUserinfoManager
                 ' = EnumReviewStatus.审核通过 reach the cache.
                 tcuList = (From tcu As ClassTaxiCallUserinfo In tcuList Where tcu.reviewStatus = EnumReviewStatus.审核通过).ToList
 
-                ' Entries are only added or replaced here, never removed. An exception partway
-                ' through leaves earlier drivers refreshed and later ones as they were.
+                ' Entries are added or replaced here, and those no longer approved are removed
+                ' after the loop. An exception partway through leaves earlier drivers refreshed
+                ' and later ones as they were.
                 For Each tcu As ClassTaxiCallUserinfo In tcuList
                     ' Hashtable.Item returns Nothing for a missing key, which selects the Add
                     ' branch. The lookup and the Add are each locked on their own but not as a
@@ -61,6 +62,12 @@ Public Class ClassTaxiCallUserinfoManager
                         Me.driverPhoneHash.Add(tcu.phone, tcu)
                     Else
                         Me.driverPhoneHash.Item(tcu.phone) = tcu
+                    End If
+                Next
+                Dim approvedPhones As New HashSet(Of String)(From tcu As ClassTaxiCallUserinfo In tcuList Select tcu.phone)
+                For Each key As Object In New ArrayList(Me.driverPhoneHash.Keys)
+                    If Not approvedPhones.Contains(CStr(key)) Then
+                        Me.driverPhoneHash.Remove(key)
                     End If
                 Next
                 My.Application.Log.WriteEntry(String.Format("审核通过的tcuList.Count:{0}", tcuList.Count))
