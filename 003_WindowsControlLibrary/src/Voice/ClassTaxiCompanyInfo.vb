@@ -104,7 +104,7 @@ Public Class ClassTaxiCompanyInfo
                 .contactManPhone & "," &
                 ConvertDateToUtcMs(.createDate) & "," &
                 ConvertDateToUtcMs(.endDate) & "," &
-                .fei & "," &
+                .fei.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," &
                 ConvertBooleanToByte(.isEnable) & "," &
                 .servicePhone & "," &
                 .servicePhone2 & "," &
@@ -158,9 +158,9 @@ Public Class ClassTaxiCompanyInfo
             startI += 1
             .endDate = GetDateFromUtcMs(recArr(startI))
             startI += 1
-            ' This is an implicit String-to-Double conversion under the current culture, and
-            ' non-numeric text throws InvalidCastException.
-            .fei = recArr(startI)
+            ' This is a String-to-Double conversion under the invariant culture, and
+            ' non-numeric text throws FormatException.
+            .fei = Double.Parse(recArr(startI), System.Globalization.CultureInfo.InvariantCulture)
             startI += 1
             .isEnable = ConvertByteToBoolean(recArr(startI))
             startI += 1
