@@ -29,10 +29,13 @@ Namespace Voice
         ''' returns that same list instance, not a copy.
         ''' </summary>
         Public Function GetCompanyInfoList() As List(Of ClassTaxiCompanyInfo)
-            Dim enumerator As IEnumerator = companyInfoHash.Values.GetEnumerator
-            Do While enumerator.MoveNext
-                companyInfoList.Add(enumerator.Current)
-            Loop
+            SyncLock companyInfoHash.SyncRoot
+                companyInfoList.Clear()
+                Dim enumerator As IEnumerator = companyInfoHash.Values.GetEnumerator
+                Do While enumerator.MoveNext
+                    companyInfoList.Add(enumerator.Current)
+                Loop
+            End SyncLock
             Return companyInfoList
 
         End Function
