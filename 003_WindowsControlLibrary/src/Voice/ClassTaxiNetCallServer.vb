@@ -186,7 +186,7 @@ Public Class ClassTaxiNetCallServer
                             Dim auu As ClassTaxiCallUserinfo = taxiCallUserManager.GetDriverInfoByPhone(tid)
                             If Not auu Is Nothing Then
                                 Dim auc As ClassAndroidUdpCompany = companyManager.GetAndroidUdpComany(auu.companyID)
-                                auc.DriversPositionUpdate(pos)
+                                If Not auc Is Nothing Then auc.DriversPositionUpdate(pos)
                             Else
                                 My.Application.Log.WriteEntry(String.Format("{0},tid:{1}上传数据，但无对应注册信息", deviceType, tid))
                             End If
@@ -345,9 +345,9 @@ Public Class ClassTaxiNetCallServer
                                         End If
                                     End If
                                     My.Application.Log.WriteEntry("定位终端数量：" & auus.Count)
-                                    auus.Sort(Function(sm1 As ClassSendMsg, sm2 As ClassSendMsg) sm1.Distance < sm2.Distance)
+                                    auus.Sort(Function(sm1 As ClassSendMsg, sm2 As ClassSendMsg) sm1.Distance.CompareTo(sm2.Distance))
                                 Else
-                                    auus.Sort(Function(sm1 As ClassSendMsg, sm2 As ClassSendMsg) sm1.Distance < sm2.Distance)
+                                    auus.Sort(Function(sm1 As ClassSendMsg, sm2 As ClassSendMsg) sm1.Distance.CompareTo(sm2.Distance))
                                     My.Application.Log.WriteEntry("定位终端数量11：" & auus.Count)
                                 End If
                                 Dim auui As New List(Of String)
@@ -431,7 +431,7 @@ Public Class ClassTaxiNetCallServer
                             Dim auui As List(Of String) = callHash.GetTidListSendCalInfoToDriver(callIndex)
                             Dim qiangDanAckToOther As Byte() = GetQiangDanAckToOther(callIndex, EnumTaxiCallAckResult.失败_订单已被抢)
                             For Each otherTid As String In auui
-                                SendCommandToTer(EnumAppUdpCmd.通知司机抢单结果, callResult, otherTid, deviceType, cuserType)
+                                SendCommandToTer(EnumAppUdpCmd.通知司机抢单结果, qiangDanAckToOther, otherTid, deviceType, cuserType)
                             Next
                             callHash.isAcked = EnumTaxiCallAckResult.失败_正在接乘客途中
                             Dim sms As String = ""
@@ -531,6 +531,10 @@ Public Class ClassTaxiNetCallServer
                                 Dim nightEndMinute As Integer = Right(tfs.nightEndTime, 2)
                                 Dim nightEndTime As DateTime = New DateTime(Now.Year, Now.Month, Now.Day, nightEndHour, nightEndMinute, 0)
                                 nightEndTime = DateAdd(DateInterval.Day, 1, nightEndTime)
+                                If Now < DateAdd(DateInterval.Day, -1, nightEndTime) Then
+                                    nightStartTime = DateAdd(DateInterval.Day, -1, nightStartTime)
+                                    nightEndTime = DateAdd(DateInterval.Day, -1, nightEndTime)
+                                End If
                                 Dim nightCount As Decimal = IIf(distance > tfs.startDistance, distance - tfs.startDistance, 0)
                                 If Now > nightStartTime And Now < nightEndTime Then
                                     fee = tfs.nightPrice * nightCount + tfs.nightStartPrice + callHash.xiaoFei
@@ -698,7 +702,7 @@ Public Class ClassTaxiNetCallServer
                         Dim callHash As ClassAndroidUdpClientCallMsg = auc.GetCallHash(callIndex)
 
                         If Not callHash Is Nothing Then
-                            SendCommandToTer(EnumAppUdpCmd.通知订单已取消, GetNormalAckBytes(sn, cancelReason), callHash.callPhone, deviceType, cuserType)
+                            SendCommandToTer(EnumAppUdpCmd.通知订单已取消, GetNormalAckBytes(callIndex, cancelReason), callHash.callPhone, deviceType, cuserType)
                             SendCommandAckToTer(EnumAppUdpCmd.司机取消叫车应答, remoteIp, remotePort, tid, deviceType, cuserType, GetNormalAckBytes(sn, EnumTaxiCallAckResult.已应答_成功确认), sn)
 
                             callHash.SetAcked(EnumTaxiCallAckResult.司机取消订单)
@@ -860,8 +864,8 @@ Public Class ClassTaxiNetCallServer
                     .roadName = auccm.companyID & "-" & callIndex & "-" & auccm.callPhone
                     .roadPoints = pointArray
                     .startDate = auccm.startTime
-                    .terminalid = auccm.ackVno
-                    .vehicleno = auccm.ackTid
+                    .terminalid = auccm.ackTid
+                    .vehicleno = auccm.ackVno
                     .send_Company = auccm.companyID
                     .distanceInPrice = auccm.navDistance
                     .set_Price = fee
