@@ -25,6 +25,7 @@ Public Class ClassTaxiVoiceChannel
     ''' </summary>
     Public Function ForceSpeak(forceSpeakTid As String, emptyData As Byte(), writeFile As Boolean, targetTerminal As String) As EnumVoiceCmdResult
         Try
+            SyncLock Me
             ' A second ForceSpeak is refused while one is active, even from the same terminal. It
             ' has to end through EndForceSpeak or the timeout first.
             If Me.IsForceSpeak Then
@@ -60,6 +61,7 @@ Public Class ClassTaxiVoiceChannel
                 .Start()
             End With
             Return EnumVoiceCmdResult.成功
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ForceSpeak")
         End Try
@@ -68,6 +70,7 @@ Public Class ClassTaxiVoiceChannel
 
     Public Function EndForceSpeak(forceSpeakTid As String) As EnumVoiceCmdResult
         Try
+            SyncLock Me
             If Not Me.IsForceSpeak Then
                 Return EnumVoiceCmdResult.失败_您未在通话无法结束
             End If
@@ -88,6 +91,7 @@ Public Class ClassTaxiVoiceChannel
                 Me.forceManValue = ""
                 Return EnumVoiceCmdResult.成功
             End If
+            End SyncLock
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "EndForceSpeak")
@@ -430,7 +434,9 @@ Public Class ClassTaxiVoiceChannel
 
             ' The silence clock is refreshed before the channel-255 exit. On that channel a
             ' talking terminal keeps its turn, but nothing is forwarded and no audio is recorded.
+            SyncLock Me
             lastSpeakingDateValue = Now()
+            End SyncLock
 
             ' Channel 255 is the voice server's own channel. Nothing is relayed to terminals on
             ' it.
@@ -478,6 +484,7 @@ Public Class ClassTaxiVoiceChannel
 
             '结果码 数据长度 数据
             Dim copyLength As Integer = srcData.Length - speakBeginIndex - 1 - 2
+            SyncLock Me
             Dim speakDataLastLen As Integer = speakData.Length
             ' Only the audio part is appended. For example, a 20-byte srcData with srcData(0) = 4
             ' copies 20 - 4 - 1 - 2 = 13 bytes, starting at index 7. An offset past the end makes
@@ -485,6 +492,7 @@ Public Class ClassTaxiVoiceChannel
             Array.Resize(speakData, speakDataLastLen + copyLength)
             '把本次数据保存起来
             Array.Copy(srcData, speakBeginIndex + 1 + 2, speakData, speakDataLastLen, srcData.Length - speakBeginIndex - 1 - 2)
+            End SyncLock
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassVoiceChannel_sendVoice")
@@ -595,6 +603,7 @@ Public Class ClassTaxiVoiceChannel
     End Property
 
     Public Function ReqSpeaking(terminal As String) As EnumVoiceCmdResult
+        SyncLock Me
         If Me.IsForceSpeak Then
             Return EnumVoiceCmdResult.失败_当前有人在强插
         End If
@@ -648,9 +657,11 @@ Public Class ClassTaxiVoiceChannel
             End If
             Return EnumVoiceCmdResult.成功
         End If
+        End SyncLock
 
     End Function
     Public Function EndSpeaking(terminal As String) As EnumVoiceCmdResult
+        SyncLock Me
         If Me.IsSpeaking Then
             If Me.SpeakingTerminal = terminal Then
                 ' Only the current speaker can end the turn. The event carries the audio collected
@@ -665,6 +676,7 @@ Public Class ClassTaxiVoiceChannel
         Else
             Return EnumVoiceCmdResult.失败_您未在通话无法结束
         End If
+        End SyncLock
 
     End Function
     ''' <summary>
@@ -713,11 +725,12 @@ Public Class ClassTaxiVoiceChannel
     ''' </summary>
     Private speakData() As Byte = New Byte(0) {}
     ''' <summary>
-    ''' System.Timers.Timer raises Elapsed on a thread-pool thread. This handler can therefore run
-    ''' at the same time as ReqSpeaking, SendVoice or EndSpeaking, which change the same fields.
+    ''' System.Timers.Timer raises Elapsed on a thread-pool thread. This handler and ReqSpeaking,
+    ''' SendVoice, EndSpeaking and the forced-turn methods lock the channel around the shared fields.
     ''' </summary>
     Private Sub chkIsSpeakingTimer_Tick(sender As Object, e As System.EventArgs) Handles chkIsSpeakingTimer.Elapsed
         Try
+            SyncLock Me
             If Me.IsSpeaking Then
 
                 ' The check runs once a second, and a turn ends only when the gap is over 3
@@ -748,6 +761,7 @@ Public Class ClassTaxiVoiceChannel
                     Me.forceManValue = ""
                 End If
             End If
+            End SyncLock
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "chkIsSpeakingTimer_Tick")
