@@ -50,7 +50,7 @@ Public Class ClassTaxiVoiceManager
                         lastUserIdCallIdHash.Add(o.UserId, utc)
                         My.Application.Log.WriteEntry(String.Format("保存,userID:{0},callIndex:{1}", utc.UserID, utc.CallID))
                     End If
-                    lastDriverAckHash.Add(o.UserId, o.GetdriverAckRecordHash)
+                    lastDriverAckHash(o.UserId) = o.GetdriverAckRecordHash
                 Catch ex As Exception
                     My.Application.Log.WriteException(ex, TraceEventType.Critical, "SaveVoiceHash111")
                 End Try
@@ -158,7 +158,9 @@ Public Class ClassTaxiVoiceManager
                     headIndex += 1
                     length = GetShortFromByteArray(recBytes, headIndex)
                     headIndex += 2
-                    If recBytes.Length < length + headIndex Then
+                    If recBytes.Length < length + headIndex + 1 Then
+                        remainData = New Byte(recBytes.Length - (headIndex - 20) - 1) {}
+                        Array.Copy(recBytes, headIndex - 20, remainData, 0, remainData.Length)
                         Return
                     Else
                         ReDim data(length - 1)
@@ -269,7 +271,7 @@ Public Class ClassTaxiVoiceManager
 
                         ModuleFunction.SendAckCmd(EnumVoiceCmd.结束通话确认, result, emptyData, itcp, writeFile, tid)
                     Else
-                        ModuleFunction.SendAckCmd(EnumVoiceCmd.申请通话确认, EnumVoiceCmdResult.失败_用户不存在, emptyData, itcp, writeFile, tid)
+                        ModuleFunction.SendAckCmd(EnumVoiceCmd.结束通话确认, EnumVoiceCmdResult.失败_用户不存在, emptyData, itcp, writeFile, tid)
                     End If
 
                 Case EnumVoiceCmd.通话确认
@@ -626,6 +628,7 @@ Public Class ClassTaxiVoiceManager
 
                     voiceUserId.RemoveCallVoice(callID)
                     My.Application.Log.WriteEntry(String.Format("收到用户取消叫车，srcIndex:{0}, callID:{1}, companyID:{2}, callPhone:{3}, callSrc:{4}, sn:{5},bsrc:{6}", callID, callID, companyID, callPhone, callSrc, tcmSn, bSrc))
+                    Return True
                 End If
             End Using
         Catch ex As Exception
@@ -692,7 +695,7 @@ Public Class ClassTaxiVoiceManager
                         Next
                     Else
                         My.Application.Log.WriteEntry(String.Format("{0}在系统中没有找到对应的邮编1,depLng:{1}, depLat:{2}, phoneNum:{3}", tcm.depAddr, tcm.depLng, tcm.depLat, phoneNum))
-                        Exit For
+                        Continue For
                     End If
                 Else
                     My.Application.Log.WriteEntry(String.Format("判断{0}是禁用叫车电话", phoneNum))
