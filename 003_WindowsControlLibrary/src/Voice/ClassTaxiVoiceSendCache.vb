@@ -19,9 +19,11 @@ Namespace Voice
 
     Public Overrides Function ToString() As String
         Dim sb As New Text.StringBuilder
-        For Each s As ClassTaxiVoiceSendCacheBase In sendCache.Values
-            sb.Append(s.ToString)
-        Next
+        SyncLock sendCache.SyncRoot
+            For Each s As ClassTaxiVoiceSendCacheBase In sendCache.Values
+                sb.Append(s.ToString)
+            Next
+        End SyncLock
         Return sb.ToString
     End Function
 
@@ -31,9 +33,13 @@ Namespace Voice
     Public Function GetHeadCache() As ClassTaxiVoiceSendCacheBase
         Try
             If sendCache.Count > 0 Then
+                Dim head As ClassTaxiVoiceSendCacheBase = Nothing
                 For Each s As ClassTaxiVoiceSendCacheBase In sendCache.Values
-                    Return s
+                    If head Is Nothing OrElse s.SendTime < head.SendTime Then
+                        head = s
+                    End If
                 Next
+                Return head
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassVoiceSendCache_GetHeadCache")
