@@ -216,7 +216,7 @@ Namespace Voice
         ''' </summary>
         Public Sub SendCmd(ByVal cmd As EnumVoiceCmd, ByVal data() As Byte, ByVal itcp As TITCP, writeFile As Boolean, targetTid As String)
             Try
-                Dim pack(0 + 5 + data.Length) As Byte
+                Dim pack(0 + 4 + data.Length) As Byte
                 Dim index As Integer = 0
                 pack(index) = headFlag
                 index += 1
