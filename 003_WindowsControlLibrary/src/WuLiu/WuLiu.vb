@@ -17,9 +17,9 @@ Public Class ClassWuLiuStoreManager
     End Function
 
     ''' <summary>
-    ''' If opening the connection fails, the exception is logged and the function reaches its end.
-    ''' It then returns the Integer default 0, not the -1 the connection overload returns on
-    ''' failure. DeleteByFlag behaves the same way.
+    ''' If opening the connection fails, the exception is logged and the function returns -1,
+    ''' the same value the connection overload returns on failure. DeleteByFlag behaves the
+    ''' same way.
     ''' </summary>
     Public Function Delete(ByVal dbStr As String, ByVal t As ClassWuLiuStore) As Integer Implements InterfaceSqlCommon(Of ClassWuLiuStore).Delete
         Try
@@ -30,6 +30,7 @@ Public Class ClassWuLiuStoreManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassWuLiuStoreManager_Delete")
         End Try
+        Return -1
     End Function
     Public Function Delete(ByVal sqlConn As SqlClient.SqlConnection, ByVal t As ClassWuLiuStore) As Integer Implements InterfaceSqlCommon(Of ClassWuLiuStore).Delete
         Try
@@ -52,6 +53,7 @@ Public Class ClassWuLiuStoreManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassWuLiuStoreManager_DeleteByFlag")
         End Try
+        Return -1
     End Function
     Public Function DeleteByFlag(ByVal sqlConn As SqlClient.SqlConnection, ByVal sn As Integer) As Integer Implements InterfaceSqlCommon(Of ClassWuLiuStore).DeleteByFlag
         Try
