@@ -48,9 +48,9 @@ Public Class ClassFiveDataAldaNexUnsigned
 
             Next
 
-            ' CInt(True) is -1 and CInt(False) is 0, so this comparison yields -1 when a is
-            ' greater and 0 otherwise.
-            Me.no_sign_header.Sort(Function(a, b) CInt(a.Doc_Number > b.Doc_Number))
+            ' This comparison yields -1 when a is greater, 1 when a is smaller and 0 when equal,
+            ' so headers are sorted by Doc_Number in descending order.
+            Me.no_sign_header.Sort(Function(a, b) If(a.Doc_Number > b.Doc_Number, -1, If(a.Doc_Number < b.Doc_Number, 1, 0)))
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassFiveDataAldaNexUnsigned_ConvertDetailToFiveData")
         End Try
