@@ -37,6 +37,8 @@ Public Class ClassFiveDataInterfaceManager
     ''' </summary>
     Public Function GetFiveData(ByVal DocNum As String, ByVal isInterval As Boolean, ByVal dbStr As String, ByVal isTest As Boolean) As ClassFiveDataAldaNex
         Try
+            hasRecFiveDataResult = False
+            sp.Reset()
             Call fdfInterface.GetFiveData(DocNum, isInterval, dbStr, isTest)
             sp.WaitOne(1000 * 180)
             If (hasRecFiveDataResult = True) Then
