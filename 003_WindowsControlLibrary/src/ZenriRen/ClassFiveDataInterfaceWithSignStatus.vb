@@ -134,6 +134,8 @@ Public Class ClassFiveDataInterfaceManagerWithSignStatus
 
     Public Function GetFiveData(ByVal DocNum As String, ByVal isInterval As Boolean, ByVal dbStr As String, ByVal isTest As Boolean) As ClassFiveDataAldaNex
         Try
+            hasRecFiveDataResult = False
+            sp.Reset()
             fdfInterface.GetFiveData(DocNum, isInterval, dbStr, isTest)
             ' 3 * 60 * 1000 = 180000 ms; returns early once the handler sets sp.
             sp.WaitOne(3 * 60 * 1000)
