@@ -14,6 +14,8 @@ Public Class ClassFiveDataSignStatusInterfaceManager
 
     Public Function GetFiveDataSignStatus(ByVal lineID As String, ByVal headerID As String, ByVal oa As String, ByVal isInterval As Boolean, ByVal isTest As Boolean) As ClassFiveDataSignStatus
         Try
+            hasRecFiveDataResult = False
+            sp.Reset()
             fdfInterface.GetFiveDataSignStatus(lineID, headerID, oa, isInterval, isTest)
             ' The return value is ignored, so hasRecFiveDataResult decides between a reply and a
             ' timeout.
