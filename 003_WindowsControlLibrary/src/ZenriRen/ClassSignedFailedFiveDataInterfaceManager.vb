@@ -37,6 +37,8 @@ Public Class ClassSignedFailedFiveDataInterfaceManager
         Try
             ' Blocks for up to 180 seconds (1000 * 180 ms). With no reply in time, the stored
             ' result comes back with success False; Nothing only when an exception is caught here.
+            hasRecFiveDataResult = False
+            sp.Reset()
             Call signedFailedFiveDataInterface.GetSignedFailedFiveData(oa, isInterval, dbStr, isTest)
             sp.WaitOne(1000 * 180)
             If (hasRecFiveDataResult = True) Then
