@@ -39,6 +39,8 @@ Public Class ClassUnsignedFiveDataInterfaceManager
             ' Blocks the calling thread for up to 180 seconds (1000 * 180 ms). On timeout the
             ' stored result is returned with success False; Nothing only if an exception is caught
             ' here.
+            hasRecFiveDataResult = False
+            sp.Reset()
             Call unsignedFiveDataInterface.GetUnsignedFiveData(oa, isInterval, dbStr, docNumber, isTest)
             sp.WaitOne(1000 * 180)
             If (hasRecFiveDataResult = True) Then
