@@ -11,6 +11,7 @@ Public Class ClassZenriRenCarrierManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenriRenCarrierManager_Update")
         End Try
+        Return -1
     End Function
 
     Public Function Update(ByVal sqlConn As SqlConnection, ByVal sc As ClassZenriRenCarrier) As Int32
@@ -24,6 +25,7 @@ Public Class ClassZenriRenCarrierManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenriRenCarrierManager_Update") '此处若写错时，将影响写入日志
         End Try
+        Return -1
 
     End Function
 
@@ -36,6 +38,7 @@ Public Class ClassZenriRenCarrierManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenriRenCarrier_Write")
         End Try
+        Return -1
     End Function
 
     Public Function Write(ByVal sqlConn As SqlConnection, ByVal sc As ClassZenriRenCarrier) As Int32
@@ -48,6 +51,7 @@ Public Class ClassZenriRenCarrierManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenriRenCarrier_Write")
         End Try
+        Return -1
 
     End Function
 
