@@ -52,8 +52,10 @@ Public Class ClassZenriRenCategoryManager
             ' needs it. The reload opens its own connection because sqlConn may be closed by then.
             ' If the load above throws, the timer is not started and the string is not stored.
             Me._databaseConnectStr = dbStr
+            Return True
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "InitCategory")
+            Return False
         End Try
     End Function
 
