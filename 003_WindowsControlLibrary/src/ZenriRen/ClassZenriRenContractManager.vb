@@ -161,6 +161,7 @@ Public Class ClassZenriRenContractManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenriRenContractManager_Delete")
         End Try
+        Return -1
     End Function
     Public Function Delete(ByVal sqlConn As SqlConnection, t As ClassZenriRenContract) As Integer Implements InterfaceSqlCommon(Of ClassZenriRenContract).Delete
         Try
