@@ -173,6 +173,25 @@ Public Class ClassZenriRenDailyReportManager : Implements InterfaceSqlCommon(Of 
                 .rotorArrPlan = r("rotorArrPlan")
                 .motorArrPlan = r("motorArrPlan")
                 .bladeArrPlan = r("bladeArrPlan")
+                .DailySn = r("dailySn")
+                .ReportNo = isStrDbNullReturnEmpty(r, "reportNo")
+                .contractSn = r("contractSn")
+                .ackQtyBefCurMonth = r("ackQtyBefCurMonth")
+                .targetQtyInCurMonth = r("targetQtyInCurMonth")
+                .arriveQtyPlanInCurMonth = r("arriveQtyPlanInCurMonth")
+                .totalSendQty = r("totalSendQty")
+                .turbinVariance = r("turbinVariance")
+                .rotorVariance = r("rotorVariance")
+                .motorVariance = r("motorVariance")
+                .bladeVariance = r("bladeVariance")
+                .turbinTotalSend = r("turbinTotalSend")
+                .rotorTotalSend = r("rotorTotalSend")
+                .motorTotalSend = r("motorTotalSend")
+                .bladeTotalSend = r("bladeTotalSend")
+                .turbinTotalArr = r("turbinTotalArr")
+                .rotorTotalArr = r("rotorTotalArr")
+                .motorTotalArr = r("motorTotalArr")
+                .bladeTotalArr = r("bladeTotalArr")
             End With
             Return c
         Catch ex As Exception
@@ -198,7 +217,7 @@ Public Class ClassZenriRenDailyReportManager : Implements InterfaceSqlCommon(Of 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeleteBydailySn")
         End Try
-
+        Return -1
     End Function
 
     Public Function DeleteBydailySn(ByVal sqlConn As SqlClient.SqlConnection, ByVal dailySn As Integer) As Integer
@@ -208,6 +227,7 @@ Public Class ClassZenriRenDailyReportManager : Implements InterfaceSqlCommon(Of 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeleteBydailySn")
         End Try
+        Return -1
     End Function
 
     Private Function DeleteByFlag(ByVal sqlConn As SqlClient.SqlConnection, ByVal dailySn As Integer) As Integer Implements InterfaceSqlCommon(Of ClassZenriRenDailyReport).DeleteByFlag
