@@ -193,7 +193,7 @@ Partial Public Class ClassZenriRenManager
                     & "Send_Address ='" & QuoteSqlText(Trim(.Send_Address)) & "', " _
                     & "Receive_Type ='" & QuoteSqlText(Trim(.Receive_Type)) & "', " _
                     & "Rcv_Name ='" & QuoteSqlText(Trim(.Rcv_Name)) & "', " _
-                    & "Rcv_Site_Name = '" & QuoteSqlText(Trim(.Rcv_Site_Name)) & " ', " _
+                    & "Rcv_Site_Name = '" & QuoteSqlText(Trim(.Rcv_Site_Name)) & "', " _
                     & "Rcv_Address ='" & QuoteSqlText(Trim(.Rcv_Address)) & "', " _
                     & "Req_Pick_Time ='" & .Req_Pick_Time & "', " _
                     & "Req_Inway_Day =" & .Req_Inway_Day & ", " _
