@@ -49,9 +49,10 @@ Partial Public Class ClassZenriRenManager
                     ' Unlike the other branches, remarks here is oldRemarks with memo appended
                     ' directly, with no separator. For example, "late" and "ok" become "lateok".
                     cmdTxt = "UPDATE FiveDetailData set currentState=" & stateValue & ",remarks='" & SqlQuote(oldRemarks) & SqlQuote(memo) & "'  where Header_Id='" & SqlQuote(Trim(header_ID)) & "' and Line_Id='" & SqlQuote(lineID) & "'"
-                ' These states build no header update. cmdTxt is still empty when it reaches the
-                ' shared execute below.
+                ' These states build no header update. Only the detail line's currentState is set
+                ' by the shared execute below.
                 Case EnumFiveDataState.装车, EnumFiveDataState.未确认, EnumFiveDataState.配载
+                    cmdTxt = "UPDATE FiveDetailData set currentState=" & stateValue & "  where Header_Id='" & SqlQuote(Trim(header_ID)) & "'  and Line_Id='" & SqlQuote(lineID) & "'"
                 Case EnumFiveDataState.完成卸货, EnumFiveDataState.延期完成卸货, EnumFiveDataState.拒收完成签收, EnumFiveDataState.延期完成签收
                     ' One actionDate is written to endDate, Receipt_Date and Arrive_Date.
                     ' updateDate takes the local clock instead.
