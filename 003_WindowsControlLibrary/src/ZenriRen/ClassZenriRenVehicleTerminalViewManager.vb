@@ -15,7 +15,8 @@ Public Class ClassZenrirenVehicleTerminalViewManager
     ''' <remarks></remarks>
     Public Function GetTerminalList(ByVal dbStr As String, ByVal tid As String) As List(Of ClassZenrirenTerminalView)
         Try
-            Using sqlconn As New SqlConnection()
+            Using sqlconn As New SqlConnection(dbStr)
+                sqlconn.Open()
                 Return GetTerminalList(sqlconn, tid)
             End Using
         Catch ex As Exception
@@ -82,7 +83,8 @@ Public Class ClassZenrirenVehicleTerminalViewManager
     ''' <remarks></remarks>
     Public Function GetVehicleList(ByVal dbStr As String, ByVal vno As String) As List(Of ClassZenrirenVehicleView)
         Try
-            Using sqlconn As New SqlConnection()
+            Using sqlconn As New SqlConnection(dbStr)
+                sqlconn.Open()
                 Return GetVehicleList(sqlconn, vno)
             End Using
         Catch ex As Exception
