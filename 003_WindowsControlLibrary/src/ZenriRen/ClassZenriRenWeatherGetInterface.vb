@@ -91,6 +91,8 @@ Public Class ClassZenrirenWeatherManager
 
     Private Function GetToken() As ClassZenriRenWeatherTokenResult
         Try
+            hasRecTokenResult = False
+            tokenSp.Reset()
             tokenInterface.GetAccessToken()
             tokenSp.WaitOne(3 * 60000)
             If hasRecTokenResult Then
