@@ -42,6 +42,11 @@ Public Class ClassZenriRenWeatherGetYuJingAsync
                         dailyweatheritem.weather = rec
                         dailyweatheritem.dailyWeather = rep
                         RaiseEvent RcvWeather(Me, dailyweatheritem)
+                    Else
+                        Dim weatherempty As New ClassZenrirenWeatherYuJingWeek()
+                        weatherempty.weather = ""
+                        weatherempty.success = False
+                        RaiseEvent RcvWeather(Me, weatherempty)
                     End If
                 End Using
             End With
@@ -92,6 +97,10 @@ Public Class ClassZenriRenWeatherGetAsync
                     If rep IsNot Nothing Then
                         rep.success = True
                         RaiseEvent RcvWeather(Me, rep)
+                    Else
+                        Dim weatherempty As New ClassZenrirenWeatherResult()
+                        weatherempty.success = False
+                        RaiseEvent RcvWeather(Me, weatherempty)
                     End If
                     ' Only the URL up to "&token=" is logged, so the token stays out of the log;
                     ' without that marker the whole URL is written.
@@ -125,6 +134,9 @@ Public Class ClassZenriRenWeatherGetInterface
     Public Function GetWeather(lng As Decimal, lat As Decimal, token As String) As ClassZenrirenWeatherResult
         Try
 
+            hasRecTokenResult = False
+            wr = New ClassZenrirenWeatherResult
+            weatherSp.Reset()
             getWeatherInterface.GetWeather(lng, lat, token)
             ' Waits at most 3 * 60 * 1000 = 180000 ms, or until the handler signals.
             weatherSp.WaitOne(3 * 60 * 1000)
@@ -159,6 +171,9 @@ Public Class ClassZenriRenWeatherGetYuJingInterface
     Public Function GetWeather(lng As Decimal, lat As Decimal) As ClassZenrirenWeatherYuJingWeek
         Try
 
+            hasRecTokenResult = False
+            wr = New ClassZenrirenWeatherYuJingWeek
+            weatherSp.Reset()
             getWeatherInterface.GetWeather(lng, lat)
             weatherSp.WaitOne(3 * 60 * 1000)
             If hasRecTokenResult Then
