@@ -337,7 +337,7 @@ Public Class ClassZenriRenWeatherSendSmsManager
                 ' Converts the stored config text into the role and level settings before any send
                 ' reads them.
                 If userAlertConf IsNot Nothing Then userAlertConf.ConvertStringToConf(userAlertConf.alertConfig)
-                If _isEnableAutoSend Then '如果过了一个小时，还不存当前的配置为何，则确保另外的一个定时器，
+                If _isEnableAutoSend AndAlso userAlertConf IsNot Nothing Then '如果过了一个小时，还不存当前的配置为何，则确保另外的一个定时器，
                     Dim intList As New List(Of Integer)
                     intList.Add(userAlertConf.smsSendTime)
                     ' Assigning a WithEvents field detaches the handler from the old timer.
