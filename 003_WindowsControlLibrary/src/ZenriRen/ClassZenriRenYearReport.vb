@@ -44,7 +44,7 @@ Public Class ClassZenriRenYearReport
     Public Overrides Function FromStr(ByVal mystr() As String, ByRef i As Integer) As Boolean
         Try
             With Me
-                MyBase.FromStr(mystr, i)
+                If Not MyBase.FromStr(mystr, i) Then Return False
 
                 ' Each read advances first, so i must still point at the last field the base class
                 ' consumed.
