@@ -434,6 +434,7 @@ Public Class ClassZenrirenMonthReportManager
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenrirenMonthReportManager_update")
         End Try
 
+        Return -1
     End Function
 
 
