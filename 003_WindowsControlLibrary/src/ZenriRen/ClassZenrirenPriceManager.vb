@@ -200,7 +200,7 @@ Namespace ZenriRen
 
         Public Function GetList(ByVal sqlConn As System.Data.SqlClient.SqlConnection, ByVal projectName As String, ByVal fdSendName As String) As System.Collections.Generic.List(Of ClassZenrirenPrice)
             Try
-                Dim sqlStr As String = "SELECT ZenrirenPrice.*  " & _
+                Dim sqlStr As String = "SELECT DISTINCT ZenrirenPrice.*  " & _
 "FROM ZenrirenPrice INNER JOIN  FiveData " & _
 "ON ZenrirenPrice.PROJECT_NAME = '" & Replace(Trim(projectName), "'", "''") & "' AND '" & Replace(Trim(fdSendName), "'", "''") & "'=ZenrirenPrice.SEND_COMPANY +'|' + ZenrirenPrice .SEND_SITE_NAME"
                 Dim lists As New System.Collections.Generic.List(Of ClassZenrirenPrice)
