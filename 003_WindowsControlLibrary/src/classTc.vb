@@ -65,7 +65,7 @@ Public Class ClassTaskReport
     Public Property TaskCount As Integer '一个任务被调度到di的次数
     Public Property TskDetails As New List(Of ClassTaskReportDetails)
     Public Overrides Function ToString() As String
-        Return Me.TaskName & "," & Me.Vno & "," & Me.TaskCount & "," & Me.StayTime & "," & Me.ComeBack & "," & TskDetails.ToArray.ToString
+        Return Me.TaskName & "," & Me.Vno & "," & Me.TaskCount & "," & Me.StayTime & "," & Me.ComeBack & "," & String.Join(",", TskDetails.ConvertAll(Function(d) d.ToString).ToArray)
     End Function
 End Class
 Public Class ClassTaskReportDetails
