@@ -170,7 +170,7 @@ Public Class ClassTcpClient
             Me.myLocalIP = localIP
             Me.myBindPort = bindPort
             isTimeOut = timeOut
-            Threading.ThreadPool.QueueUserWorkItem(AddressOf ConnectDo)
+            Threading.ThreadPool.QueueUserWorkItem(AddressOf ConnectBind)
         Catch ex As Exception
         End Try
     End Sub
@@ -295,6 +295,7 @@ Public Class ClassTcpClient
                 End With
             Catch ex As Net.Sockets.SocketException
                 Me.SetConnectState(EnumConnectState.无法连接)
+                If Me.Client IsNot Nothing Then Me.Client.Dispose()
                 Exit Sub
             End Try
             ' Set before SetConnectState so ConnectedState handlers already see IsConnected as
@@ -340,6 +341,8 @@ Public Class ClassTcpClient
                 End While
             End With
         Catch ex As Exception
+            Me.SetConnectState(EnumConnectState.无法连接)
+            If Me.Client IsNot Nothing Then Me.Client.Dispose()
         End Try
     End Sub
     Public Property Client As TITCP
