@@ -13,11 +13,13 @@ Public Class ClassVehicleRegInfoManager
         Dim alvehicleInfoList As New List(Of ClassVehicleInfo)
 
         Dim ent As DictionaryEntry
-        Dim en As IDictionaryEnumerator = vehicleInfoList.GetEnumerator
-        While en.MoveNext()
-            ent = en.Current
-            alvehicleInfoList.Add(ent.Value)
-        End While
+        SyncLock vehicleInfoList.SyncRoot
+            Dim en As IDictionaryEnumerator = vehicleInfoList.GetEnumerator
+            While en.MoveNext()
+                ent = en.Current
+                alvehicleInfoList.Add(ent.Value)
+            End While
+        End SyncLock
         Return alvehicleInfoList
     End Function
     Public Function GetVehicleInfoHash() As Hashtable
@@ -140,9 +142,11 @@ Public Class ClassVehicleRegInfoManager
                 Dim vi As ClassVehicleInfo = Me.GetVehicleInfoFromDB(newconn, vsn, csn)
                 If Not vi Is Nothing Then
                     If vi1 Is Nothing Then
-                        If Not vehicleInfoList.ContainsKey(vi.Vsn) Then
-                            vehicleInfoList.Add(vi.Vsn, vi)
-                        End If
+                        SyncLock vehicleInfoList.SyncRoot
+                            If Not vehicleInfoList.ContainsKey(vi.Vsn) Then
+                                vehicleInfoList.Add(vi.Vsn, vi)
+                            End If
+                        End SyncLock
                     Else
                         vehicleInfoList(vi.Vsn) = vi
                     End If
@@ -165,9 +169,11 @@ Public Class ClassVehicleRegInfoManager
             Dim vi As ClassVehicleInfo = Me.GetVehicleInfoFromDB(sqlConn, vsn, csn)
             If Not vi Is Nothing Then
                 If vi1 Is Nothing Then
-                    If Not vehicleInfoList.ContainsKey(vi.Vsn) Then
-                        vehicleInfoList.Add(vi.Vsn, vi)
-                    End If
+                    SyncLock vehicleInfoList.SyncRoot
+                        If Not vehicleInfoList.ContainsKey(vi.Vsn) Then
+                            vehicleInfoList.Add(vi.Vsn, vi)
+                        End If
+                    End SyncLock
                 Else
                     vehicleInfoList(vi.Vsn) = vi
                 End If
@@ -190,9 +196,11 @@ Public Class ClassVehicleRegInfoManager
             Dim v As ClassVehicleInfo = GetVehicleInfoFromDBByVno(myconn, vno, csn)
             If Not v Is Nothing Then
                 If v1 Is Nothing Then
-                    If vehicleInfoList.ContainsKey(v.Vsn) = False Then
-                        vehicleInfoList.Add(v.Vsn, v)
-                    End If
+                    SyncLock vehicleInfoList.SyncRoot
+                        If vehicleInfoList.ContainsKey(v.Vsn) = False Then
+                            vehicleInfoList.Add(v.Vsn, v)
+                        End If
+                    End SyncLock
                 Else
                     vehicleInfoList(v.Vsn) = v
                 End If
@@ -216,9 +224,11 @@ Public Class ClassVehicleRegInfoManager
                 Dim v As ClassVehicleInfo = GetVehicleInfoFromDBByVno(newconn, vno, csn)
                 If Not v Is Nothing Then
                     If vi Is Nothing Then
-                        If vehicleInfoList.ContainsKey(v.Vsn) = False Then
-                            vehicleInfoList.Add(v.Vsn, v)
-                        End If
+                        SyncLock vehicleInfoList.SyncRoot
+                            If vehicleInfoList.ContainsKey(v.Vsn) = False Then
+                                vehicleInfoList.Add(v.Vsn, v)
+                            End If
+                        End SyncLock
                     Else
                         vehicleInfoList(v.Vsn) = v
                     End If
@@ -471,9 +481,11 @@ Public Class ClassVehicleRegInfoManager
         Try
             Dim listVehicleInfo As New List(Of ClassVehicleInfo)
             Dim strOrderByStr As String = " order by vehicleno asc "
-            Dim strSql As String = "SELECT  * FROM   VehicleRegInfo  "
+            Dim strSql As String = "SELECT  * FROM   VehicleRegInfo  where centersn = @centersn"
             strSql &= strOrderByStr
-            Using dr As SqlDataReader = SqlGetReader(myConn, strSql, "GetVehicleListByCentersn")
+            Dim cmd As New SqlCommand(strSql, myConn)
+            cmd.Parameters.AddWithValue("@centersn", centerSn)
+            Using dr As SqlDataReader = cmd.ExecuteReader()
                 strSql = Nothing
                 strOrderByStr = Nothing
                 While dr.Read()
@@ -684,6 +696,7 @@ Public Class ClassVehicleRegInfoManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeleteVehicleByVsn")
         End Try
+        Return -1
     End Function
 
     Public Function DeleteVehicleByVsn(ByVal vsn As Integer, ByVal dbStr As String) As Integer
@@ -696,6 +709,7 @@ Public Class ClassVehicleRegInfoManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeleteVehicleByVsn")
         End Try
+        Return -1
     End Function
 
     Public Function DeleteVehicleByVno(ByVal vno As String, ByVal myCon As SqlClient.SqlConnection) As Integer
@@ -707,6 +721,7 @@ Public Class ClassVehicleRegInfoManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeleteVehicleByVno")
         End Try
+        Return -1
     End Function
 
     Public Function DeleteVehicleByVno(ByVal vno As String, ByVal dbStr As String) As Integer
@@ -719,6 +734,7 @@ Public Class ClassVehicleRegInfoManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeleteVehicleByVno")
         End Try
+        Return -1
     End Function
 
     Public Function InsertVehicle(ByVal vi As ClassVehicleInfo, ByVal csn As Integer, ByVal sqlConn As SqlConnection) As Integer
