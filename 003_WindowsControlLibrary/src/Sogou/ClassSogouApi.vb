@@ -57,10 +57,12 @@ Namespace Sogou
                 ' Zero or negative coordinates are dropped silently, and no event is raised for
                 ' them.
                 If lng <= 0 Or lat <= 0 Then Exit Sub
-                requestCache.Enqueue(New KeyValuePair(Of Double, Double)(lng, lat))
-                ' Starts the timer only when it is idle, so queuing more points does not delay the
-                ' next tick.
-                If checkTimer.Enabled = False Then checkTimer.Enabled = True
+                SyncLock requestCache
+                    requestCache.Enqueue(New KeyValuePair(Of Double, Double)(lng, lat))
+                    ' Starts the timer only when it is idle, so queuing more points does not delay the
+                    ' next tick.
+                    If checkTimer.Enabled = False Then checkTimer.Enabled = True
+                End SyncLock
             Catch ex As Exception
                 My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetSogouAddr")
             End Try
@@ -114,9 +116,9 @@ Namespace Sogou
 
                         Dim addr As String = ""
 
-                        ' Only the first data entry is used. On any other status addr stays empty,
-                        ' but the event still fires.
-                        If SogouResult.status = "ok" Then
+                        ' Only the first data entry is used. On any other status, or with no data,
+                        ' addr stays empty, but the event still fires.
+                        If SogouResult.status = "ok" AndAlso SogouResult.response.data IsNot Nothing AndAlso SogouResult.response.data.Length > 0 Then
                             With SogouResult.response
                                 addr = .data(0).province & " " & .data(0).city & " " & .data(0).district & " " & .data(0).address
                             End With
@@ -141,13 +143,15 @@ Namespace Sogou
             Try
                 ' Sends one queued point per tick. An empty queue stops the timer until
                 ' GetSogouAddr starts it again.
-                If requestCache.Count > 0 Then
-                    With requestCache.Dequeue
-                        BatchGetSogouAddr(.Key, .Value)
-                    End With
-                Else
-                    checkTimer.Enabled = False
-                End If
+                SyncLock requestCache
+                    If requestCache.Count > 0 Then
+                        With requestCache.Dequeue
+                            BatchGetSogouAddr(.Key, .Value)
+                        End With
+                    Else
+                        checkTimer.Enabled = False
+                    End If
+                End SyncLock
             Catch ex As Exception
                 My.Application.Log.WriteException(ex, TraceEventType.Critical, "checkTimer_Elapsed")
             End Try
