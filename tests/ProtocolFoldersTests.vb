@@ -482,6 +482,26 @@ Public Class ProtocolFoldersTests
         Next
         Assert.True(zone.IsPointInPolyGon(New Mapx.MMapPoint(113.5, 22.5)))
         Assert.False(zone.IsPointInPolyGon(New Mapx.MMapPoint(114.5, 22.5)))
+        ' A point in line with an edge but beyond its ends is not on it; a point inside is at 0.
+        Assert.False(zone.IsContainsPoint(New Mapx.MMapPoint(116, 22), 1))
+        Assert.Equal(0.0, zone.GetPointToRegionDistance(New Mapx.MMapPoint(113.5, 22.5)))
+        ' Points added one by one travel in the transfer text.
+        Dim sent As New Mapx.MMLine()
+        Assert.True(sent.FromStrForTrans(zone.ToStringRoadPointsForTrans()))
+        Assert.Equal(4, sent.GetPts().Length)
+        ' A new points text replaces the old segments.
+        Dim road As New Mapx.MMLine With {.points = "113//22*114//22*"}
+        road.points = "120//30*121//30*"
+        Assert.False(road.IsContainsPoint(New Mapx.MMapPoint(113.5, 22), 1))
+        Assert.True(road.IsContainsPoint(New Mapx.MMapPoint(120.5, 30), 1))
+        Dim pl As New Mapx.MMLine With {.points = "113.5//22.5"}
+        Assert.Equal(113.5F, pl.GetPointFromPointstr().X)
+        Assert.Equal(22.5F, pl.GetPointFromPointstr().Y)
+        ' A repeated point in the received segments does not drop the points after it.
+        Dim rec As New Mapx.MMLine()
+        rec.AddRecLineStr(0, "113//22*114//22*113//22*115//23*")
+        rec.FinishAddRecLineStr()
+        Assert.Equal(3, rec.GetPts().Length)
 
         Dim mp As New Mapx.MMapPoint()
         Assert.True(mp.FromMML(zone))
@@ -492,6 +512,7 @@ Public Class ProtocolFoldersTests
         Assert.True(back.FromStr(mp.ToString().Split(","c)))
         Assert.Equal(mp.ToString(), back.ToString())
         Assert.False(New Mapx.MMapPoint().FromStr({"a"}))
+        Assert.False((New Mapx.MMapPoint With {.PtName = "P"}).FromStr({"a", "b"}))
 
         Dim zones As New List(Of ClassZoneAlertSet) From {New ClassZoneAlertSet With {.PtSn = 8}, New ClassZoneAlertSet With {.PtSn = 9}}
         Assert.Equal(1, New Mapx.ClassMMLineManager().IsMaplistContainsPtsn(zones, 9))

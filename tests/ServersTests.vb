@@ -157,6 +157,15 @@ Public Class ServersTests
                      Assert.Equal(answer, received)
                      client.Dispose()
                  End Sub)
+
+        ' The bound overload connects from the local port it is given.
+        Dim bound As New ClassTcpClient
+        Dim localPort = FreeTcpPort()
+        WithPeer(Sub(port) bound.Connect("127.0.0.1", port, "127.0.0.1", localPort),
+                 Sub(peer)
+                     Assert.Equal(localPort, CType(peer.Client.RemoteEndPoint, IPEndPoint).Port)
+                     bound.Dispose()
+                 End Sub)
     End Sub
 
     <Fact>
@@ -379,6 +388,15 @@ Public Class ServersTests
         Assert.Equal("528400", helper.JsonDeserializer(plain, New List(Of ClassZipTerminalServer))(0).Zip)
         ' Text that is not zipped JSON gives Nothing rather than an exception.
         Assert.Null(helper.JsonDeserializerUzip(Of List(Of ClassZipTerminalServer))("not-zipped", Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub Zip_EndsWithTheGZipTrailer_AndUnzipsBack()
+        ' After the 4-byte length comes the GZip data alone; its last 4 bytes hold the text's length.
+        Dim zipped = ModuleZip.Zip("abc")
+        Dim bytes = Convert.FromBase64String(zipped)
+        Assert.Equal(3, BitConverter.ToInt32(bytes, bytes.Length - 4))
+        Assert.Equal("abc", ModuleZip.UnZip(zipped, False))
     End Sub
 
     <Fact>
