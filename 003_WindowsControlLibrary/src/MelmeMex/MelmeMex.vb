@@ -99,12 +99,12 @@ Namespace MelmeMex
         Public Sub New(ByVal reqIp As String, ByVal reqPort As Integer, ByVal reqMode As EnumTerminalLoginMode, ByVal ackIp As String, ByVal ackPort As Integer, ByVal ackMode As EnumTerminalLoginMode, ByVal result As EnumMelmeMexLoginAck)
             Me.reqLoginIp = reqIp
             Me.reqLoginMode = reqMode
-            ' CShort here and the implicit narrowing of ackPort throw OverflowException for ports
-            ' above 32767, so no object is created for such ports.
-            Me.reqLoginPort = CShort(reqPort)
+            ' Ports keep their low 16 bits, so ports above 32767 are stored as negative Int16
+            ' values.
+            Me.reqLoginPort = CShort((reqPort << 16) >> 16)
             Me.ackLoginIp = ackIp
             Me.ackLoginMode = ackMode
-            Me.ackLoginPort = ackPort
+            Me.ackLoginPort = CShort((ackPort << 16) >> 16)
             Me.loginResult = result
             Me.createDate = Now
         End Sub
@@ -205,9 +205,17 @@ Namespace MelmeMex
                         My.Application.Log.WriteEntry("datatable出错，退出")
                         Return
                     End If
-                    ' The result of BeginWrite is not checked, so if the bulk write fails this
-                    ' batch is gone once it has been logged.
-                    BeginWrite(itor, dt, SqlClient.SqlBulkCopyOptions.KeepIdentity)
+                    ' If the write fails, the records of this batch are put back into mainCache
+                    ' for the next tick.
+                    If Not BeginWrite(itor, dt, SqlClient.SqlBulkCopyOptions.KeepIdentity) Then
+                        SyncLock cacheLock
+                            For Each entry As DictionaryEntry In cacheToWrite
+                                If Not Me.mainCache.ContainsKey(entry.Key) Then
+                                    Me.mainCache.Add(entry.Key, entry.Value)
+                                End If
+                            Next
+                        End SyncLock
+                    End If
                     cacheToWrite = Nothing
                     dt = Nothing
                 End If
@@ -216,7 +224,7 @@ Namespace MelmeMex
             End Try
         End Sub
         Public Function BeginWrite(ByVal ie As IEnumerator, ByVal dt As DataTable, ByVal copyMode As SqlClient.SqlBulkCopyOptions) As Boolean
-            ' An exception outside the bulk write is swallowed without logging, and the function
+            ' An exception outside the bulk write is logged, and the function
             ' returns False, its default value.
             Try
                 Dim v As DictionaryEntry
@@ -267,6 +275,7 @@ Namespace MelmeMex
                 End If
                 Return True
             Catch ex As Exception
+                My.Application.Log.WriteException(ex, TraceEventType.Critical, "BeginWriteTerminalLogin" & ex.StackTrace)
             End Try
         End Function
         Public Sub SetValue(ByVal sm As ClassMelmeMexLogin, ByVal dt As DataTable)
@@ -274,9 +283,9 @@ Namespace MelmeMex
                 Dim dr As DataRow = dt.NewRow
                 Dim i As Integer = 0
                 ' Indexes 1 to 19 must follow the column order of GetInitTable; index 0 is sn,
-                ' which stays DBNull. If a value does not fit its column type, such as SerialNo
-                ' above 32767 in the Short column, the assignment throws and the row is left out
-                ' of the batch.
+                ' which stays DBNull. If a value does not fit its column type, the assignment
+                ' throws and the row is left out of the batch. SerialNo keeps its 16 bits in the
+                ' Short column.
                 dr(1) = CByte(sm.MsgID)
 
                 dr(2) = sm.Cell
@@ -284,7 +293,7 @@ Namespace MelmeMex
                 dr(4) = sm.GsmProvider
                 dr(5) = sm.CountryCode
                 dr(6) = sm.TerminalID
-                dr(7) = sm.SerialNo
+                dr(7) = CShort((CInt(sm.SerialNo) << 16) >> 16)
                 dr(8) = sm.ver
                 dr(9) = sm.pass
                 dr(10) = sm.lng
