@@ -73,9 +73,15 @@ Public Class ClassMelmeMexStateDBManager
                 My.Application.Log.WriteEntry("datatable出错，退出")
                 Exit Sub
             End If
-            ' The swapped-out entries are released after this call whether or not the write
-            ' succeeded.
-            BeginWrite(ie, dt, SqlBulkCopyOptions.KeepIdentity)
+            ' If the write fails, the swapped-out entries are put back into mainCache for the
+            ' next tick.
+            If Not BeginWrite(ie, dt, SqlBulkCopyOptions.KeepIdentity) Then
+                SyncLock cacheLock
+                    For Each entry As DictionaryEntry In tempCache
+                        If mainCache.ContainsKey(entry.Key) = False Then mainCache.Add(entry.Key, entry.Value)
+                    Next
+                End SyncLock
+            End If
             tempCache = Nothing
             dt = Nothing
         Catch ex As Exception
@@ -85,7 +91,7 @@ Public Class ClassMelmeMexStateDBManager
 
     ''' <summary>
     ''' Turns every cached entry into a row, then sends all rows in one bulk copy. Returns False if
-    ''' the copy fails. Any other exception also ends with False, without logging.
+    ''' the copy fails. Any other exception is logged and also ends with False.
     ''' </summary>
     Public Function BeginWrite(ByVal ie As IEnumerator, ByVal dt As DataTable, ByVal copyMode As SqlBulkCopyOptions) As Boolean
         Try
@@ -130,7 +136,7 @@ Public Class ClassMelmeMexStateDBManager
             End If
             Return True
         Catch ex As Exception
-
+            My.Application.Log.WriteException(ex, TraceEventType.Critical, "BeginWriteTerminalState")
         End Try
     End Function
 
@@ -146,7 +152,7 @@ Public Class ClassMelmeMexStateDBManager
             dr(3) = sm.GsmProvider
             dr(4) = sm.CountryCode
             dr(5) = sm.TerminalID
-            dr(6) = sm.SerialNo
+            dr(6) = CShort((CInt(sm.SerialNo) << 16) >> 16)
             dr(7) = sm.ver
             dr(8) = sm.pass
             dr(9) = sm.lng
