@@ -314,6 +314,9 @@ Public Class ProtocolFoldersTests
         Assert.Equal(22.25, sm.MyRecLatitude, 4)
         Assert.Equal(90, CInt(sm.MyRecAngel))
         Assert.Equal(40, CInt(sm.MyRecSpeed))
+        ' A heading above 327 degrees is built and read back as it is.
+        jet.BatchRec(terminal.GeneratePos(113.5, 22.25, 350, 40), itcp)
+        Assert.Equal(350, CInt(positions.Last().MyRecAngel))
         jet.BatchRec(terminal.GetEmptyPacket(TordaTor.EnumCommand.同步包), itcp)
         Assert.Equal(New Byte() {&HAA, &H75, CByte(TordaTor.EnumCommand.同步包)}, Received(peer).Take(3).ToArray())
         l.Stop()
