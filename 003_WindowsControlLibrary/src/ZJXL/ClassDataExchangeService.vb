@@ -53,12 +53,21 @@ Namespace ZJXL
                 .Timeout = CONNECT_TIMEOUT
                 .ReadWriteTimeout = READ_TIMEOUT
             End With
+            SyncLock sp
+                result = ""
+                sp.Reset()
+                current = request
+            End SyncLock
             request.BeginGetResponse(New AsyncCallback(AddressOf PostDataExchangeResultAsync), New Object() {request, basUrl})
             sp.WaitOne(CONNECT_TIMEOUT)
-            Return result
+            SyncLock sp
+                current = Nothing
+                Return result
+            End SyncLock
         End Function
 
         Dim result As String = ""
+        Dim current As HttpWebRequest = Nothing
 
         Private Sub PostDataExchangeResultAsync(ByVal ir As IAsyncResult)
             Try
@@ -68,14 +77,23 @@ Namespace ZJXL
                     Using sw As New StreamReader(.EndGetResponse(ir).GetResponseStream())
                         Dim Settings As New JsonSerializerSettings
                         Settings.NullValueHandling = NullValueHandling.Ignore
-                        result = sw.ReadToEnd()
-                        sp.Set()
+                        Dim text As String = sw.ReadToEnd()
+                        SyncLock sp
+                            If request Is current Then
+                                result = text
+                                sp.Set()
+                            End If
+                        End SyncLock
                     End Using
                 End With
 
             Catch ex As Exception
                 My.Application.Log.WriteException(ex, System.Diagnostics.TraceEventType.Critical, "PostDataExchangeResultAsync")
-
+                SyncLock sp
+                    If ir.AsyncState(0) Is current Then
+                        sp.Set()
+                    End If
+                End SyncLock
             End Try
 
         End Sub
