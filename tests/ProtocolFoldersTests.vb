@@ -197,6 +197,13 @@ Public Class ProtocolFoldersTests
         Dim plain = mm.encrype(pass, unescaped.Skip(4).Take(unescaped.Length - 5).ToArray())
         Assert.Equal(CByte(MelmeMex.EnumMelmeMexDownloadMsgID.照片传输确认收到), plain(8))
         Assert.Equal(ShortBytes(1), plain.Skip(9).Take(2).ToArray())
+
+        ' The next photo arrives with its last packet first; it is joined only once complete.
+        mm.BatchRecData(upload(Cat(ShortBytes(2), ShortBytes(2), ShortBytes(1), {9})), itcp, Nothing, track)
+        mm.BatchRecData(upload(Cat(ShortBytes(1), ShortBytes(2), ShortBytes(2), {7, 8})), itcp, Nothing, track)
+        Assert.True(WaitFor(Function() photos.Count >= 2))
+        Assert.Equal(2, photos.Count)
+        Assert.Equal(New Byte() {7, 8, 9}, photos(1))
     End Sub
 
     <Fact>
@@ -224,6 +231,15 @@ Public Class ProtocolFoldersTests
         Dim body = Function(f As Byte()) mm.encrype(1, f.Skip(5).Take(f.Length - 7).ToArray()).Skip(9).Take(8).ToArray()
         Assert.Equal(New Byte() {1, 0, 0, 0, 0, 0, 0, 0}, body(allow))
         Assert.Equal(Cat({2, 127, 0, 0, 1}, ShortBytes(9000), {1}), body(change))
+        ' Heartbeats go on past serial 32767, each with the XOR of its unescaped bytes.
+        For i As Integer = 1 To 33000
+            Dim hb = mm.GetServerHeart("1380000000100000", 1)
+            If i Mod 37 <> 0 AndAlso i < 32760 Then Continue For
+            Assert.NotNull(hb)
+            Dim raw = System.Text.Encoding.GetEncoding(28591).GetString(hb, 1, hb.Length - 2).Replace(ChrW(&H7D) & ChrW(2), ChrW(&H7E)).Replace(ChrW(&H7D) & ChrW(1), ChrW(&H7D))
+            Dim un = System.Text.Encoding.GetEncoding(28591).GetBytes(raw)
+            Assert.Equal(XorOf(un.Take(un.Length - 1)), un.Last())
+        Next
     End Sub
 #End Region
 

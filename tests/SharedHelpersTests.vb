@@ -28,4 +28,19 @@ Public Class SharedHelpersTests
             Next
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ModulePacket_BcdYearsWordsAndEscapes()
+        Assert.Equal(#12/31/2005 10:20:30 AM#, ModulePacket.ConvertBcdHexToDateFullYear(New Byte() {&H20, &H5, &H12, &H31, &H10, &H20, &H30}))
+        Assert.Equal(#12/31/2005 10:20:30 AM#, ModulePacket.ConvertBcdHexToDateFullYear("20051231102030"))
+        Assert.Equal(#3/1/2007#, ModulePacket.ConvertBcdHexToDateYYYYMMDD(New Byte() {&H20, &H7, &H3, &H1}))
+        Assert.Equal(#3/1/2009 8:05:00 AM#, ModulePacket.GetDateFromBCDStrYYYYMMDDHHmm(New Byte() {&H20, &H9, &H3, &H1, &H8, &H5}, 6, 0))
+        Assert.Equal(&H80000001UL, ModulePacket.GetDWordFromByteUlong(New Byte() {&H80, 0, 0, 1}, 0))
+        Assert.Equal(&H8000000000000001UL, ModulePacket.GetLongFromByte(New Byte() {&H80, 0, 0, 0, 0, 0, 0, 1}, 0))
+        Assert.Equal(1.5, ModulePacket.GetDoubleFromArray(ModulePacket.ConvertDoubleToArray(1.5), 0))
+        ' Two escape pairs side by side both collapse.
+        Dim b As Byte() = {1, &H7D, &H5E, &H7D, &H5E, 2}
+        ModulePacket.UnEscap(b, New Byte() {&H7D, &H5E}, &H7E, 0)
+        Assert.Equal(New Byte() {1, &H7E, &H7E, 2}, b)
+    End Sub
 End Class
