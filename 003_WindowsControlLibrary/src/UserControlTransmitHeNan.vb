@@ -12,7 +12,7 @@ Public Class UserControlTransmitHeNan
 
     Private Sub TextBoxDBPass_TextChanged(sender As Object, e As EventArgs) Handles TextBoxDBPass.TextChanged
         Try
-            DBPass = Trim(TextBoxDBPass.Text)
+            dbPassValue = Trim(TextBoxDBPass.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -20,7 +20,7 @@ Public Class UserControlTransmitHeNan
 
     Private Sub TextBoxCommAddr_TextChanged(sender As Object, e As EventArgs) Handles TextBoxCommAddr.TextChanged
         Try
-            CommAddr = Trim(TextBoxCommAddr.Text)
+            commAddrValue = Trim(TextBoxCommAddr.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -28,7 +28,7 @@ Public Class UserControlTransmitHeNan
 
     Private Sub TextBoxDBAddr_TextChanged(sender As Object, e As EventArgs) Handles TextBoxDBAddr.TextChanged
         Try
-            DBAddr = Trim(TextBoxDBAddr.Text)
+            dbAddrValue = Trim(TextBoxDBAddr.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -36,7 +36,7 @@ Public Class UserControlTransmitHeNan
 
     Private Sub TextBoxDBUsername_TextChanged(sender As Object, e As EventArgs) Handles TextBoxDBUsername.TextChanged
         Try
-            DBUsername = Trim(TextBoxDBUsername.Text)
+            dbUsernameValue = Trim(TextBoxDBUsername.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -44,7 +44,7 @@ Public Class UserControlTransmitHeNan
 
     Private Sub TextBoxCommPort_TextChanged(sender As Object, e As EventArgs) Handles TextBoxCommPort.TextChanged
         Try
-            CommPort = Trim(TextBoxCommPort.Text)
+            Integer.TryParse(Trim(TextBoxCommPort.Text), commPortValue)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -52,7 +52,7 @@ Public Class UserControlTransmitHeNan
 
     Private Sub TextBoxDBPort_TextChanged(sender As Object, e As EventArgs) Handles TextBoxDBPort.TextChanged
         Try
-            DBPort = Trim(TextBoxDBPort.Text)
+            Integer.TryParse(Trim(TextBoxDBPort.Text), dbPortValue)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -126,8 +126,8 @@ Public Class UserControlTransmitHeNan
 
     Dim connCodeValue As Integer
     ''' <summary>
-    ''' The setter writes back to its box, and that box's TextChanged handler calls this setter
-    ''' again. The cycle settles once the trimmed text equals what the box already shows.
+    ''' The setter writes back to its box, and that box's TextChanged handler stores the parsed
+    ''' value in the backing field.
     ''' </summary>
     Property ConnCode() As Integer
         Get
@@ -297,7 +297,7 @@ Public Class UserControlTransmitHeNan
 
     Private Sub TextBoxTransmitServerIP_TextChanged(sender As Object, e As EventArgs) Handles TextBoxRemoteServerIP.TextChanged
         Try
-            RemoteserverIP = Trim(TextBoxRemoteServerIP.Text)
+            remoteServerIPValue = Trim(TextBoxRemoteServerIP.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -305,9 +305,9 @@ Public Class UserControlTransmitHeNan
 
     Private Sub MaskedTextBoxTransmitServerTCP1_TextChanged(sender As Object, e As EventArgs) Handles MaskedTextBoxRemoteServerTCP1.TextChanged
         Try
-            ' Trimmed text is converted implicitly to Integer. An empty box cannot be converted,
-            ' so the catch shows the error box and the previous port is kept.
-            RemoteServerPort = Trim(MaskedTextBoxRemoteServerTCP1.Text)
+            ' Trimmed text is converted to Integer. Text that is not a number stores 0, so the
+            ' stored port always follows the box.
+            Integer.TryParse(Trim(MaskedTextBoxRemoteServerTCP1.Text), RemoteServerPortValue)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -317,7 +317,7 @@ Public Class UserControlTransmitHeNan
         Try
             ' The mask allows up to 99999, so a value above the TCP port range can still reach
             ' this property.
-            LocalServerPort = Trim(MaskedTextBoxLocalServerPort.Text)
+            Integer.TryParse(Trim(MaskedTextBoxLocalServerPort.Text), localServerPortValue)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -325,7 +325,7 @@ Public Class UserControlTransmitHeNan
 
     Private Sub TextBoxClientID_TextChanged(sender As Object, e As EventArgs) Handles TextBoxClientID.TextChanged
         Try
-            ClientID = Trim(TextBoxClientID.Text)
+            clientIDValue = Trim(TextBoxClientID.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -333,9 +333,9 @@ Public Class UserControlTransmitHeNan
 
     Private Sub TextBoxClientPass_TextChanged(sender As Object, e As EventArgs) Handles TextBoxClientPass.TextChanged
         Try
-            ' Leading and trailing spaces are trimmed from the password. When trimming changes the
-            ' text, the setter writes the shorter text back into the box.
-            ClientPass = Trim(TextBoxClientPass.Text)
+            ' Leading and trailing spaces are trimmed from the stored password; the box keeps what
+            ' was typed.
+            clientPassValue = Trim(TextBoxClientPass.Text)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
@@ -343,9 +343,8 @@ Public Class UserControlTransmitHeNan
 
     Private Sub MaskedTextBoxConnCode_TextChanged(sender As Object, e As EventArgs) Handles MaskedTextBoxConnCode.TextChanged
         Try
-            ' Same conversion as the port boxes: an empty access code fails to convert and keeps
-            ' the last value.
-            ConnCode = Trim(MaskedTextBoxConnCode.Text)
+            ' Same conversion as the port boxes: an empty access code stores 0.
+            Integer.TryParse(Trim(MaskedTextBoxConnCode.Text), connCodeValue)
         Catch ex As Exception
             MsgBox(My.Resources.appError, MsgBoxStyle.Critical)
         End Try
