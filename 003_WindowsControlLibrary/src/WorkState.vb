@@ -46,7 +46,7 @@ Public Class ClassWorkStateManager
             Dim monthTableName As String = GetTableName(dm.StartDate, EnumTableName.workState)
             ' A record is returned only if it lies wholly inside the slice. One that starts before
             ' the slice or ends after it is left out.
-            Dim sqlstr As String = "SELECT *  FROM  " & monthTableName & " where beginDate>='" & ToSqlDateText(dm.StartDate) & "' and endDate<='" & ToSqlDateText(dm.EndDate) & "' and "
+            Dim sqlstr As String = "SELECT *  FROM  " & monthTableName & " where beginDate>='" & ToSqlDateText(dm.StartDate) & "' and endDate<='" & ToSqlDateText(dm.EndDate) & "'"
 
             If tidList.Count > 0 Then
                 Dim tidstr As String = ""
@@ -59,8 +59,10 @@ Public Class ClassWorkStateManager
                 Next
                 ' Cuts the leading " or", e.g. " or tid='A' or tid='B'" becomes " tid='A' or
                 ' tid='B'". The cut starts at character 4 because " or" is three characters long.
-                tidstr = Mid(tidstr, 4, tidstr.Length - 4 + 1)
-                sqlstr = sqlstr & "(" & tidstr & ")"
+                If tidstr.Length > 0 Then
+                    tidstr = Mid(tidstr, 4, tidstr.Length - 4 + 1)
+                    sqlstr = sqlstr & " and (" & tidstr & ")"
+                End If
             End If
 
             Using sqlrd As SqlClient.SqlDataReader = SqlGetReader(sqlConn, sqlstr, "GetWorkStateList")
@@ -96,6 +98,7 @@ Public Class ClassWorkStateManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassWorkStateManager_Insert")
         End Try
+        Return -1
     End Function
 
 
