@@ -1248,7 +1248,7 @@ Imports System.Data.SqlClient
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeleteVehicleByVsn")
         End Try
-
+        Return -1
     End Function
 
     Public Function UpdateVehicleEndServerTime(ByVal sqlConn As SqlConnection, ByVal username As String) As Integer
@@ -1287,7 +1287,7 @@ Imports System.Data.SqlClient
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeleteVehicleByVsn")
         End Try
-
+        Return -1
     End Function
 
 
