@@ -92,6 +92,15 @@ Public Class ControlsTests
             Assert.Equal("127.0.0.2", got.AppTransMitServerIP)
             Assert.Equal(9002, got.AppTransMitServerPort)
             Assert.False(Find(Of TextBox)(gate, "TextBoxCommAddr").Enabled)
+            ' A blank port is reported through ValueChangedError; the fields stay open to fix it.
+            Dim errs As New List(Of String)
+            AddHandler gate.ValueChangedError, Sub(s, msg) errs.Add(msg)
+            modi.PerformClick()
+            Find(Of TextBox)(gate, "TextBoxDatabasePort").Text = ""
+            modi.PerformClick()
+            Assert.Single(errs)
+            Assert.Equal("确定", modi.Text)
+            Assert.True(Find(Of TextBox)(gate, "TextBoxCommAddr").Enabled)
         End Using
     End Sub
 
@@ -138,6 +147,13 @@ Public Class ControlsTests
             Assert.Equal(6001, got.Value.transPort)
             Assert.Equal("127.0.0.4", got.Value.tmTransIP)
             Assert.Equal(6002, got.Value.tmTransPort)
+            ' A cleared port box keeps the control in edit mode and raises nothing.
+            btn.PerformClick()
+            got = Nothing
+            Find(Of MaskedTextBox)(conv, "MaskedTextBoxListenPort").Text = ""
+            btn.PerformClick()
+            Assert.False(got.HasValue)
+            Assert.Equal("保存", btn.Text)
         End Using
     End Sub
 
@@ -171,6 +187,15 @@ Public Class ControlsTests
             Assert.Equal(5001, got.CommPort)
             Assert.Equal("127.0.0.6", got.DBAddr)
             Assert.Equal("sa", got.DBUsername)
+            ' A space just typed stays in the box; a port box cleared to type anew opens no error box.
+            modi.PerformClick()
+            Dim user = Find(Of TextBox)(comm, "TextBoxDBUsername")
+            user.Text = "sa "
+            Assert.Equal("sa ", user.Text)
+            Find(Of MaskedTextBox)(comm, "TextBoxCommPort").Text = ""
+            modi.PerformClick()
+            Assert.Equal("sa", got.DBUsername)
+            Assert.Equal(0, got.CommPort)
         End Using
     End Sub
 
@@ -206,14 +231,18 @@ Public Class ControlsTests
             Find(Of ComboBox)(picker, "ComboBoxList").SelectedIndex = 1   ' 昨天
             Application.DoEvents()
             Dim y = Now.Date.AddDays(-1)
-            Assert.Equal(y.AddSeconds(1), picker.StartTime)
+            Assert.Equal(y, picker.StartTime)
             Assert.Equal(y.AddHours(23).AddMinutes(59).AddSeconds(59), picker.EndTime)
             Assert.NotNull(last)
             Assert.Equal(picker.EndTime, last.EndTime)
             Assert.Contains("从" & y.ToString("yyyy年MM月dd日") & "00时00分开始", picker.ReportTotalString)
             ' An end before the start is moved to three days after the start.
             picker.EndTime = y.AddDays(-5)
-            Assert.Equal(y.AddSeconds(1).AddDays(3), picker.EndTime)
+            Assert.Equal(y.AddDays(3), picker.EndTime)
+            ' The last-week preset covers seven calendar days, today included.
+            Find(Of ComboBox)(picker, "ComboBoxList").SelectedIndex = 4   ' 最近一周
+            Application.DoEvents()
+            Assert.Equal(Now.Date.AddDays(-6), picker.StartTime)
         End Using
     End Sub
 
@@ -235,6 +264,9 @@ Public Class ControlsTests
             Find(Of CheckBox)(lt, "CheckBoxZhou3").Checked = True
             Find(Of MaskedTextBox)(lt, "MaskedTextBoxZhou1").Text = "0830"
             Assert.Equal("1,1,0,1,0,0,0,0,0830" & String.Concat(Enumerable.Repeat("0000", 6)), lt.GetParaSet())
+            ' A partly filled box still gives four digits, so the days after it keep their place.
+            Find(Of MaskedTextBox)(lt, "MaskedTextBoxZhou2").Text = "083"
+            Assert.Equal("1,1,0,1,0,0,0,0,08300830" & String.Concat(Enumerable.Repeat("0000", 5)), lt.GetParaSet())
         End Using
     End Sub
 
@@ -254,6 +286,11 @@ Public Class ControlsTests
             Assert.Equal("127.0.0.7", got.TransmitServerIP)
             Assert.Equal(7101, got.transmitServerTcp1)
             Assert.Equal("c01", got.ClientID)
+            ' A port box cleared to type anew opens no error box.
+            modi.PerformClick()
+            Find(Of MaskedTextBox)(tr, "MaskedTextBoxTransmitServerTCP1").Text = ""
+            modi.PerformClick()
+            Assert.Equal(0, got.transmitServerTcp1)
         End Using
     End Sub
 
@@ -273,6 +310,11 @@ Public Class ControlsTests
             Assert.Equal("127.0.0.10", got.RemoteServerIP)
             Assert.Equal(7201, got.RemoteServerPort)
             Assert.Equal(1234, got.ConnCode)
+            ' A port box cleared to type anew opens no error box.
+            modi.PerformClick()
+            Find(Of MaskedTextBox)(tr, "MaskedTextBoxRemoteServerTCP1").Text = ""
+            modi.PerformClick()
+            Assert.Equal(0, got.RemoteServerPort)
         End Using
     End Sub
 
