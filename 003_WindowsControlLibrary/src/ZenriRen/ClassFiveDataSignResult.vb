@@ -10,7 +10,8 @@ Public Class ClassFiveDataSignResultInterfaceManager
     Dim sp As New System.Threading.AutoResetEvent(False)
     Public Function GetFiveDataSignResult(ByVal lineID As String, ByVal isInterval As Boolean, ByVal isTest As Boolean) As ClassFiveDataSignResult
         Try
-
+            hasRecFiveDataResult = False
+            sp.Reset()
             fdfInterface.GetFiveDataSignResult(lineID, isInterval, isTest)
 
             ' Waits at most 180000 ms (3 minutes). The WaitOne result is not used; the flag set by
