@@ -96,6 +96,13 @@ Public Class ZenriRenTests
         Assert.DoesNotContain(fd.FiveDetailDataList, Function(d) d.Line_Id = lines(0).Line_Id)
         ' item number and category swap places when a line joins its header
         Assert.All(fd.FiveDetailDataList, Sub(d) Assert.StartsWith("CAT", d.item_num))
+        ' headers come back by document number, highest first
+        Dim many As New ClassFiveDataAldaNexUnsigned
+        For Each n In Enumerable.Range(0, 40).OrderBy(Function(k) (k * 17) Mod 40)
+            many.no_sign_header.Add(New ClassFiveData With {.Doc_Number = "D" & n.ToString("00")})
+        Next
+        many.ConvertDetailToFiveData()
+        Assert.Equal(Enumerable.Range(0, 40).Reverse().Select(Function(k) "D" & k.ToString("00")), many.no_sign_header.Select(Function(h) h.Doc_Number))
     End Sub
 
     <Fact>
