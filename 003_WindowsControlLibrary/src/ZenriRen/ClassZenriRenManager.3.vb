@@ -19,8 +19,7 @@ Partial Public Class ClassZenriRenManager
                                 " INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id " & _
                                 " WHERE  (FiveDetailData.currentState = " & workStateNum & ") and " & _
                                 " (FiveData.createdate>='" & ToSqlDateText(startDate) & "' and FiveData.createDate<='" & ToSqlDateText(endDate) & "')"
-                Case EnumFiveDataState.PartialReceive
-                Case EnumFiveDataState.WaitReceive
+                Case EnumFiveDataState.PartialReceive, EnumFiveDataState.WaitReceive
                     cmdTxt = "SELECT FiveData.*  FROM  FiveData " & _
                                 " INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id " & _
                                 " WHERE (FiveDetailData.currentState<>" & EnumFiveDataState.ReceiveGoods & " and " & _
@@ -293,19 +292,18 @@ Partial Public Class ClassZenriRenManager
                 Case EnumFiveDataState.SupervisorConfirm, EnumFiveDataState.ReceiveGoods, EnumFiveDataState.RejectSucess
                     cmdTxt = "SELECT FiveData.*  FROM  FiveData " & _
                                 " INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id " & _
-                                " WHERE (FiveData.Doc_Number='" & Header_Id & "')" & _
+                                " WHERE (FiveData.Header_Id='" & Header_Id & "')" & _
                                 " AND (FiveDetailData.currentState = " & workStateNum & ")"
-                Case EnumFiveDataState.PartialReceive
-                Case EnumFiveDataState.WaitReceive
+                Case EnumFiveDataState.PartialReceive, EnumFiveDataState.WaitReceive
                     cmdTxt = "SELECT FiveData.*  FROM  FiveData " & _
                                 " INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id " & _
-                                " WHERE (FiveData.Doc_Number='" & Header_Id & "')" & _
+                                " WHERE (FiveData.Header_Id='" & Header_Id & "')" & _
                                 " AND (FiveDetailData.currentState<>" & EnumFiveDataState.ReceiveGoods & " and " & _
                                 "FiveDetailData.currentState<>" & EnumFiveDataState.SupervisorConfirm & ")"
                 Case EnumFiveDataState.NotAllReceived
                     cmdTxt = "SELECT FiveData.*  FROM  FiveData " & _
                                 " INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id " & _
-                                " WHERE (FiveData.Doc_Number='" & Header_Id & "')" & _
+                                " WHERE (FiveData.Header_Id='" & Header_Id & "')" & _
                                 " AND (FiveDetailData.currentState<>" & EnumFiveDataState.ReceiveGoods & " and " & _
                                 "FiveDetailData.currentState<>" & EnumFiveDataState.SupervisorConfirm & " and " & _
                                 "FiveDetailData.currentState<>" & EnumFiveDataState.RejectSucess & ")"
@@ -346,8 +344,7 @@ Partial Public Class ClassZenriRenManager
                                 " INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id " & _
                                 " WHERE (FiveData.Car_Card_Number='" & vno & "')" & _
                                 " AND (FiveDetailData.currentState = " & workStateNum & ")"
-                Case EnumFiveDataState.PartialReceive
-                Case EnumFiveDataState.WaitReceive
+                Case EnumFiveDataState.PartialReceive, EnumFiveDataState.WaitReceive
                     cmdTxt = "SELECT FiveData.*  FROM  FiveData " & _
                                 " INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id " & _
                                 " WHERE (FiveData.Car_Card_Number='" & vno & "')" & _
