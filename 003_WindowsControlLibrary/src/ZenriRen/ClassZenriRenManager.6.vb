@@ -48,11 +48,11 @@ Partial Public Class ClassZenriRenManager
     ''' </summary>
     Public Function GetFiveDetailDataLandBeginInCurMthByprojNo(ByVal projNo As String, ByVal blade_model As String, ByVal machine_model As String, ByVal sqlConn As SqlClient.SqlConnection) As List(Of ClassFiveDetailData)
         Try
-            ' The window runs from 00:00:01 on the 1st to 23:59:59 on the last day. In a 30-day
-            ' month that is the 1st 00:00:01 through the 30th 23:59:59, so a beginDate of exactly
-            ' midnight on the 1st falls outside it. The same bounds are used by the shipped and
+            ' The window runs from 00:00:00 on the 1st to 23:59:59 on the last day. In a 30-day
+            ' month that is the 1st 00:00:00 through the 30th 23:59:59, so a beginDate of exactly
+            ' midnight on the 1st falls inside it. The same bounds are used by the shipped and
             ' landing-completed queries.
-            Dim startDate As DateTime = New Date(Now.Year, Now.Month, 1, 0, 0, 1)
+            Dim startDate As DateTime = New Date(Now.Year, Now.Month, 1, 0, 0, 0)
             Dim endDate As DateTime = New Date(Now.Year, Now.Month, Date.DaysInMonth(Now.Year, Now.Month), 23, 59, 59)
 
             ' The project is matched by name, from FiveData.Rcv_Name to
@@ -91,7 +91,7 @@ Partial Public Class ClassZenriRenManager
 
     Public Function GetFiveDetailDataSendInCurMthByprojNo(ByVal projNo As String, ByVal blade_model As String, ByVal machine_model As String, ByVal sqlConn As SqlClient.SqlConnection) As List(Of ClassFiveDetailData)
         Try
-            Dim startDate As DateTime = New Date(Now.Year, Now.Month, 1, 0, 0, 1)
+            Dim startDate As DateTime = New Date(Now.Year, Now.Month, 1, 0, 0, 0)
             Dim endDate As DateTime = New Date(Now.Year, Now.Month, Date.DaysInMonth(Now.Year, Now.Month), 23, 59, 59)
 
             Dim cmdTxt As String = "SELECT FivedetailData.* " & _
@@ -125,7 +125,7 @@ Partial Public Class ClassZenriRenManager
 
     Public Function GetFiveDetailDataLandOverInCurMthByprojNo(ByVal projNo As String, ByVal blade_model As String, ByVal machine_model As String, ByVal sqlConn As SqlClient.SqlConnection) As List(Of ClassFiveDetailData)
         Try
-            Dim startDate As DateTime = New Date(Now.Year, Now.Month, 1, 0, 0, 1)
+            Dim startDate As DateTime = New Date(Now.Year, Now.Month, 1, 0, 0, 0)
             Dim endDate As DateTime = New Date(Now.Year, Now.Month, Date.DaysInMonth(Now.Year, Now.Month), 23, 59, 59)
 
             Dim cmdTxt As String = "SELECT FivedetailData.* " & _
