@@ -183,6 +183,7 @@ Public Class ClassZenriRenOnlineReportManager
         Try
             Using dbConn As New SqlConnection(dbStr)
                 dbConn.Open()
+                Dim allWritten As Boolean = True
                 ' Each report is inserted by its own command with no transaction; a failing row is
                 ' logged by the inner Catch and the loop moves on, so rows already inserted stay.
                 For Each currentReport As ClassZenriRenOnlineReport In glList
@@ -202,15 +203,13 @@ Public Class ClassZenriRenOnlineReportManager
                                 cmd.Parameters.AddWithValue("@Carrier_Name", If(.Carrier_Name, ""))
                                 cmd.Parameters.AddWithValue("@Car_Card_Number", If(.Car_Card_Number, ""))
                                 cmd.Parameters.AddWithValue("@Driver_Phone", If(.Driver_Phone, ""))
-                                ' Dates go out as text in the current culture's format, so the
-                                ' server must be able to parse that format.
-                                cmd.Parameters.AddWithValue("@Arrive_Date", CStr(.Arrive_Date))
+                                cmd.Parameters.AddWithValue("@Arrive_Date", ToSqlDateText(.Arrive_Date))
                                 cmd.Parameters.AddWithValue("@Rcv_Address", If(.Rcv_Address, ""))
-                                cmd.Parameters.AddWithValue("@Load_Date", CStr(.Load_Date))
-                                cmd.Parameters.AddWithValue("@beginDate", CStr(.beginDate))
+                                cmd.Parameters.AddWithValue("@Load_Date", ToSqlDateText(.Load_Date))
+                                cmd.Parameters.AddWithValue("@beginDate", ToSqlDateText(.beginDate))
                                 cmd.Parameters.AddWithValue("@Arrive_Address", If(.Arrive_Address, ""))
-                                cmd.Parameters.AddWithValue("@Req_Pick_Time", CStr(.Req_Pick_Time))
-                                cmd.Parameters.AddWithValue("@gpsDate", CStr(.gpsDate))
+                                cmd.Parameters.AddWithValue("@Req_Pick_Time", ToSqlDateText(.Req_Pick_Time))
+                                cmd.Parameters.AddWithValue("@gpsDate", ToSqlDateText(.gpsDate))
                                 cmd.Parameters.AddWithValue("@gpsAddr", If(.gpsAddr, ""))
                                 ' CStr of a Boolean gives "True" or "False", which SQL Server
                                 ' converts when the column is a bit.
@@ -218,8 +217,8 @@ Public Class ClassZenriRenOnlineReportManager
                                 cmd.Parameters.AddWithValue("@abnormal_explain", If(.abnormal_explain, ""))
                                 cmd.Parameters.AddWithValue("@is_solve", CStr(.is_solve))
                                 cmd.Parameters.AddWithValue("@measure_plan", If(.measure_plan, ""))
-                                cmd.Parameters.AddWithValue("@act_arrival_time", CStr(.act_arrival_time))
-                                cmd.Parameters.AddWithValue("@act_discharge_time", CStr(.act_discharge_time))
+                                cmd.Parameters.AddWithValue("@act_arrival_time", ToSqlDateText(.act_arrival_time))
+                                cmd.Parameters.AddWithValue("@act_discharge_time", ToSqlDateText(.act_discharge_time))
                                 cmd.Parameters.AddWithValue("@act_on_way_time", .act_on_way_time)
                                 cmd.Parameters.AddWithValue("@press_time", .press_time)
                                 cmd.Parameters.AddWithValue("@reportNo", If(.reportNo, ""))
@@ -232,8 +231,10 @@ Public Class ClassZenriRenOnlineReportManager
                         End With
                     Catch ex As Exception
                         My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenriRenOnlineReportManager_WriteDB1")
+                        allWritten = False
                     End Try
                 Next
+                Return allWritten
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenriRenOnlineReportManager_WriteDB")
