@@ -391,7 +391,7 @@ Public Class ClassZenriRenTransitCategoryManager
                       "', OutTransitImei ='" & EscapeSql(Trim(.OutTransitImei)) & "', OutTransitVehicleNo='" & EscapeSql(Trim(.OutTransitVehicleNo)) &
                        "' ,OutTransitTerminalid='" & EscapeSql(Trim(.OutTransitTerminalid)) & "' , StationUnloadDate ='" & ToSqlDateText(.StationUnloadDate) &
                        "', StationUnloadMan ='" & EscapeSql(Trim(.StationUnloadMan)) & "', StationUnloadImei ='" & EscapeSql(Trim(.StationUnloadImei)) & "', CurrentState =" & .currentState &
-                       ", TransitType =" & .TransitType & ", createDate ='" & ToSqlDateText(Now) & "',isTransitStart='" & .isTransitStart &
+                       ", TransitType =" & .TransitType & ", createDate ='" & ToSqlDateText(.createDate) & "',isTransitStart='" & .isTransitStart &
                        "' where sn=" & t.sn
 
                 Return SqlExecuteNonQuery(sqlConn, cmdText)
@@ -836,9 +836,11 @@ Public Class ClassZenriRenTransitCategoryManager
                         " AND ZenriRenTransitCategory.Header_id = FiveDetailData.Header_Id INNER JOIN " &
                         " FiveData ON FiveDetailData.Header_Id = FiveData.Header_Id INNER JOIN " &
                         " ZenriRenTransitReceiveParty ON FiveData.unload_id = ZenriRenTransitReceiveParty.unload_id " &
+                        If(userName.Length > 0, " INNER JOIN ZenrirenTransitAccount ON ZenriRenTransitCategory.rec_Name = ZenrirenTransitAccount.projectName ", "") &
                         " where ZenriRenTransitReceiveParty.UNLOAD_TYPE  like '%" & EscapeSql(projectName) & "%'" &
                         " and  ( ZenriRenTransitCategory.CurrentState=" & EnumFiveDataState.SystemArchive &
                             " or  ZenriRenTransitCategory.CurrentState=" & EnumFiveDataState.FiveDoc & ") AND (ZenriRenTransitCategory.TransitType = " & TransitType & ") "
+                    If userName.Length > 0 Then cmdText += " and ZenrirenTransitAccount.account='" & EscapeSql(Trim(userName)) & "'"
                 Case Mapx.EnumMapxZoneType.库内中转
                     cmdText += " and ( ZenriRenTransitCategory.CurrentState=" & EnumFiveDataState.StationIsUnloadOver &
                             " or ZenriRenTransitCategory.CurrentState=" & EnumFiveDataState.StationIsLoadOver &
