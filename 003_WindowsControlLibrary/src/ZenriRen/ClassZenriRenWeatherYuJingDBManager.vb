@@ -29,16 +29,17 @@ Public Class ClassZenriRenWeatherYuJingDBManager
     Private Sub syncTimer_TimeArrial(o As Object, tag As Object) Handles syncTimer.TimeArrial
         Try
             Dim listAll As List(Of ClassZenrirenWeatherYuJingWeek) = GetYuJingList(_dbStr)
-            ' A load that fails keeps the previous entries. The cache is cleared before it is
-            ' refilled, so a lookup during the refill finds nothing.
+            ' A load that fails keeps the previous entries. A new cache is filled aside and then
+            ' swapped in, so a lookup during the refill sees the old entries.
             If listAll Is Nothing Then Return
-            weatherYuJingHash.Clear()
+            Dim newHash As Hashtable = Hashtable.Synchronized(New Hashtable)
             For Each yjw As ClassZenrirenWeatherYuJingWeek In listAll
                 ' When several rows share an infoName, only the first row read is kept.
-                If Not weatherYuJingHash.ContainsKey(yjw.infoName) Then
-                    weatherYuJingHash.Add(yjw.infoName, yjw)
+                If Not newHash.ContainsKey(yjw.infoName) Then
+                    newHash.Add(yjw.infoName, yjw)
                 End If
             Next
+            weatherYuJingHash = newHash
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenriRenWeatherYuJingDBManager_syncTimer_TimeArrial")
         End Try
