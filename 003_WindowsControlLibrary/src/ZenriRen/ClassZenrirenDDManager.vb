@@ -273,18 +273,19 @@ Public Class ClassZenrirenDDManager
 
     Private Sub syncTimer_Elapsed(sender As Object, e As ElapsedEventArgs) Handles syncTimer.Elapsed
         Try
-            ' The cache is emptied only after a successful load. If the load fails, the previous
-            ' entries stay.
+            ' A new table is filled after a successful load and then swapped in, so lookups
+            ' during the reload see the old entries. If the load fails, the previous entries stay.
             Dim mylist As List(Of ClassZenrirenDD) = Me.GetList(dataBaseStr)
             If Not mylist Is Nothing Then
-                ddHash.Clear()
+                Dim newHash As Collections.Hashtable = Collections.Hashtable.Synchronized(New Collections.Hashtable())
                 For Each myitem As ClassZenrirenDD In mylist
-                    Dim myitemtmp As ClassZenrirenDD = ddHash(myitem.DISPATCHER_LONGIN_NAME)
+                    Dim myitemtmp As ClassZenrirenDD = newHash(myitem.DISPATCHER_LONGIN_NAME)
                     If myitemtmp Is Nothing Then
-                        ddHash.Add(myitem.DISPATCHER_LONGIN_NAME, myitem)
+                        newHash.Add(myitem.DISPATCHER_LONGIN_NAME, myitem)
                     End If
 
                 Next
+                ddHash = newHash
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "syncTimer_Elapsed")
