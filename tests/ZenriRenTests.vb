@@ -24,6 +24,22 @@ Public Class ZenriRenTests
         Return task.Result
     End Function
 
+    ''' <summary>A one-shot HTTP server on 127.0.0.1 that answers its request with the JSON text null.</summary>
+    Private Shared Function NullReplyServer() As String
+        Dim l As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Tasks.Task.Run(Sub()
+                           Using c = l.AcceptTcpClient(), s = c.GetStream()
+                               Dim buf(4095) As Byte
+                               s.Read(buf, 0, buf.Length)
+                               Dim reply = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Type: application/json" & vbCrLf & "Content-Length: 4" & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & "null")
+                               s.Write(reply, 0, reply.Length)
+                           End Using
+                           l.Stop()
+                       End Sub)
+        Return "http://127.0.0.1:" & CType(l.LocalEndpoint, IPEndPoint).Port
+    End Function
+
     Private Shared Function NewDoc() As String
         Return "ZR" & Guid.NewGuid().ToString("N").Substring(0, 10)
     End Function
@@ -191,6 +207,15 @@ Public Class ZenriRenTests
     Public Sub Weather_UnknownToken_Fails()
         Dim r = Within(Function() New ClassZenriRenWeatherGetInterface().GetWeather(120.15D, 30.28D, "not-a-token"))
         Assert.False(r.success)
+
+        ' a reply of JSON null is a failure at once, not a three-minute wait
+        Dim old = ClassZenriRenWebApiAddress.WeatherBaseUrl
+        ClassZenriRenWebApiAddress.WeatherBaseUrl = NullReplyServer()
+        Try
+            Assert.False(Within(Function() New ClassZenriRenWeatherGetInterface().GetWeather(120.15D, 30.28D, "t")).success)
+        Finally
+            ClassZenriRenWebApiAddress.WeatherBaseUrl = old
+        End Try
     End Sub
 
     <Fact>
@@ -211,6 +236,15 @@ Public Class ZenriRenTests
         CallByName(conf.GetYujingTypeConfByColor(alert.level), [Enum].GetName(GetType(EnumWeatherYuJingTypeEn), alert.yuJingType), CallType.Let, True)
         Dim sub1 = week.GetYujingWeekByYuJingLevelConf(conf)
         Assert.Contains(sub1.dailyWeather, Function(d) d.times = week.dailyWeather(0).times)
+
+        ' a warning list of JSON null is a failure at once, not a three-minute wait
+        Dim old = ClassZenriRenWebApiAddress.WeatherWarningBaseUrl
+        ClassZenriRenWebApiAddress.WeatherWarningBaseUrl = NullReplyServer()
+        Try
+            Assert.False(Within(Function() New ClassZenriRenWeatherGetYuJingInterface().GetWeather(120.15D, 30.28D)).success)
+        Finally
+            ClassZenriRenWebApiAddress.WeatherWarningBaseUrl = old
+        End Try
     End Sub
 #End Region
 
