@@ -106,6 +106,37 @@ Public Class ProtocolFoldersTests
         ' A logs out of channel 1.
         rec(Voice.ModuleFunction.SendLogOut(user, "13800000001", 1), a)
         Assert.Equal(New Byte() {126, 2, 1, 0, 0, 127}, VoiceFrames(Received(pa)).Single())
+
+        ' An end-speak from a user that is not logged in is refused with the end-speak code.
+        Dim rec9 = Sub(pkt As Byte()) vm.BatchRec(pkt, a, False, False, remain, 0, "", "", "", "")
+        rec9(Voice.ModuleFunction.EscapeTerminalPack(Voice.EnumVoiceCmd.结束通话确认, "13800000001", "99999", 1, {}))
+        Assert.Equal(New Byte() {126, &H84, CByte(Voice.EnumVoiceCmdResult.失败_用户不存在), 0, 0, 127}, VoiceFrames(Received(pa)).Single())
+
+        ' A packet that has its data but not yet its end byte is kept for the next read.
+        Dim part = pack(Voice.EnumVoiceCmd.心跳包确认, "13800000001", 1, {1, 2})
+        part = part.Take(part.Length - 1).ToArray()
+        rec(part, a)
+        Assert.Equal(part, remain)
+        Assert.Empty(Received(pa, 500))
+
+        ' SendCmd frames have no result byte: 126, cmd, length(2), data, 127.
+        Voice.ModuleFunction.SendCmd(Voice.EnumVoiceCmd.结束通话确认, {5}, a, False, "")
+        Assert.Equal(New Byte() {126, &H84, 0, 1, 5, 127}, Received(pa))
+    End Sub
+
+    <Fact>
+    Public Sub TaxiCompanyInfo_TextRoundTripUnderACommaCulture()
+        Dim saved = Thread.CurrentThread.CurrentCulture
+        Try
+            Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Dim ci As New Voice.ClassTaxiCompanyInfo With {.addr = "a", .companyID = "C1", .fei = 12.5, .servicePhone2 = "", .isSendSms = True}
+            Dim back As New Voice.ClassTaxiCompanyInfo
+            Assert.True(back.FromStr(ci.ToString()))
+            Assert.Equal(12.5, back.fei)
+            Assert.True(back.isSendSms)
+        Finally
+            Thread.CurrentThread.CurrentCulture = saved
+        End Try
     End Sub
 
     <Fact>
