@@ -122,6 +122,14 @@ Public Class ProtocolFoldersTests
         ' SendCmd frames have no result byte: 126, cmd, length(2), data, 127.
         Voice.ModuleFunction.SendCmd(Voice.EnumVoiceCmd.结束通话确认, {5}, a, False, "")
         Assert.Equal(New Byte() {126, &H84, 0, 1, 5, 127}, Received(pa))
+
+        ' The send cache hands out its oldest pending command first.
+        Dim cache As New Voice.ClassTaxiVoiceSendCache(False)
+        For Each k In {&H84, &H83, &H81, &H85, &H89, &H86, &H87, &H82}
+            cache.Add({1}, CType(k, Voice.EnumVoiceCmd), "t" & k, Nothing)
+            Thread.Sleep(20)
+        Next
+        Assert.Equal("t132", cache.GetHeadCache().Tid)
     End Sub
 
     <Fact>
