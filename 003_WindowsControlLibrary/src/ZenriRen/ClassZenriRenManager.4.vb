@@ -186,7 +186,7 @@ Partial Public Class ClassZenriRenManager
                     & "Ld_Status_Code ='" & QuoteSqlText(Trim(.Ld_Status_Code)) & "', " _
                     & "Carrier_Number ='" & QuoteSqlText(Trim(.Carrier_Number)) & "', " _
                     & "Carrier_Name ='" & QuoteSqlText(Trim(.Carrier_Name)) & "', " _
-                    & "Load_Date ='" & .Load_Date & "', " _
+                    & "Load_Date ='" & ToSqlDateText(.Load_Date) & "', " _
                     & "Send_Type ='" & QuoteSqlText(Trim(.Send_Type)) & "', " _
                     & "Send_Name ='" & QuoteSqlText(Trim(.Send_Name)) & "', " _
                     & "Send_Site_Name ='" & QuoteSqlText(Trim(.Send_Site_Name)) & "', " _
@@ -195,14 +195,14 @@ Partial Public Class ClassZenriRenManager
                     & "Rcv_Name ='" & QuoteSqlText(Trim(.Rcv_Name)) & "', " _
                     & "Rcv_Site_Name = '" & QuoteSqlText(Trim(.Rcv_Site_Name)) & "', " _
                     & "Rcv_Address ='" & QuoteSqlText(Trim(.Rcv_Address)) & "', " _
-                    & "Req_Pick_Time ='" & .Req_Pick_Time & "', " _
+                    & "Req_Pick_Time ='" & ToSqlDateText(.Req_Pick_Time) & "', " _
                     & "Req_Inway_Day =" & .Req_Inway_Day & ", " _
                     & "Driver_Name ='" & QuoteSqlText(Trim(.Driver_Name)) & "', " _
                     & "Driver_Phone ='" & QuoteSqlText(Trim(.Driver_Phone)) & "', " _
                     & "Car_Card_Number ='" & QuoteSqlText(Trim(.Car_Card_Number)) & "', " _
                     & " Gps_Num ='" & QuoteSqlText(Trim(.Gps_Num)) & "', " _
                     & " currentState =" & Trim(CByte(.currentState)) & ", " _
-                    & "updateDate ='" & (.updateDate) & "', " _
+                    & "updateDate ='" & ToSqlDateText(.updateDate) & "', " _
                     & "ContractNo='" & QuoteSqlText(.ContractNo) & "', " _
                     & "ContractInfo='" & QuoteSqlText(.ContractInfo) & "', " _
                     & "Payer='" & QuoteSqlText(.Payer) & "', " _
@@ -236,9 +236,9 @@ Partial Public Class ClassZenriRenManager
                     & "UNLOAD_TYPE='" & QuoteSqlText(.UNLOAD_TYPE) & "', " _
                     & "UNLOAD_DESC='" & QuoteSqlText(Trim(.UNLOAD_DESC)) & "', " _
                     & "FHTZ_CREATE_BY='" & QuoteSqlText(Trim(.FHTZ_CREATE_BY)) & "', " _
-                    & "FHTZ_SUBMIT_DATE='" & .FHTZ_SUBMIT_DATE & "', " _
+                    & "FHTZ_SUBMIT_DATE='" & ToSqlDateText(.FHTZ_SUBMIT_DATE) & "', " _
                     & "load_user='" & QuoteSqlText(Trim(.load_user)) & "', " _
-                    & "PCTZ_SUBMIT_DATE='" & Trim(.PCTZ_SUBMIT_DATE) & "'," _
+                    & "PCTZ_SUBMIT_DATE='" & ToSqlDateText(.PCTZ_SUBMIT_DATE) & "'," _
                      & "unload_id='" & QuoteSqlText(Trim(.unload_id)) & "'," _
                      & "pctz_created_by='" & QuoteSqlText(Trim(.pctz_created_by)) & "'," _
                      & "Dispatch_Site_Name='" & QuoteSqlText(Trim(.Dispatch_Site_Name)) & "'," _
