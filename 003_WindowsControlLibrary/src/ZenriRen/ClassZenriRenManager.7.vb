@@ -31,9 +31,9 @@ Partial Public Class ClassZenriRenManager
                         "CATEGORY_CODE= '" & .category_code & "' , " & _
                         "CATEGORY_DESCRIPTION='" & .category_description & "', " & _
                         "CATEGORY_ID=" & .category_id.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
-                        "unLoadDate='" & .unLoadDate & "', " & _
+                        "unLoadDate='" & ToSqlDateText(.unLoadDate) & "', " & _
                         "unLoadImei='" & Trim(.unLoadImei) & "', " & _
-                        "signDate='" & .signDate & "', " & _
+                        "signDate='" & ToSqlDateText(.signDate) & "', " & _
                         "signImei='" & Trim(.signImei) & "', " & _
                         "unLoadMan='" & Trim(.unLoadMan) & "', " & _
                         "signMan='" & Trim(.signMan) & "', " & _
@@ -97,7 +97,7 @@ Partial Public Class ClassZenriRenManager
                     "'" & Trim(.Unit_Of_Measure) & "'," & .Require_Quantity.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & .Load_Amount.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" & .Receive_Amount.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" & .Cancel_Quantity.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" & Trim(.Batch_Number) & "'," & _
                     "'" & Trim(.Serial_Number) & "','" & Trim(.blade_model) & "','" & Trim(.machine_model) & "','" & Trim(.LINE_REMARK) & "'," & _
                     " '" & Trim(.category_code) & "' , " & .category_id.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", '" & Trim(.category_description) & "'," & _
-                    "'" & .unLoadDate & "','" & Trim(.unLoadImei) & "','" & .signDate & "','" & Trim(.signImei) & "','" & Trim(.unLoadMan) & "'," & _
+                    "'" & ToSqlDateText(.unLoadDate) & "','" & Trim(.unLoadImei) & "','" & ToSqlDateText(.signDate) & "','" & Trim(.signImei) & "','" & Trim(.unLoadMan) & "'," & _
                     "'" & Trim(.signMan) & "'," & .currentState & "," & .Validate_Result & ",'" & .Rcv_Inv_Loc_Name & "','" & .Rcv_Sec_Inv & "'," & _
                     "'" & Trim(.Line_Status_Code) & "','" & Trim(.ITEM_INV_CATEGORY) & "','" & Trim(.ITEM_INV_CATE_DESC) & "'," & _
                     "'" & Trim(.LINE_REMARK) & "','" & Trim(.VOLUME) & "','" & Trim(.WEIGHT) & "','" & Trim(.rcv_loc) & "','" & Trim(.send_loc) & "','" & Trim(.ITEM_NUMBER) & "','" & Trim(.ITEM_DESCRIPTION) & "')"
