@@ -232,7 +232,7 @@ Public Class ClassZenriRenTransitCategoryManager
                 " OutTransitMan, OutTransitImei, OutTransitVehicleNo,OutTransitTerminalid,StationUnloadDate, StationUnloadMan, " &
                 " StationUnloadImei, CurrentState, TransitType, createDate, isTransitStart) " &
                 " VALUES  ('" & EscapeSql(.rec_Name) & "','" & EscapeSql(.doc_number) & "','" & EscapeSql(.Line_Id) & "','" & EscapeSql(.Header_Id) & "','" & EscapeSql(.InTransitCarrier) & "','" &
-                        .InTransitDate & "','" & .InTransitUnloadDate & "','" & EscapeSql(.InTransitUnloadMan) & "','" & EscapeSql(.InTransitUnloadImei) & "','" & EscapeSql(.TransitCarrier) & "'," &
+                        ToSqlDateText(.InTransitDate) & "','" & ToSqlDateText(.InTransitUnloadDate) & "','" & EscapeSql(.InTransitUnloadMan) & "','" & EscapeSql(.InTransitUnloadImei) & "','" & EscapeSql(.TransitCarrier) & "'," &
                         "'" & ToSqlDateText(.TransitStoreDate) & "','" & EscapeSql(.TransitStoreMan) & "','" & EscapeSql(.TransitStoreImei) & "','" & EscapeSql(.OutTransitCarrier) & "','" & ToSqlDateText(.OutTransitDate) & "'," &
                         "'" & EscapeSql(.OutTransitMan) & "','" & EscapeSql(.OutTransitImei) & "','" & EscapeSql(.OutTransitVehicleNo) & "','" & EscapeSql(.OutTransitTerminalid) & "','" &
                         ToSqlDateText(.StationUnloadDate) & "','" & EscapeSql(.StationUnloadMan) & "'," &
