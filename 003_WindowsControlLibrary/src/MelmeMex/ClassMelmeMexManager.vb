@@ -33,7 +33,7 @@ Public Class ClassMelmeMexManager
         Return CType(v Mod 65531, UInt16)
     End Function
 
-    Private Function ToInt16Bits(ByVal v As UInt16) As Int16
+    Friend Shared Function ToInt16Bits(ByVal v As UInt16) As Int16
         Return BitConverter.ToInt16(BitConverter.GetBytes(v), 0)
     End Function
 

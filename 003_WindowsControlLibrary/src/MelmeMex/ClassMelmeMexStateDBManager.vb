@@ -152,7 +152,7 @@ Public Class ClassMelmeMexStateDBManager
             dr(3) = sm.GsmProvider
             dr(4) = sm.CountryCode
             dr(5) = sm.TerminalID
-            dr(6) = CShort((CInt(sm.SerialNo) << 16) >> 16)
+            dr(6) = ClassMelmeMexManager.ToInt16Bits(sm.SerialNo)
             dr(7) = sm.ver
             dr(8) = sm.pass
             dr(9) = sm.lng

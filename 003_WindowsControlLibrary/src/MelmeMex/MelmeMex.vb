@@ -293,7 +293,7 @@ Namespace MelmeMex
                 dr(4) = sm.GsmProvider
                 dr(5) = sm.CountryCode
                 dr(6) = sm.TerminalID
-                dr(7) = CShort((CInt(sm.SerialNo) << 16) >> 16)
+                dr(7) = ClassMelmeMexManager.ToInt16Bits(sm.SerialNo)
                 dr(8) = sm.ver
                 dr(9) = sm.pass
                 dr(10) = sm.lng
