@@ -214,13 +214,7 @@ Public Class ClassAndroidUdpCompany
         ' Terminal IDs of 5 characters or fewer are rejected. Each terminal keeps only its most
         ' recent message.
         If sm Is Nothing = False AndAlso sm.MyTerminalID.Length > 5 Then
-            Dim sm1 As ClassSendMsg
-            sm1 = Me.driverClientHash.Item(sm.MyTerminalID)
-            If sm1 Is Nothing Then
-                Me.driverClientHash.Item(sm.MyTerminalID) = sm
-            Else
-                driverClientHash.Item(sm.MyTerminalID) = sm
-            End If
+            Me.driverClientHash.Item(sm.MyTerminalID) = sm
         Else
             My.Application.Log.WriteEntry("定位信息为空或终端号长度过短")
         End If
