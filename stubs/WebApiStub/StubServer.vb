@@ -1,5 +1,5 @@
 ' WebApiStub: a stand-in, on this machine only, for the outside web services that the web API clients
-' of 003_WindowsControlLibrary call (Baidu map and speech, Mapabc/Amap, Sogou, QQ, Google, cell-ID,
+' of WindowsControlLibrary call (Baidu map and speech, Mapabc/Amap, Sogou, QQ, Google, cell-ID,
 ' the two SMS gateways, the highway block service, the ZJXL data exchange service, the update FTP
 ' server, ...). It is NOT any of those services: each route computes a reply, in the shape the
 ' client code reads, from the request it gets. No speech is recognised and no address is looked up.
