@@ -5,15 +5,15 @@ Partial Public Class login
     Private Sub ButtonLogin_Click(sender As Object, e As RoutedEventArgs) Handles ButtonLogin.Click
         Try
             Dim username As String = Trim(TextBoxUserName.Text)
-            Dim ljph As String = Trim(TextBoxPwd.Password)
+            Dim password As String = Trim(TextBoxPwd.Password)
             ' Lengths are checked after trimming, before any service call: the name needs at least
             ' 3 characters and the password at least 6.
             If Len(username) < 3 Then
                 MsgBox("用户名过短", MsgBoxStyle.DefaultButton1 + MsgBoxStyle.OkOnly + MsgBoxStyle.Critical)
-            ElseIf Len(ljph) < 6 Then
+            ElseIf Len(password) < 6 Then
                 MsgBox("密码过短", MsgBoxStyle.DefaultButton1 + MsgBoxStyle.OkOnly + MsgBoxStyle.Critical)
             Else
-                Dim rst As WSPacket = GetWSPacket(msClient.DengLu(username, ljph, False))
+                Dim rst As WSPacket = GetWSPacket(msClient.DengLu(username, password, False))
                 If rst.ErrorCode = EnumWsResult.成功 Then
                     Dim messages As ClassUserInfo() = New ClassUserInfo(-1) {}
                     messages = jsonHelper.JsonDeserializerUzip(CStr(rst.GResult), messages)
