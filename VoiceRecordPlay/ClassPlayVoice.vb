@@ -191,18 +191,18 @@ Module publicfuction
         Next
         Return rst
     End Function
-    Public Function GetBindTreeVehicleList(ByVal giList As List(Of WindowsControlLibrary.ClassVehicleInfo)) As List(Of ClassTreeBind)
+    Public Function GetBindTreeVehicleList(ByVal vehicleList As List(Of WindowsControlLibrary.ClassVehicleInfo)) As List(Of ClassTreeBind)
         Dim rst As New List(Of ClassTreeBind)
         Dim tmpItem As ClassTreeBind
-        For Each gi As WindowsControlLibrary.ClassVehicleInfo In giList
+        For Each vehicle As WindowsControlLibrary.ClassVehicleInfo In vehicleList
             tmpItem = New ClassTreeBind
             With tmpItem
-                .DisplayName = gi.VehicleNO
+                .DisplayName = vehicle.VehicleNO
                 ' Vehicle nodes use TId as Name and VehicleNO for display, while groups use
                 ' GroupName for both.
-                .Name = gi.TId
-                .id = gi.Vsn
-                .ParentID = gi.BelongsTo
+                .Name = vehicle.TId
+                .id = vehicle.Vsn
+                .ParentID = vehicle.BelongsTo
                 .currentType = 1
             End With
             rst.Add(tmpItem)
