@@ -5,7 +5,7 @@ Imports WindowsControlLibrary.MyControls
 Imports WindowsControlLibrary.TerminalWorkSheet
 
 ''' <summary>
-''' 003 Windows Forms controls (issue 11): each control sits on a shown form (run under xvfb-run),
+''' 003 Windows Forms controls: each control sits on a shown form (run under xvfb-run),
 ''' a value is set, its own button is pressed, and the event or result is read.
 ''' </summary>
 Public Class ControlsTests

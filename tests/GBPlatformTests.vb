@@ -149,7 +149,7 @@ Public Class GBPlatformTests
     End Class
 #End Region
 
-#Region "jobs"
+#Region "messages in and out"
     <Fact>
     Public Sub FrameIsCutUnescapedCheckedAndBadCheckRefused()
         Dim mgr As New ClassGBTerminalMsgManager(False)

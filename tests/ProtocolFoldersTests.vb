@@ -5,7 +5,7 @@ Imports System.Threading
 Imports WindowsControlLibrary
 
 ''' <summary>
-''' Voice, MelmeMex and the small protocol folders of 003: each job through the library's own
+''' Voice, MelmeMex and the small protocol folders of 003: each protocol run through the library's own
 ''' classes, on messages built by hand from the protocol layouts. Sockets only on 127.0.0.1.
 ''' </summary>
 Public Class ProtocolFoldersTests

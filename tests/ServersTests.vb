@@ -6,7 +6,7 @@ Imports System.Threading
 Imports WindowsControlLibrary
 
 ''' <summary>
-''' 003 root servers, clients and protocol classes (issue 9). Network only on 127.0.0.1, every wait
+''' 003 root servers, clients and protocol classes. Network only on 127.0.0.1, every wait
 ''' bounded.
 ''' </summary>
 Public Class ServersTests

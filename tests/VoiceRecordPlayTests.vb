@@ -3,7 +3,7 @@ Imports WindowsControlLibrary
 Imports WindowsControlLibrary.GBPlatform
 
 ''' <summary>
-''' 002 VoiceRecordPlay: the jobs under its WPF windows, through the program's own classes
+''' 002 VoiceRecordPlay: the work under its WPF windows, through the program's own classes
 ''' (ClassPlayVoice, ClassSerialProtocol, GetWSPacket, GetBindTree, BatchDecodeAMBE2Wav, the
 ''' MainService client) joined as MainWindow and login join them. The serial frames go out and
 ''' come back through 003's escape and frame split; the web service calls go to the MainService

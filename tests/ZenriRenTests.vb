@@ -104,7 +104,7 @@ Public Class ZenriRenTests
         Dim mgr As New ClassUnsignedFiveDataInterfaceManager
         Dim r = Within(Function() mgr.GetUnsignedFiveData("oa1", False, NoSqlServer, doc, False))
         Assert.Null(r) ' carrier names need SQL Server
-        ' the rest of the job, as the interface does it after the carrier names
+        ' the rest of the work, as the interface does it after the carrier names
         Dim unsigned = JsonConvert.DeserializeObject(Of ClassFiveDataAldaNexUnsigned)(mgr.recStr)
         unsigned.ConvertDetailToFiveData()
         Dim fd = unsigned.GetFiveDataByDocNumber(doc)
