@@ -166,7 +166,7 @@ Public Class DataManagersTests
         Dim report As New ClassRoadTransReport With {.VehicleNo = "粤A12345", .GroupName = "一队"}
         report.FromPts(pts)
 
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "h4export" & Guid.NewGuid().ToString("N"))
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "export" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Dim saved As String = New ClassRoadTransReportManager().ExportDataGridViewToExcelRoadTransDetail(
             New List(Of ClassRoadTransReport) From {report}, "运输", dir, "road.xlsx", t0, t0.AddDays(1))

@@ -455,7 +455,7 @@ Public Class ProtocolFoldersTests
 #Region "watermark, work sheet, WuLiu, landaVel, Mapx"
     <Fact>
     Public Sub ImageWaterMark_TextLandsInTheChosenCorner()
-        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "h7wm" & Guid.NewGuid().ToString("N"))
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "watermark" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(dir)
         Dim src = IO.Path.Combine(dir, "a.png"), dst = IO.Path.Combine(dir, "b.png")
         Using bmp As New Bitmap(400, 200)

@@ -7,7 +7,7 @@ Public Class SharedHelpersTests
 
     <Fact>
     Public Sub QueuedCommandsSurviveSaveAndReadIntoANewCache()
-        Dim name As String = "h3cmdmem" & Guid.NewGuid().ToString("N")
+        Dim name As String = "cmdmem" & Guid.NewGuid().ToString("N")
         Try
             Dim cache As New ClassByteCmdCache(False, name)
             cache.AddCmd("T1", 1, New Byte() {1, 2})
