@@ -331,7 +331,7 @@ Public Class ProtocolFoldersTests
         Dim body = Cat({&HFF, &HD9, 1, 2, CByte(MC8000.EnumTerminalCommand.应答内容), 0, 3, 0, 0}, {7, 8, 9})
         Dim frame = mc.EscapDataChannel(12345, 0, body)
         Assert.Equal(New Byte() {&H7E, &H7E}, frame.Take(2).ToArray())
-        Assert.Equal(CInt(frame.Length), CInt(ModulePacket.GetShortFromByteArray(frame, 2)))
+        Assert.Equal(frame.Length, CInt(ModulePacket.GetShortFromByteArray(frame, 2)))
         mc.BatchRecDataChannelPacket(Nothing, frame)
         Assert.Equal({"12345,应答内容,07-08-09"}, got)
         ' A frame whose CRC does not match is dropped.
