@@ -108,8 +108,7 @@ Public Class ProtocolFoldersTests
         Assert.Equal(New Byte() {126, 2, 1, 0, 0, 127}, VoiceFrames(Received(pa)).Single())
 
         ' An end-speak from a user that is not logged in is refused with the end-speak code.
-        Dim rec9 = Sub(pkt As Byte()) vm.BatchRec(pkt, a, False, False, remain, 0, "", "", "", "")
-        rec9(Voice.ModuleFunction.EscapeTerminalPack(Voice.EnumVoiceCmd.结束通话确认, "13800000001", "99999", 1, {}))
+        rec(Voice.ModuleFunction.EscapeTerminalPack(Voice.EnumVoiceCmd.结束通话确认, "13800000001", "99999", 1, {}), a)
         Assert.Equal(New Byte() {126, &H84, CByte(Voice.EnumVoiceCmdResult.失败_用户不存在), 0, 0, 127}, VoiceFrames(Received(pa)).Single())
 
         ' A packet that has its data but not yet its end byte is kept for the next read.
