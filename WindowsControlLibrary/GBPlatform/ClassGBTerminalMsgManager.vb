@@ -784,7 +784,7 @@ Public Class ClassGBTerminalMsgManager
                         ' These sub-commands carry a single result byte. [Enum].GetName gives
                         ' Nothing for a value that is not in EnumVoiceSubCmdResult. Other
                         ' sub-commands raise no event, but the ack below is still handled.
-                        Case 2, 3, 4, 5, 8
+                        Case EnumVoiceSubCmd.修改终端对讲频道应答, EnumVoiceSubCmd.修改对讲服务器地址应答, EnumVoiceSubCmd.修改终端频道锁定状态应答, EnumVoiceSubCmd.修改终端监听频道应答, EnumVoiceSubCmd.关闭_开启对讲功能应答
                             RaiseEvent recVoiceUpload(sender, mc, cmd, [Enum].GetName(GetType(EnumVoiceSubCmdResult), mc.Msgbody(pos)))
                     End Select
                     Dim na As New ClassGBNormalAck
