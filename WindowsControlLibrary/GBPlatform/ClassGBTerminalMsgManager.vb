@@ -1779,8 +1779,8 @@ Public Class ClassGBTerminalMsgManager
                 pos += 1
                 result(pos) = 2
                 pos += 1
-                Dim intervalByte() As Byte = ModulePacket.ConvertShortToArray(extValue)
-                Array.Copy(intervalByte, 0, result, pos, intervalByte.Length)
+                Dim countByte() As Byte = ModulePacket.ConvertShortToArray(extValue)
+                Array.Copy(countByte, 0, result, pos, countByte.Length)
         End Select
         Return result
     End Function
