@@ -1953,14 +1953,14 @@ Public Class ClassUPFLinkManager
                                              ByVal ownerTel As String) As String
         Dim result As String = String.Empty
         Try
-            Dim tmp1, tmp2 As Int32
-            tmp1 = carColor
-            tmp2 = vehicleTYpe
+            Dim carColorValue, vehicleTypeValue As Int32
+            carColorValue = carColor
+            vehicleTypeValue = vehicleTYpe
             ' This produces ';'-separated KEY:=value pairs for the parser above, so no argument
-            ' may contain ';', ':' or '='. Colour and type go through tmp1 and tmp2 so that they
-            ' are written as numbers.
+            ' may contain ';', ':' or '='. Colour and type go through carColorValue and
+            ' vehicleTypeValue so that they are written as numbers.
             result = String.Format("VIN:={0};VEHICLE_COLOR:={1};VEHICLE_TYPE:={2};TRANS_TYPE:={3};VEHICLE_NATIONALITY:={4};OWERS_ID:={5};OWERS_NAME:={6};OWERS_TEL:={7}", _
-                                   vin, tmp1, tmp2, ModulePacket.StrDup(transtype, 3), vehicleNationality, owersID, owerSname, ownerTel)
+                                   vin, carColorValue, vehicleTypeValue, ModulePacket.StrDup(transtype, 3), vehicleNationality, owersID, owerSname, ownerTel)
             Return result
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ConvertVehicleInfoToString")
