@@ -50,7 +50,7 @@ Public Class ClassGBRegionRoadAlertExt
 
     Public Overrides Function ToString() As String
         ' Output order is type, direction, ID, not the byte order of the body.
-        With CType(Me, ClassGBRegionRoadAlertExt)
+        With Me
             Return CByte(.AlertPosType) & "," & CInt(.RegionDirection) & "," & .RegionID
         End With
     End Function

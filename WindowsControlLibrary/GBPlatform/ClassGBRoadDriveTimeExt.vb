@@ -61,7 +61,7 @@ Public Class ClassGBRoadDriveTimeExt
     ''' Order here is time, ID, result, not the byte order of the body.
     ''' </summary>
     Public Overrides Function ToString() As String
-        With CType(Me, ClassGBRoadDriveTimeExt)
+        With Me
             Return .DriveTime & "," & .RegionID & "," & .Result
         End With
     End Function
