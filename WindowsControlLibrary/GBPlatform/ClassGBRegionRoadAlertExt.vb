@@ -31,17 +31,17 @@ Public Class ClassGBRegionRoadAlertExt
     Public Function ToBytes() As Byte()
         Try
             ' Upper bound 5 means 6 bytes, one per field byte of the layout above.
-            Dim baClassGBRegionRoadAlertExt1(5) As Byte
+            Dim body(5) As Byte
             With Me
                 Dim index As Integer
                 index = 0
-                baClassGBRegionRoadAlertExt1(index) = .AlertPosType : index = index + 1
+                body(index) = .AlertPosType : index = index + 1
                 Dim tempBytes As Byte()
                 tempBytes = ConvertInt32ToArray(.RegionID)
-                Array.Copy(tempBytes, 0, baClassGBRegionRoadAlertExt1, index, tempBytes.Length) : index = index + 4
-                baClassGBRegionRoadAlertExt1(index) = .regionDirection
+                Array.Copy(tempBytes, 0, body, index, tempBytes.Length) : index = index + 4
+                body(index) = .regionDirection
             End With
-            Return baClassGBRegionRoadAlertExt1
+            Return body
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassGBRegionRoadAlertExt_ToBytes")
         End Try

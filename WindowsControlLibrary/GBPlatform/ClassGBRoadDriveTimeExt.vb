@@ -32,20 +32,20 @@ Public Class ClassGBRoadDriveTimeExt
     Public Function GetRoadDriveTime() As Array
         Try
             ' Upper bound 6 means 7 bytes: 4 + 2 + 1.
-            Dim baClassGBRoadDriveTimeExt1(6) As Byte
+            Dim body(6) As Byte
             With Me
                 Dim index As Integer
                 index = 0
                 Dim tempBytes As Byte()
                 tempBytes = ConvertInt32ToArray(.RegionID)
-                Array.Copy(tempBytes, 0, baClassGBRoadDriveTimeExt1, index, tempBytes.Length) : index = index + 4
+                Array.Copy(tempBytes, 0, body, index, tempBytes.Length) : index = index + 4
 
                 tempBytes = ConvertShortToArray(.DriveTime)
-                Array.Copy(tempBytes, 0, baClassGBRoadDriveTimeExt1, index, tempBytes.Length) : index = index + 2
+                Array.Copy(tempBytes, 0, body, index, tempBytes.Length) : index = index + 2
 
-                baClassGBRoadDriveTimeExt1(index) = .result
+                body(index) = .result
             End With
-            Return baClassGBRoadDriveTimeExt1
+            Return body
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetRoadDriveTime")
         End Try
