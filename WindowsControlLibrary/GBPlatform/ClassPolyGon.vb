@@ -125,7 +125,7 @@ Public Class ClassPolyGon
                 If .RegionProperty.SpeedLimite = PropertyEnable.是 Then
                     .MaxSpeed = GetWordFromByte(body, c)
                     c += 2
-                    .ContinueTime = CByte(body(c))
+                    .ContinueTime = body(c)
                     c += 1
                 End If
                 ' The point count is skipped. Points are read until the end of body, 8 bytes each,
