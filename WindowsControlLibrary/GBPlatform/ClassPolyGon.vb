@@ -54,49 +54,49 @@ Public Class ClassPolyGon
             Dim c As Integer = 0
             ' 8 bytes covers ID, property and count. Each optional part grows the array before it
             ' is written.
-            Dim checkout As Byte() = New Byte(7) {}
+            Dim datas As Byte() = New Byte(7) {}
             With Me
                 Dim byteTemp As Byte() = ConvertInt32ToArray(.RegionID)   '四字节 区域ID
-                Array.Copy(byteTemp, 0, checkout, c, byteTemp.Length)
+                Array.Copy(byteTemp, 0, datas, c, byteTemp.Length)
                 c += byteTemp.Length
                 byteTemp = ConvertShortToArray(.RegionProperty.ToUshort) '2 自定义属性
-                Array.Copy(byteTemp, 0, checkout, c, byteTemp.Length)
+                Array.Copy(byteTemp, 0, datas, c, byteTemp.Length)
                 c += byteTemp.Length
                 If .RegionProperty.ByTime = PropertyEnable.是 Then
-                    Array.Resize(checkout, checkout.Length + 12)
+                    Array.Resize(datas, datas.Length + 12)
                     ' StartTime and EndTime must each be 6 bytes, the size the 12-byte growth
                     ' allows for.
                     byteTemp = .StartTime
-                    Array.Copy(byteTemp, 0, checkout, c, byteTemp.Length)
+                    Array.Copy(byteTemp, 0, datas, c, byteTemp.Length)
                     c += byteTemp.Length
                     byteTemp = .EndTime
-                    Array.Copy(byteTemp, 0, checkout, c, byteTemp.Length)
+                    Array.Copy(byteTemp, 0, datas, c, byteTemp.Length)
                     c += byteTemp.Length
                 End If
                 If .RegionProperty.SpeedLimite = PropertyEnable.是 Then
-                    Array.Resize(checkout, checkout.Length + 3)
+                    Array.Resize(datas, datas.Length + 3)
                     byteTemp = ConvertShortToArray(.MaxSpeed)
-                    Array.Copy(byteTemp, 0, checkout, c, byteTemp.Length)
+                    Array.Copy(byteTemp, 0, datas, c, byteTemp.Length)
                     c += byteTemp.Length
-                    checkout(c) = .ContinueTime
+                    datas(c) = .ContinueTime
                     c += 1
                 End If
                 ' CUShort throws for more than 65535 points, which makes the method return
                 ' Nothing.
                 .regionPointsCountValue = CUShort(.RegionPointsList.Count)
                 byteTemp = ConvertShortToArray(.RegionPointsCount)
-                Array.Copy(byteTemp, 0, checkout, c, byteTemp.Length)
+                Array.Copy(byteTemp, 0, datas, c, byteTemp.Length)
                 c += byteTemp.Length
                 For Each aa In .RegionPointsList
                     byteTemp = aa.ToBytes
                     If byteTemp IsNot Nothing Then
-                        Array.Resize(checkout, checkout.Length + byteTemp.Length)
-                        Array.Copy(byteTemp, 0, checkout, c, byteTemp.Length)
+                        Array.Resize(datas, datas.Length + byteTemp.Length)
+                        Array.Copy(byteTemp, 0, datas, c, byteTemp.Length)
                         c += byteTemp.Length
                     End If
                 Next
             End With
-            Return checkout
+            Return datas
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassPolyGon_ToBytes")
         End Try
@@ -217,19 +217,19 @@ Public Class ClassPolyGonSubItem
 
 #Region "公用方法"
     Public Function ToBytes() As Byte()
-        Dim checkout As Byte() = New Byte(7) {}
+        Dim datas As Byte() = New Byte(7) {}
         Dim c As Integer = 0
         Try
             With Me
                 Dim byteTemp As Byte() = ConvertInt32ToArray(CUInt(.PointLat))
-                Array.Copy(byteTemp, 0, checkout, c, byteTemp.Length)
+                Array.Copy(byteTemp, 0, datas, c, byteTemp.Length)
                 c += byteTemp.Length
 
                 byteTemp = ConvertInt32ToArray(CUInt(.PointLng))
-                Array.Copy(byteTemp, 0, checkout, c, byteTemp.Length)
+                Array.Copy(byteTemp, 0, datas, c, byteTemp.Length)
                 c += byteTemp.Length
             End With
-            Return checkout
+            Return datas
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassPolyGonSubItem_ToBytes")
         End Try
