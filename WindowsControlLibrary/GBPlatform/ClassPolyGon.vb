@@ -87,8 +87,8 @@ Public Class ClassPolyGon
                 byteTemp = ConvertShortToArray(.RegionPointsCount)
                 Array.Copy(byteTemp, 0, datas, c, byteTemp.Length)
                 c += byteTemp.Length
-                For Each aa In .RegionPointsList
-                    byteTemp = aa.ToBytes
+                For Each vertex In .RegionPointsList
+                    byteTemp = vertex.ToBytes
                     If byteTemp IsNot Nothing Then
                         Array.Resize(datas, datas.Length + byteTemp.Length)
                         Array.Copy(byteTemp, 0, datas, c, byteTemp.Length)
@@ -132,9 +132,9 @@ Public Class ClassPolyGon
                 ' and appended to any already in the list.
                 c += 2
                 While c < body.Length
-                    Dim _tmp As New ClassPolyGonSubItem
-                    If _tmp.FromBytes(body, c) Then
-                        .RegionPointsList.Add(_tmp)
+                    Dim vertex As New ClassPolyGonSubItem
+                    If vertex.FromBytes(body, c) Then
+                        .RegionPointsList.Add(vertex)
                     End If
                     ' Advanced here because the sub-item takes its offset by value.
                     c += 8
@@ -151,12 +151,12 @@ Public Class ClassPolyGon
     ''' </summary>
     Public Sub AddSubItem(ByVal lat As Single, ByVal lng As Single)
         Try
-            Dim _new As New ClassPolyGonSubItem
-            With _new
+            Dim vertex As New ClassPolyGonSubItem
+            With vertex
                 .PointLat = ConvertJWDToInteger(lat)
                 .PointLng = ConvertJWDToInteger(lng)
             End With
-            RegionPointsList.Add(_new)
+            RegionPointsList.Add(vertex)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "AddSubItem")
         End Try
