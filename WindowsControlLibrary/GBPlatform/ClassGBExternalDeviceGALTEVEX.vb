@@ -135,7 +135,7 @@ Public Class ClassGBExternalDeviceGALTEVEX
             tradeType = edp.data(index)
 
             Dim tri As New ClassTaxiRunningInfo '调用路径版本前的上传营运数据
-            With CType(tri, ClassTaxiRunningInfo)
+            With tri
                 .beginDate = beginDate '出租车载客开始时间
                 .countDistance = countDistance
                 .createDate = Now '创建时间
@@ -207,7 +207,7 @@ Public Class ClassGBExternalDeviceGALTEVEX
             ' A packet that fails to parse is dropped with no ACK; unknown commands are ignored
             ' too.
             If edp.FromBytes(recBytes) Then
-                With CType(edp, ClassExternalDevicePacketGALTEVEX)
+                With edp
                     Select Case .cmd
                         Case EnumGBExternalDeviceCmdGALTEVEX.单笔营运数据上报
                             Dim beginSm As ClassSendMsg
