@@ -399,7 +399,7 @@ Public Class ClassGBExtPositionInfo
         If (IIf(tempBase = 0, 1, -1) < 0) Then
             Dim base As Int16 = CType(&HFFF - baseNum + 1, Int16)
 
-            baseNum = CType(-base, Int16)
+            baseNum = -base
 
         End If
 

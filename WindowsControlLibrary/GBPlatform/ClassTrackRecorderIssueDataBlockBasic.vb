@@ -11,7 +11,7 @@ Public Class ClassTrackRecorderIssueDataBlockBasic
 
             Dim tb As Byte
 
-            tb = CByte(b >> 7)
+            tb = b >> 7
             Me.Status.ZhiDongXinHao = tb
 
         End Sub
