@@ -191,15 +191,15 @@ Public Class MsgContentPlatform
         ' called, if there are fewer than three parts, or if a part is above 255.
         Dim vfstring As String = versionFlagValue
         vfstring = vfstring.Replace("V", "")
-        Dim tmp() As String = vfstring.Split(".")
-        Dim tmpbyte(2) As Byte
+        Dim parts() As String = vfstring.Split(".")
+        Dim versionBytes(2) As Byte
         Dim ind As Integer = 0
-        tmpbyte(ind) = CByte(tmp(ind))
+        versionBytes(ind) = CByte(parts(ind))
         ind += 1
-        tmpbyte(ind) = CByte(tmp(ind))
+        versionBytes(ind) = CByte(parts(ind))
         ind += 1
-        tmpbyte(ind) = CByte(tmp(ind))
-        Return tmpbyte
+        versionBytes(ind) = CByte(parts(ind))
+        Return versionBytes
     End Function
     ''' <summary>
     ''' 获取消息头的版本标识
@@ -208,15 +208,15 @@ Public Class MsgContentPlatform
         ' Same parsing as above, but for any string given in ver.
         Dim vfstring As String = ver
         vfstring = vfstring.Replace("V", "")
-        Dim tmp() As String = vfstring.Split(".")
-        Dim tmpbyte(2) As Byte
+        Dim parts() As String = vfstring.Split(".")
+        Dim versionBytes(2) As Byte
         Dim ind As Integer = 0
-        tmpbyte(ind) = CByte(tmp(ind))
+        versionBytes(ind) = CByte(parts(ind))
         ind += 1
-        tmpbyte(ind) = CByte(tmp(ind))
+        versionBytes(ind) = CByte(parts(ind))
         ind += 1
-        tmpbyte(ind) = CByte(tmp(ind))
-        Return tmpbyte
+        versionBytes(ind) = CByte(parts(ind))
+        Return versionBytes
     End Function
 End Class
 
