@@ -553,8 +553,7 @@ Namespace GBPlatform
         ''' instead of replacing them.
         ''' </summary>
         Public Sub New()
-            Dim datas(5) As Byte
-            StartTime = datas
+            StartTime = New Byte(5) {}
             EndTime = New Byte(5) {}
         End Sub
         Public Property RegionID() As Integer
