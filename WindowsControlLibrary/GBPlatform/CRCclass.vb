@@ -214,13 +214,13 @@ Public Class ClassCrcSendByteUdp
         Try
             ' The lookup returns the first entry with this serial number; after a wrap that may be
             ' the older one.
-            Dim tmp As ClassCrcByteUdp = GetCrcBySerialNo(sno)
-            If Not tmp Is Nothing Then
+            Dim crc As ClassCrcByteUdp = GetCrcBySerialNo(sno)
+            If Not crc Is Nothing Then
                 SyncLock syncObj
                     ' The entry is disposed before removal so its timer is stopped when it leaves
                     ' the list.
-                    tmp.Dispose("crcok")
-                    crcList.Remove(tmp)
+                    crc.Dispose("crcok")
+                    crcList.Remove(crc)
                 End SyncLock
             End If
         Catch ex As Exception
@@ -231,11 +231,11 @@ Public Class ClassCrcSendByteUdp
         Try
             ' A match needs the same IP, the same port and byte-identical content; the first such
             ' entry is removed.
-            Dim tmp As ClassCrcByteUdp = GetCrcByIpPortContent(ip, port, sendBytes)
-            If Not tmp Is Nothing Then
+            Dim crc As ClassCrcByteUdp = GetCrcByIpPortContent(ip, port, sendBytes)
+            If Not crc Is Nothing Then
                 SyncLock syncObj
-                    tmp.Dispose("crcok")
-                    crcList.Remove(tmp)
+                    crc.Dispose("crcok")
+                    crcList.Remove(crc)
                 End SyncLock
             End If
         Catch ex As Exception
@@ -246,13 +246,13 @@ Public Class ClassCrcSendByteUdp
         Try
             For i = 0 To crcList.Count - 1
                 If Not crcList.Item(i) Is Nothing Then
-                    Dim tmp As ClassCrcByteUdp = crcList.Item(i)
-                    If tmp.IP = rip And tmp.Port = rport Then
-                        If IsArrayEqual(tmp.SendCmd, sendBytes) Then
+                    Dim crc As ClassCrcByteUdp = crcList.Item(i)
+                    If crc.IP = rip And crc.Port = rport Then
+                        If IsArrayEqual(crc.SendCmd, sendBytes) Then
                             Return crcList.Item(i)
                         End If
                     End If
-                    tmp = Nothing
+                    crc = Nothing
                 End If
             Next
         Catch ex As Exception
@@ -280,9 +280,9 @@ Public Class ClassCrcSendByteUdp
     ''' </summary>
     Public Sub Resend(ByVal sno As Integer)
         Try
-            Dim tmp As ClassCrcByteUdp = GetCrcBySerialNo(sno)
-            If Not tmp Is Nothing Then
-                tmp.ReSend()
+            Dim crc As ClassCrcByteUdp = GetCrcBySerialNo(sno)
+            If Not crc Is Nothing Then
+                crc.ReSend()
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CRCResend")
@@ -307,12 +307,12 @@ Public Class ClassCrcSendByteUdp
         Try
             Dim delList As New List(Of ClassCrcByteUdp)
             SyncLock syncObj
-                For Each tmp As ClassCrcByteUdp In crcList
-                    If Not tmp Is Nothing Then
+                For Each crc As ClassCrcByteUdp In crcList
+                    If Not crc Is Nothing Then
                         ' And binds tighter than Or, so this removes entries for the given
                         ' endpoint and also every entry whose IP is Nothing.
-                        If tmp.IP Is Nothing Or tmp.IP = rip And tmp.Port = rport Then
-                            delList.Add(tmp)
+                        If crc.IP Is Nothing Or crc.IP = rip And crc.Port = rport Then
+                            delList.Add(crc)
                         End If
                     End If
                 Next
