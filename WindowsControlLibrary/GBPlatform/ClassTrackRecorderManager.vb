@@ -393,14 +393,14 @@ Public Class ClassTrackRecorderManager
         Try
             Dim data(length - 1) As Byte
             Array.Copy(tmp, startPos, data, 0, data.Length)
-            Dim len As Byte
+            Dim seconds As Byte
             ' Five-byte clocks carry no seconds, so the seconds are set to 0.
             If data.Length = 5 Then
-                len = 0
+                seconds = 0
             Else
-                len = data(5)
+                seconds = data(5)
             End If
-            Return New DateTime(2000 + data(0), data(1), data(2), data(3), data(4), len)
+            Return New DateTime(2000 + data(0), data(1), data(2), data(3), data(4), seconds)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdGetTrackRecorderClock")
             Throw
@@ -411,13 +411,13 @@ Public Class ClassTrackRecorderManager
     End Function
     Public Function CmdGetTrackRecorderClock(ByVal data() As Byte) As DateTime
         Try
-            Dim len As Byte
+            Dim seconds As Byte
             If data.Length = 5 Then
-                len = 0
+                seconds = 0
             Else
-                len = data(5)
+                seconds = data(5)
             End If
-            Return New DateTime(2000 + data(0), data(1), data(2), data(3), data(4), len)
+            Return New DateTime(2000 + data(0), data(1), data(2), data(3), data(4), seconds)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "CmdGetTrackRecorderClock")
             Throw
