@@ -35,13 +35,13 @@ Public Module ModuleUpPlatform
             Dim byteFlag As Byte
             Select Case f
                 Case FlagPro._5A01
-                    byteFlag = 91
+                    byteFlag = ClassRecMsgUpPlatForm.Flag.platHeadFlag
                 Case FlagPro._5A02
-                    byteFlag = 90
+                    byteFlag = ClassRecMsgUpPlatForm.Flag.platHeadReplaceFlag
                 Case FlagPro._5E01
-                    byteFlag = 93
+                    byteFlag = ClassRecMsgUpPlatForm.Flag.platEndFlag
                 Case FlagPro._5E02
-                    byteFlag = 94
+                    byteFlag = ClassRecMsgUpPlatForm.Flag.platEndReplaceFlag
             End Select
 
             ' Each call removes one two-byte pair and then recurses, so the recursion depth equals
@@ -71,16 +71,16 @@ Public Module ModuleUpPlatform
             Dim fs(1) As Byte
             Select Case f
                 Case FlagPro._5A01
-                    fs(0) = 90
+                    fs(0) = ClassRecMsgUpPlatForm.Flag.platHeadReplaceFlag
                     fs(1) = 1
                 Case FlagPro._5A02
-                    fs(0) = 90
+                    fs(0) = ClassRecMsgUpPlatForm.Flag.platHeadReplaceFlag
                     fs(1) = 2
                 Case FlagPro._5E01
-                    fs(0) = 94
+                    fs(0) = ClassRecMsgUpPlatForm.Flag.platEndReplaceFlag
                     fs(1) = 1
                 Case FlagPro._5E02
-                    fs(0) = 94
+                    fs(0) = ClassRecMsgUpPlatForm.Flag.platEndReplaceFlag
                     fs(1) = 2
             End Select
 
@@ -176,11 +176,11 @@ Public Module ModuleUpPlatform
 
             ' Head and tail flags are added after escaping so they stay the only raw 0x5B and 0x5D
             ' in the packet.
-            newPacket(i) = 91
+            newPacket(i) = ClassRecMsgUpPlatForm.Flag.platHeadFlag
             i += 1
             Array.Copy(newData, 0, newPacket, i, newData.Length)
             i += newData.Length
-            newPacket(i) = 93
+            newPacket(i) = ClassRecMsgUpPlatForm.Flag.platEndFlag
 
             Return newPacket
         Catch ex As Exception
@@ -211,16 +211,16 @@ Public Module ModuleUpPlatform
             Select Case f
                 Case ClassRecMsgUpPlatForm.Flag.platHeadFlag
                     b1 = 1
-                    b2 = 90
+                    b2 = ClassRecMsgUpPlatForm.Flag.platHeadReplaceFlag
                 Case ClassRecMsgUpPlatForm.Flag.platHeadReplaceFlag
                     b1 = 2
-                    b2 = 90
+                    b2 = ClassRecMsgUpPlatForm.Flag.platHeadReplaceFlag
                 Case ClassRecMsgUpPlatForm.Flag.platEndFlag
                     b1 = 1
-                    b2 = 94
+                    b2 = ClassRecMsgUpPlatForm.Flag.platEndReplaceFlag
                 Case ClassRecMsgUpPlatForm.Flag.platEndReplaceFlag
                     b1 = 2
-                    b2 = 94
+                    b2 = ClassRecMsgUpPlatForm.Flag.platEndReplaceFlag
             End Select
             Dim i As Integer = IsContainsFlag(b, f, startPos)
             If i = -1 Then
