@@ -206,31 +206,31 @@ Public Module ModuleUpPlatform
     End Function
     Private Sub Escap(ByRef b As Byte(), ByVal startPos As Integer, ByVal f As ClassRecMsgUpPlatForm.Flag)
         Try
-            Dim b1 As Byte
-            Dim b2 As Byte
+            Dim escapeCode As Byte
+            Dim escapeFlag As Byte
             Select Case f
                 Case ClassRecMsgUpPlatForm.Flag.platHeadFlag
-                    b1 = 1
-                    b2 = ClassRecMsgUpPlatForm.Flag.platHeadReplaceFlag
+                    escapeCode = 1
+                    escapeFlag = ClassRecMsgUpPlatForm.Flag.platHeadReplaceFlag
                 Case ClassRecMsgUpPlatForm.Flag.platHeadReplaceFlag
-                    b1 = 2
-                    b2 = ClassRecMsgUpPlatForm.Flag.platHeadReplaceFlag
+                    escapeCode = 2
+                    escapeFlag = ClassRecMsgUpPlatForm.Flag.platHeadReplaceFlag
                 Case ClassRecMsgUpPlatForm.Flag.platEndFlag
-                    b1 = 1
-                    b2 = ClassRecMsgUpPlatForm.Flag.platEndReplaceFlag
+                    escapeCode = 1
+                    escapeFlag = ClassRecMsgUpPlatForm.Flag.platEndReplaceFlag
                 Case ClassRecMsgUpPlatForm.Flag.platEndReplaceFlag
-                    b1 = 2
-                    b2 = ClassRecMsgUpPlatForm.Flag.platEndReplaceFlag
+                    escapeCode = 2
+                    escapeFlag = ClassRecMsgUpPlatForm.Flag.platEndReplaceFlag
             End Select
             Dim i As Integer = IsContainsFlag(b, f, startPos)
             If i = -1 Then
                 Return
             End If
-            ' One byte longer: the flag byte at i becomes the pair b2, b1.
+            ' One byte longer: the flag byte at i becomes the pair escapeFlag, escapeCode.
             Dim newPacket(b.Length) As Byte
             Array.Copy(b, 0, newPacket, 0, i)
-            newPacket(i) = b2
-            newPacket(i + 1) = b1
+            newPacket(i) = escapeFlag
+            newPacket(i + 1) = escapeCode
             Array.Copy(b, i + 1, newPacket, i + 2, newPacket.Length - i - 2)
             b = newPacket
             ' Resume after the inserted pair so it is not scanned and escaped again.
