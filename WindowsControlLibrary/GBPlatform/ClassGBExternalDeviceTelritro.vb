@@ -318,12 +318,12 @@ Public Class ClassGBExternalDeviceTelritro
     ''' returns the bytes sent.
     ''' </summary>
     Function SendACKToDevice(ByVal manualFlag As Byte, ByVal deviceType As Byte, ByVal cmd As EnumGBExternalDeviceCmd, ByVal data() As Byte, ByVal itcp As TITCP, ByVal tid As String) As Byte()
-        Dim edp1 As New ClassExternalDevicePacket
-        edp1.data = data
-        edp1.cmd = cmd
-        edp1.manualFlag = manualFlag
-        edp1.deviceType = deviceType
-        Dim sendData() As Byte = edp1.ToBytes
+        Dim edp As New ClassExternalDevicePacket
+        edp.data = data
+        edp.cmd = cmd
+        edp.manualFlag = manualFlag
+        edp.deviceType = deviceType
+        Dim sendData() As Byte = edp.ToBytes
         RaiseEvent NeedSendToTerminal(data, tid, itcp, sendData)
         Return sendData
     End Function
