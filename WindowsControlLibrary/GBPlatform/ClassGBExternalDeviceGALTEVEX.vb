@@ -186,9 +186,9 @@ Public Class ClassGBExternalDeviceGALTEVEX
     ''' </summary>
     Public Sub SetLoadOnHash(ByVal tid As String, ByVal sm As ClassSendMsg)
         If Not RunHash Is Nothing Then
-            Dim sm2SetLoadOn As ClassSendMsg
-            sm2SetLoadOn = CType(RunHash(tid), ClassSendMsg)
-            If sm2SetLoadOn Is Nothing Then
+            Dim preRunSm As ClassSendMsg
+            preRunSm = CType(RunHash(tid), ClassSendMsg)
+            If preRunSm Is Nothing Then
                 RunHash.Add(tid, sm.Clone)
             Else
                 RunHash(tid) = sm.Clone
@@ -243,16 +243,16 @@ Public Class ClassGBExternalDeviceGALTEVEX
                             Dim loadFlag As Byte
                             loadFlag = edp.data(index) '载客状态：&H00:00000001, 用bit位来表示，载客=1，空闲=0； 
                             '在线状态
-                            Dim ts As ClassSendMsg
-                            ts = CType(RunHash(tid), ClassSendMsg)
+                            Dim preRunSm As ClassSendMsg
+                            preRunSm = CType(RunHash(tid), ClassSendMsg)
                             ' A terminal's first status always stores state and raises
                             ' recTaxiLoadOn; later ones only do so when the load state differs.
-                            If ts Is Nothing Then
+                            If preRunSm Is Nothing Then
                                 sm.IsLoadOn = (loadFlag And 1) '更新通道状态 &H00:00000001, 用bit位来表示，载客=1，空闲=0；
                                 RunHash.Add(tid, sm.Clone) '将SEND消息加入hash，以便更新该通道的最新状态，防止增量发送
                                 RaiseEvent recTaxiLoadOn(Me, recBytes, tid)
                             Else
-                                If ts.IsLoadOn <> loadFlag Then
+                                If preRunSm.IsLoadOn <> loadFlag Then
                                     sm.IsLoadOn = (loadFlag And 1) '更新通道状态 &H00:00000001, 用bit位来表示，载客=1，空闲=0；
                                     RunHash(tid) = sm.Clone '将SEND消息加入hash，以便更新该通道的最新状态，防止增量发送
                                     RaiseEvent recTaxiLoadOn(Me, recBytes, tid)
