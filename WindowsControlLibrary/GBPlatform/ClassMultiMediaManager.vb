@@ -28,36 +28,36 @@ Public Class ClassMultiMediaManager
                 If mc.SubPacketSerialNo = 1 Then
                     Dim mmd As New ClassGBMultiMediaData(mc.SimCard, mc.SubPacketTotal)
                     Dim mmb As ClassGBMultiMediaBasic = mmd.FromBytesHeader(body, 1, mc)
-                    Dim tid As Integer = IsContainsTerminal(mc.SimCard)
-                    If tid = -1 Then
+                    Dim index As Integer = IsContainsTerminal(mc.SimCard)
+                    If index = -1 Then
                         multiMediaDataList.Add(mmd)
                     Else
-                        multiMediaDataList(tid) = mmd
+                        multiMediaDataList(index) = mmd
                     End If
                     RaiseEvent recPhotoDataPacket(body, mmb, mc, mmd.GpsData, mmd)
                 Else
-                    Dim tid As Integer = IsContainsTerminal(mc.SimCard)
-                    If tid = -1 Then
+                    Dim index As Integer = IsContainsTerminal(mc.SimCard)
+                    If index = -1 Then
                         Exit Sub
                     End If
                     ' FromBytesData returns Nothing for out-of-range or already-received numbers,
                     ' so those are logged and raise no events.
-                    Dim mmb As ClassGBMultiMediaBasic = multiMediaDataList(tid).FromBytesData(body, mc.SubPacketSerialNo)
+                    Dim mmb As ClassGBMultiMediaBasic = multiMediaDataList(index).FromBytesData(body, mc.SubPacketSerialNo)
                     If mmb Is Nothing Then
                         My.Application.Log.WriteEntry("mmb is nothing" & BitConverter.ToString(body))
                         Exit Sub
                     End If
-                    RaiseEvent recPhotoDataPacket(body, mmb, mc, multiMediaDataList(tid).GpsData, multiMediaDataList(tid))
+                    RaiseEvent recPhotoDataPacket(body, mmb, mc, multiMediaDataList(index).GpsData, multiMediaDataList(index))
 
                     ' Packets are sorted by number before recEntirePacket so handlers see the data
                     ' in order.
-                    If multiMediaDataList(tid).IsComplete Then
-                        multiMediaDataList(tid).MultiMediaDataList.Sort(Function(a As ClassGBMultiMediaBasic, b As ClassGBMultiMediaBasic) a.SubPackNo.CompareTo(b.SubPackNo))
-                        RaiseEvent recEntirePacket(body, multiMediaDataList(tid))
-                        Dim done As ClassGBMultiMediaData = multiMediaDataList(tid)
+                    If multiMediaDataList(index).IsComplete Then
+                        multiMediaDataList(index).MultiMediaDataList.Sort(Function(a As ClassGBMultiMediaBasic, b As ClassGBMultiMediaBasic) a.SubPackNo.CompareTo(b.SubPackNo))
+                        RaiseEvent recEntirePacket(body, multiMediaDataList(index))
+                        Dim done As ClassGBMultiMediaData = multiMediaDataList(index)
                         ' Once removed, any further packets of this upload from the same SIM are
-                        ' dropped by the tid = -1 check.
-                        multiMediaDataList.RemoveAt(tid)
+                        ' dropped by the index = -1 check.
+                        multiMediaDataList.RemoveAt(index)
                         Dim id(3) As Byte
                         Dim bt1() As Byte
                         bt1 = ConvertInt32ToArray(done.ID)
@@ -71,7 +71,7 @@ Public Class ClassMultiMediaManager
                     ' A resend list is built only when the packet numbered SubPacketTotal arrives
                     ' and the upload is still incomplete.
                     If mc.SubPacketTotal = mc.SubPacketSerialNo Then
-                        BuildResend(multiMediaDataList(tid), mc)
+                        BuildResend(multiMediaDataList(index), mc)
                     End If
                 End If
             Else
