@@ -59,9 +59,9 @@ Public Class ClassMultiMediaManager
                         ' dropped by the index = -1 check.
                         multiMediaDataList.RemoveAt(index)
                         Dim id(3) As Byte
-                        Dim bt1() As Byte
-                        bt1 = ConvertInt32ToArray(done.ID)
-                        Array.Copy(bt1, 0, id, 0, 4)
+                        Dim idBytes() As Byte
+                        idBytes = ConvertInt32ToArray(done.ID)
+                        Array.Copy(idBytes, 0, id, 0, 4)
                         ' This resend event carries only the four ID bytes, with no missing-packet
                         ' list.
                         RaiseEvent recNeedResendPacket(id, done, id)
