@@ -116,20 +116,20 @@ Public Class ClassInfomationDDSubItem
     Private informationNameValue As String
     Public Function ToBytes() As Byte()
         Try
-            Dim x2() As Byte = {}
+            Dim fieldBytes() As Byte = {}
 
             Dim info() As Byte = New Byte((1) + (2) + (InformationNameLength - 1) + 1 - 1) {}
             Dim st As Integer = 0
             With Me
                 info(st) = .InformaitonType
                 st += 1
-                x2 = ConvertShortToArray(.InformationNameLength)
-                Array.Copy(x2, 0, info, st, 2)
+                fieldBytes = ConvertShortToArray(.InformationNameLength)
+                Array.Copy(fieldBytes, 0, info, st, 2)
                 st = st + 2
 
-                x2 = ConvertStringToArray(.InformationName)
-                Array.Copy(x2, 0, info, st, x2.Length)
-                st = st + x2.Length
+                fieldBytes = ConvertStringToArray(.InformationName)
+                Array.Copy(fieldBytes, 0, info, st, fieldBytes.Length)
+                st = st + fieldBytes.Length
             End With
 
 
