@@ -221,14 +221,14 @@ Public Class ClassGBTerminalParameterManager
             body(0) = cnt
             index = 1
 
-            Dim cp As Byte()
+            Dim paramBytes As Byte()
             For Each tp In tpList
-                cp = tp.ConvertTerminalParameterToArray
+                paramBytes = tp.ConvertTerminalParameterToArray
                 ' The body grows by each parameter's length, so index always points just past the
                 ' last copied byte.
-                Array.Resize(body, body.Length + cp.Length)
-                Array.Copy(cp, 0, body, index, cp.Length)
-                index += cp.Length
+                Array.Resize(body, body.Length + paramBytes.Length)
+                Array.Copy(paramBytes, 0, body, index, paramBytes.Length)
+                index += paramBytes.Length
             Next
 
             Return body
@@ -256,12 +256,12 @@ Public Class ClassGBTerminalParameterManager
             body(index) = ACKSerialNo And &HFF : index += 1
             body(index) = cnt And &HFF : index += 1
 
-            Dim cp As Byte()
+            Dim paramBytes As Byte()
             For Each tp In tpList
-                cp = tp.ConvertTerminalParameterToArray
-                Array.Resize(body, body.Length + cp.Length)
-                Array.Copy(cp, 0, body, index, cp.Length)
-                index += cp.Length
+                paramBytes = tp.ConvertTerminalParameterToArray
+                Array.Resize(body, body.Length + paramBytes.Length)
+                Array.Copy(paramBytes, 0, body, index, paramBytes.Length)
+                index += paramBytes.Length
             Next
 
             Return body
