@@ -42,40 +42,40 @@ Public Class ClassGBTerminalRegister
             Dim bCarNoAndSimCard As Byte()
             bCarNoAndSimCard = System.Text.Encoding.GetEncoding("GBK").GetBytes(strCarNoAndSimCard)
 
-            Dim bResp() As Byte
+            Dim body() As Byte
             ' Sized from the GBK byte count, not the character count, because each Chinese plate
             ' character takes two bytes.
-            ReDim bResp(37 + bCarNoAndSimCard.Length - 1)
+            ReDim body(37 + bCarNoAndSimCard.Length - 1)
 
             With Me
 
                 ' Multi-byte IDs are written high byte first.
-                bResp(i) = (.SYID >> 8) And &HFF : i += 1 '省域ID
-                bResp(i) = .SYID And &HFF : i += 1
+                body(i) = (.SYID >> 8) And &HFF : i += 1 '省域ID
+                body(i) = .SYID And &HFF : i += 1
 
-                bResp(i) = (.XYID >> 8) And &HFF : i += 1 '县域ID
-                bResp(i) = .XYID And &HFF : i += 1
+                body(i) = (.XYID >> 8) And &HFF : i += 1 '县域ID
+                body(i) = .XYID And &HFF : i += 1
 
                 Dim t As Byte()
                 t = ConvertStringToArray(.ManufacturerID, 5) '制造厂商ID
                 ' The offset moves by the fixed field width (5, 20, 7), so later fields stay at
                 ' fixed positions.
-                Array.Copy(t, 0, bResp, i, t.Length) : i += 5
+                Array.Copy(t, 0, body, i, t.Length) : i += 5
 
 
                 t = ConvertStringToArray(.TerminalModel, 20) '终端型号
-                Array.Copy(t, 0, bResp, i, t.Length) : i += 20
+                Array.Copy(t, 0, body, i, t.Length) : i += 20
 
                 t = ConvertStringToArray(.Terminalid, 7) '终端ID
-                Array.Copy(t, 0, bResp, i, t.Length) : i += 7
+                Array.Copy(t, 0, body, i, t.Length) : i += 7
 
 
-                bResp(i) = .CarColor : i += 1  '车牌颜色
+                body(i) = .CarColor : i += 1  '车牌颜色
 
                 '车辆标识
                 t = bCarNoAndSimCard
-                Array.Copy(t, 0, bResp, i, t.Length)
-                ConvertToBytes = bResp
+                Array.Copy(t, 0, body, i, t.Length)
+                ConvertToBytes = body
             End With
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ConvertToBytes")
