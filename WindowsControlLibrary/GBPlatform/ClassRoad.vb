@@ -8,10 +8,8 @@ Public Class ClassRoad
     Public Sub New()
         ' StartTime and EndTime start as 6-byte arrays (upper bound 5). FromBytes copies exactly 6
         ' bytes into each, and ToBytes copies their whole length into the 20-byte header.
-        Dim startBytes(5) As Byte
-        StartTime = startBytes
-        Dim endBytes(5) As Byte
-        EndTime = endBytes
+        StartTime = New Byte(5) {}
+        EndTime = New Byte(5) {}
     End Sub
 
     ''' <summary>
