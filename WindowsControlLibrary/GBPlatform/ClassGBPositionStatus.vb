@@ -35,14 +35,14 @@ Public Class ClassGBPositionStatus
                 c += 1
 
                 ' Bits 8 and 9 together hold the load state.
-                Dim lbit12 As Integer = pssFlag >> c And CByte(1)
+                Dim lowBit As Integer = pssFlag >> c And CByte(1)
                 c += 1
-                Dim rbit13 As Integer = pssFlag >> c And CByte(1)
+                Dim highBit As Integer = pssFlag >> c And CByte(1)
                 c += 1
 
                 ' Bit 9 is the high bit and bit 8 the low bit: bit 9 = 1 and bit 8 = 1 gives 2 Xor
                 ' 1 = 3. Value 2 matches no case and leaves LoadOnStatus as it was.
-                Select Case (rbit13 * 2 Xor lbit12)
+                Select Case (highBit * 2 Xor lowBit)
                     Case 0 '“00”：空车  
                         .LoadOnStatus = EnumLoadOnState.反转
                     Case 1 '“01”：半载  
