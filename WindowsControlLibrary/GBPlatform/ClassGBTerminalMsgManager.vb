@@ -734,20 +734,20 @@ Public Class ClassGBTerminalMsgManager
                     pos += 1
                     Dim pp As Integer
                     For pp = 0 To batchLength - 1
-                        Dim lng As UInt16 = ModulePacket.GetShortFromByteArray(body, pos)
+                        Dim itemLength As UInt16 = ModulePacket.GetShortFromByteArray(body, pos)
                         pos += 2
-                        Dim tmp(0 To lng - 1) As Byte
-                        Array.Copy(body, pos, tmp, 0, tmp.Length)
+                        Dim positionData(0 To itemLength - 1) As Byte
+                        Array.Copy(body, pos, positionData, 0, positionData.Length)
                         ' Only the last item is marked 需要确认. Example: with 3 items, items 0 and 1
                         ' pass 不用确认 and item 2 passes 需要确认.
                         If pp = batchLength - 1 Then
                             ' recBytes here is the whole batch body, while single reports pass the
                             ' raw frame as recBytes.
-                            BatchPosition(tmp, mc, crcList, EnumGBIsNeedAck.需要确认, body, True, mc.MsgID, oriData)
+                            BatchPosition(positionData, mc, crcList, EnumGBIsNeedAck.需要确认, body, True, mc.MsgID, oriData)
                         Else
-                            BatchPosition(tmp, mc, crcList, EnumGBIsNeedAck.不用确认, body, True, mc.MsgID, oriData)
+                            BatchPosition(positionData, mc, crcList, EnumGBIsNeedAck.不用确认, body, True, mc.MsgID, oriData)
                         End If
-                        pos += tmp.Length
+                        pos += positionData.Length
                     Next
                     ' Resends the oldest pending command, as after a single position report.
                     BatchCacheCommand(mc)
