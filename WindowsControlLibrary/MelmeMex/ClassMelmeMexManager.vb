@@ -271,7 +271,7 @@ Public Class ClassMelmeMexManager
                 Return GetSendData(tid, pass, EnumMelmeMexDownloadMsgID.登录回应, body, 0)
             Case Else
                 pos += 1
-                Dim ipArr() As Byte = CType(ConvertIPStrToArr(loginIp), Byte())
+                Dim ipArr() As Byte = ConvertIPStrToArr(loginIp)
                 Array.Copy(ipArr, 0, body, pos, ipArr.Length)
                 pos += ipArr.Length
                 ipArr = CType(ConvertShortToArray(CType(loginPort, UInt16)), Byte())
@@ -302,13 +302,13 @@ Public Class ClassMelmeMexManager
         Dim body(16) As Byte
         Dim pos As Integer = 0
         body(pos) = CType(para, Byte) : pos += 1
-        Dim bodyArr() As Byte = CType(ConvertIPStrToArr(mainIP), Byte())
+        Dim bodyArr() As Byte = ConvertIPStrToArr(mainIP)
         Array.Copy(bodyArr, 0, body, pos, bodyArr.Length)
         pos += bodyArr.Length
         bodyArr = CType(ConvertShortToArray(CType(mainPort, UInt16)), Byte())
         Array.Copy(bodyArr, 0, body, pos, bodyArr.Length)
         pos += bodyArr.Length
-        bodyArr = CType(ConvertIPStrToArr(backIp), Byte())
+        bodyArr = ConvertIPStrToArr(backIp)
         Array.Copy(bodyArr, 0, body, pos, bodyArr.Length)
         pos += bodyArr.Length
         bodyArr = CType(ConvertShortToArray(CType(backPort, UInt16)), Byte())
@@ -329,13 +329,13 @@ Public Class ClassMelmeMexManager
         Dim body(16) As Byte
         Dim pos As Integer = 0
         body(pos) = CType(para, Byte) : pos += 1
-        Dim bodyArr() As Byte = CType(ConvertIPStrToArr(mainIP), Byte())
+        Dim bodyArr() As Byte = ConvertIPStrToArr(mainIP)
         Array.Copy(bodyArr, 0, body, pos, bodyArr.Length)
         pos += bodyArr.Length
         bodyArr = CType(ConvertShortToArray(CType(mainPort, UInt16)), Byte())
         Array.Copy(bodyArr, 0, body, pos, bodyArr.Length)
         pos += bodyArr.Length
-        bodyArr = CType(ConvertIPStrToArr(backIp), Byte())
+        bodyArr = ConvertIPStrToArr(backIp)
         Array.Copy(bodyArr, 0, body, pos, bodyArr.Length)
         pos += bodyArr.Length
         bodyArr = CType(ConvertShortToArray(CType(backPort, UInt16)), Byte())
@@ -459,9 +459,9 @@ Public Class ClassMelmeMexManager
 
             Dim xorb As Byte = GetXorCrcBasic(encrypBody)
 
-            Dim re() As Byte = GetEscapeBasicPacket(CType(encrypBody, Byte()), headFlag, replaceFlag)
+            Dim re() As Byte = GetEscapeBasicPacket(encrypBody, headFlag, replaceFlag)
             If re Is Nothing Then
-                My.Application.Log.WriteEntry(String.Format("CS封装包失败,tid:{0}, pass:{1}, msgID:{2},msgBody:{3}", tid, CType(pass, UInteger), msgID, BitConverter.ToString(msgBody)))
+                My.Application.Log.WriteEntry(String.Format("CS封装包失败,tid:{0}, pass:{1}, msgID:{2},msgBody:{3}", tid, pass, msgID, BitConverter.ToString(msgBody)))
                 Return Nothing
             End If
             Return re
@@ -499,12 +499,12 @@ Public Class ClassMelmeMexManager
             Array.Copy(data, 0, encrypBody, pos, data.Length)
             pos += data.Length
             Dim xorb As Byte = GetXorCrcBasic(encrypBody)
-            Dim re() As Byte = GetEscapeBasicPacket(CType(encrypBody, Byte()), headFlag, replaceFlag)
+            Dim re() As Byte = GetEscapeBasicPacket(encrypBody, headFlag, replaceFlag)
             If re Is Nothing Then
-                My.Application.Log.WriteEntry(String.Format("封装包失败,tid:{0}, pass:{1}, msgID:{2},msgBody:{3}", tid, CType(pass, UInteger), msgID, BitConverter.ToString(msgBody)))
+                My.Application.Log.WriteEntry(String.Format("封装包失败,tid:{0}, pass:{1}, msgID:{2},msgBody:{3}", tid, pass, msgID, BitConverter.ToString(msgBody)))
                 Return Nothing
             End If
-            If writeFile Then My.Application.Log.WriteEntry(String.Format("发送数据,tid:{0}, pass:{1}, msgID:{2},msgBody:{3}", tid, CType(pass, UInteger), msgID, BitConverter.ToString(msgBody)))
+            If writeFile Then My.Application.Log.WriteEntry(String.Format("发送数据,tid:{0}, pass:{1}, msgID:{2},msgBody:{3}", tid, pass, msgID, BitConverter.ToString(msgBody)))
             Return re
 
         Catch ex As Exception
