@@ -95,8 +95,8 @@ Public Class ClassMelmeMexManager
                             pos += 1
                             Dim recImsi(imsiLen - 1) As Byte
                             Array.Copy(.MsgBody, pos, recImsi, 0, recImsi.Length)
-                            Dim test As String = System.Text.Encoding.GetEncoding("gb2312").GetString(recImsi)
-                            RaiseEvent LoginRequestEvent(Me, mc, itcp, re_ip, re_port, loginType, recBytes, test)
+                            Dim imsi As String = System.Text.Encoding.GetEncoding("gb2312").GetString(recImsi)
+                            RaiseEvent LoginRequestEvent(Me, mc, itcp, re_ip, re_port, loginType, recBytes, imsi)
                         Else
                             RaiseEvent LoginRequestEvent(Me, mc, itcp, re_ip, re_port, loginType, recBytes, "")
                         End If
