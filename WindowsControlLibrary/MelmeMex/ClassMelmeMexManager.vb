@@ -67,8 +67,7 @@ Public Class ClassMelmeMexManager
             pos += 4
             Dim body(recBytes.Length - 1 - 5) As Byte
             Array.Copy(recBytes, pos, body, 0, body.Length)
-            Dim encryBody() As Byte = encrype(pass, body)
-            body = encryBody
+            body = encrype(pass, body)
 
             Dim mc As New ClassMelmeMexMsgBody()
             Dim re As Boolean = mc.FromBytes(body)
