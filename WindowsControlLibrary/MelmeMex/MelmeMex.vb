@@ -309,8 +309,7 @@ Namespace MelmeMex
                 Dim ackLoginMode As Byte = sm.ackLoginMode
                 dr(17) = ackLoginMode
                 ' The loginResult column is Byte, so the enum value must fit in a byte.
-                Dim result As EnumMelmeMexLoginAck = sm.loginResult
-                dr(18) = result
+                dr(18) = sm.loginResult
                 dr(19) = sm.createDate
 
                 dt.Rows.Add(dr)
