@@ -49,14 +49,14 @@ Namespace MelmeMex
                 ' enumerating Values would break the loop.
                 Dim list As New List(Of ClassPhoto)
                 SyncLock photosHash.SyncRoot
-                    For Each phoneClass As ClassPhoto In photosHash.Values
-                        If phoneClass.IsExpired Then
-                            list.Add(phoneClass)
+                    For Each photoClass As ClassPhoto In photosHash.Values
+                        If photoClass.IsExpired Then
+                            list.Add(photoClass)
                         End If
                     Next
                 End SyncLock
-                For Each phoneClass As ClassPhoto In list
-                    photosHash.Remove(phoneClass.tid)
+                For Each photoClass As ClassPhoto In list
+                    photosHash.Remove(photoClass.tid)
                 Next
             Catch ex As Exception
                 My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassPhotoManager_checkTimer_Elapsed")
