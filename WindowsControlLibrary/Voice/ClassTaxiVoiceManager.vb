@@ -236,7 +236,7 @@ Public Class ClassTaxiVoiceManager
                                 If data.Length > 1 Then '可能发来的包不包含通话内容
                                     Dim tmpData(data.Length - 1 - 1) As Byte
                                     Array.Copy(data, 1, tmpData, 0, tmpData.Length)
-                                    v.SendVoiceMsgToAll(tid, itcp, isSingleTest, writeFile, tmpData, CType(150, EnumVoiceCmd), 1)
+                                    v.SendVoiceMsgToAll(tid, itcp, isSingleTest, writeFile, tmpData, EnumVoiceCmd.其他终端申请通话通知, EnumVoiceCmdResult.成功)
                                 End If
                             End If
                         Else
@@ -258,7 +258,7 @@ Public Class ClassTaxiVoiceManager
                         ModuleFunction.SendAckCmd(EnumVoiceCmd.申请通话确认, result, emptyData, itcp, writeFile, tid)
                         If result = EnumVoiceCmdResult.成功 Then
                             '给所有人发送申请通话指令
-                            v.SendVoiceMsgToAll(tid, itcp, isSingleTest, writeFile, data, CType(150, EnumVoiceCmd), 1, channelID)
+                            v.SendVoiceMsgToAll(tid, itcp, isSingleTest, writeFile, data, EnumVoiceCmd.其他终端申请通话通知, EnumVoiceCmdResult.成功, channelID)
                         End If
                     Else
                         ModuleFunction.SendAckCmd(EnumVoiceCmd.申请通话确认, EnumVoiceCmdResult.失败_用户不存在, emptyData, itcp, writeFile, tid)
@@ -1092,7 +1092,7 @@ Public Class ClassTaxiVoiceManager
             sendIndex += 1
             Array.Copy(renData, 0, sendData, sendIndex, renData.Length)
 
-            voiceUserId.SendVoiceMsgToAll(cvc.AckTid, itcp, isSingleTest, isWriteLog, sendData, CType(146, EnumVoiceCmd), 1)
+            voiceUserId.SendVoiceMsgToAll(cvc.AckTid, itcp, isSingleTest, isWriteLog, sendData, EnumVoiceCmd.派单已被抢, EnumVoiceCmdResult.成功)
             My.Application.Log.WriteEntry("结束处理司机确认")
             RaiseEvent RecDriverAck(oridata, tid, vno, driverPhoneNum, cvc.CallIndex, userID, cvc.callPhoneNum, driverAddr, callSrc, lng, lat)
 
@@ -1308,7 +1308,7 @@ Public Class ClassTaxiVoiceManager
                 lastVoiceByteIndex += 1
                 Array.Copy(renData, 0, sendData, lastVoiceByteIndex, renData.Length)
 
-                voiceUserId.SendVoiceMsgToAll(cvc.AckTid, itcp, isSingleTest, isWriteLog, sendData, CType(146, EnumVoiceCmd), 1)
+                voiceUserId.SendVoiceMsgToAll(cvc.AckTid, itcp, isSingleTest, isWriteLog, sendData, EnumVoiceCmd.派单已被抢, EnumVoiceCmdResult.成功)
                 voiceUserId.BatchSendQueueOnAck()
 
             Catch ex As Exception
