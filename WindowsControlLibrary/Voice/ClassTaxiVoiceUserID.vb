@@ -1431,14 +1431,13 @@ Public Class ClassTaxiVoiceUserID
                                 '如果是其它频道的话，接讲者是九频道
                                 '九频道再转发给其它频道
                                 '或者，不是该频道谈话结束
-                                Dim tc0ChannelID As Byte = CByte(9)
-                                ' This variable holds channel 9. Audio from channel 9 is not
-                                ' passed to any channel's SendVoice here. While another terminal
-                                ' holds channel 9, the method returns without serving listeners
-                                ' either.
-                                Dim tc0 As ClassTaxiVoiceChannel = CType(Me.ChannelHash(tc0ChannelID), ClassTaxiVoiceChannel)
-                                If Not tc0 Is Nothing Then
-                                    If tc0.IsSpeaking And srcTid <> tc0.SpeakingTerminal And tc0.SpeakingTerminal.Length > 0 Then
+                                Dim tc9ChannelID As Byte = CByte(9)
+                                ' Audio from channel 9 is not passed to any channel's SendVoice
+                                ' here. While another terminal holds channel 9, the method
+                                ' returns without serving listeners either.
+                                Dim tc9 As ClassTaxiVoiceChannel = CType(Me.ChannelHash(tc9ChannelID), ClassTaxiVoiceChannel)
+                                If Not tc9 Is Nothing Then
+                                    If tc9.IsSpeaking And srcTid <> tc9.SpeakingTerminal And tc9.SpeakingTerminal.Length > 0 Then
                                         Return EnumVoiceCmdResult.成功
                                     End If
 
