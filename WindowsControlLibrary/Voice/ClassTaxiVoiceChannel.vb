@@ -704,8 +704,7 @@ Public Class ClassTaxiVoiceChannel
         End Get
     End Property
     Public Overrides Function ToString() As String
-        Dim str = String.Format("ChannelID:{0}, ForceMan:{1}, IsForceSpeak:{2}, IsSpeaking:{3}, LastSpeakingDate:{4}, SpeakBeginTime:{5}, SpeakBeginTime:{6}, SpeakingTerminal:{7}, terminalManagerCount:{8},tidList:{9}", Me.ChannelID, Me.ForceMan, Me.IsForceSpeak, Me.IsSpeaking, Me.LastSpeakingDate, Me.SpeakBeginTime, Me.SpeakBeginTime, Me.SpeakingTerminal, Me.terminalManager.GetTerminalCount, Me.GetTerminalListStr)
-        Return str
+        Return String.Format("ChannelID:{0}, ForceMan:{1}, IsForceSpeak:{2}, IsSpeaking:{3}, LastSpeakingDate:{4}, SpeakBeginTime:{5}, SpeakBeginTime:{6}, SpeakingTerminal:{7}, terminalManagerCount:{8},tidList:{9}", Me.ChannelID, Me.ForceMan, Me.IsForceSpeak, Me.IsSpeaking, Me.LastSpeakingDate, Me.SpeakBeginTime, Me.SpeakBeginTime, Me.SpeakingTerminal, Me.terminalManager.GetTerminalCount, Me.GetTerminalListStr)
     End Function
     Public Function GetTerminalListStr() As String
         Try
