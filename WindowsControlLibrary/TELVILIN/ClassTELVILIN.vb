@@ -318,11 +318,11 @@ Public Class ClassTELVILIN
                             End With
                             Interlocked.CompareExchange(dzSeq, 0, &HFF)
                             SyncLock dianZhaoHash.SyncRoot
-                                Do While dianZhaoHash.ContainsKey(CInt(dzSeq)) AndAlso dianZhaoHash.Count < &HFF
+                                Do While dianZhaoHash.ContainsKey(dzSeq) AndAlso dianZhaoHash.Count < &HFF
                                     Interlocked.Increment(dzSeq)
                                     Interlocked.CompareExchange(dzSeq, 0, &HFF)
                                 Loop
-                                dianZhaoHash.Add(CInt(dzSeq), dz)
+                                dianZhaoHash.Add(dzSeq, dz)
                             End SyncLock
 
 
