@@ -389,14 +389,14 @@ Public Class ClassImageWaterMark
             If _width > lwmImage.Width * 4 And _height > lwmImage.Height * 4 Then
                 percent = 1.0
             ElseIf _width > lwmImage.Width * 4 And _height < lwmImage.Height * 4 Then 'level*4(宽度比1行4个大，且高度比一行4个小)
-                percent = (CType(_height / 4.0, Double)) / (CType(lwmImage.Height, Double))
+                percent = (_height / 4.0) / (CType(lwmImage.Height, Double))
             ElseIf _width < lwmImage.Width * 4 And _height > lwmImage.Height * 4 Then '反之
-                percent = (CType(_width / 4.0, Double)) / (CType(lwmImage.Width, Double))
+                percent = (_width / 4.0) / (CType(lwmImage.Width, Double))
             Else
                 If _width * lwmImage.Height > _height * lwmImage.Width Then  '宽高比都大于一行4个
-                    percent = (CType(_height / 4.0, Double)) / (CType(lwmImage.Height, Double))
+                    percent = (_height / 4.0) / (CType(lwmImage.Height, Double))
                 Else
-                    percent = (CType(_width / 4.0, Double)) / (CType(lwmImage.Width, Double))
+                    percent = (_width / 4.0) / (CType(lwmImage.Width, Double))
                 End If
             End If
 
