@@ -81,7 +81,6 @@ Public Class ClassMapAbcApi
                 ' The summary stays empty when the count is zero. Only the first list entry feeds
                 ' the summary.
                 If MapAbcAddrResult.count > 0 Then
-                    Dim infoItems() As InfoList = MapAbcAddrResult.list
                     recommandStr = MapAbcAddrResult.list(0).ToString
                 End If
                 RaiseEvent recMapAbcAddr(ir, MapAbcAddrResult, dlng, dlat, recommandStr)
