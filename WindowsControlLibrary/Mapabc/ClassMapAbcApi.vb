@@ -53,12 +53,10 @@ Public Class ClassMapAbcApi
     End Sub
     Private Sub BatchGetMapAbcAddr(lng As Double, lat As Double)
         Try
-            Dim dlng As Double = lng
-            Dim dlat As Double = lat
             Dim req As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(String.Format(MapAbcBaseUrl & "/rgeocode/simple?resType=json&encode=utf-8&range=2000&roadnum=3&crossnum=2&poinum=2&retvalue=0&key={2}&sid=7001&region={0},{1}&rid=76182", lng, lat, MapAbcKey))
             ' The callback reads this state array by position: request, longitude, latitude. Keep
             ' both sides in the same order.
-            req.BeginGetResponse(AddressOf GetMapAbcAddr, New Object() {req, dlng, dlat})
+            req.BeginGetResponse(AddressOf GetMapAbcAddr, New Object() {req, lng, lat})
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetMapAbcAddr")
         End Try
@@ -93,11 +91,9 @@ Public Class ClassMapAbcApi
 
     Private Sub BatchGetMapAbcAddrRow(lng As Double, lat As Double, rowIndex As Integer)
         Try
-            Dim dlng As Double = lng
-            Dim dlat As Double = lat
             Dim req As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(String.Format(AmapBaseUrl & "/v3/geocode/regeo?location={0},{1}&key={2}&s=rsv3&radius=1000&extensions=all", lng, lat, MapAbcKey))
             ' Index 3 carries the row index, which the callback reads back by position.
-            req.BeginGetResponse(AddressOf GetMapAbcAddrRow, New Object() {req, dlng, dlat, rowIndex})
+            req.BeginGetResponse(AddressOf GetMapAbcAddrRow, New Object() {req, lng, lat, rowIndex})
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetMapAbcAddr")
         End Try
