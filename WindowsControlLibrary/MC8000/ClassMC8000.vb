@@ -188,7 +188,7 @@ Public Class ClassMC8000
             ' This is an MSB-first table CRC with initial value 0 and no final XOR. Empty data
             ' gives 0, and leading zero bytes leave the result unchanged. Example: the single byte
             ' 01 gives &H8005.
-            value = CType(value << 8, UInt16) Xor table_Crc(CType(value >> 8, UInt16) Xor data(dataIn))
+            value = (value << 8) Xor table_Crc((value >> 8) Xor data(dataIn))
             dataIn += 1
         Next
         Return value
@@ -205,11 +205,11 @@ Public Class ClassMC8000
             Dim crcAccum As UInt16
 
             For index = 0 To 255
-                data = CType(index << 8, UInt16)
+                data = index << 8
                 crcAccum = 0
                 For bitIdx = 0 To 7
                     If (((data Xor crcAccum) And &H8000) <> 0) Then
-                        crcAccum = CType(crcAccum << 1, UInt16) Xor aPoly
+                        crcAccum = (crcAccum << 1) Xor aPoly
                     Else
                         crcAccum = crcAccum << 1
                     End If
