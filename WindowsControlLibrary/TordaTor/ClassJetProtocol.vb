@@ -252,13 +252,13 @@ Public Class ClassJetProtocol
         Try
             Dim bcdDatetimeArr() As Byte = ModulePacket.ConvertDateToBcd(Now)
 
-            Dim da1() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes("客户位置")
-            Dim da5() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes("目的地")
+            Dim srcLabelArr() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes("客户位置")
+            Dim dstLabelArr() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes("目的地")
 
-            Dim da2() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes(srcStrPos)
-            Dim da4() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes(dstStrPos)
+            Dim srcPosArr() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes(srcStrPos)
+            Dim dstPosArr() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes(dstStrPos)
 
-            Dim data(1 + bcdDatetimeArr.Length + da1.Length + 2 + da2.Length + 2 + da5.Length + 2 + da4.Length - 1) As Byte
+            Dim data(1 + bcdDatetimeArr.Length + srcLabelArr.Length + 2 + srcPosArr.Length + 2 + dstLabelArr.Length + 2 + dstPosArr.Length - 1) As Byte
             Dim index As Integer = 0
 
             data(index) = serialNo
@@ -266,29 +266,29 @@ Public Class ClassJetProtocol
             Array.Copy(bcdDatetimeArr, 0, data, index, bcdDatetimeArr.Length)
             index += bcdDatetimeArr.Length
 
-            Array.Copy(da1, 0, data, index, da1.Length)
-            index += da1.Length
+            Array.Copy(srcLabelArr, 0, data, index, srcLabelArr.Length)
+            index += srcLabelArr.Length
             data(index) = &H0
             index += 1
             data(index) = &H3A
             index += 1
 
-            Array.Copy(da2, 0, data, index, da2.Length)
-            index += da2.Length
+            Array.Copy(srcPosArr, 0, data, index, srcPosArr.Length)
+            index += srcPosArr.Length
             data(index) = &H0
             index += 1
             data(index) = &H3B
             index += 1
 
-            Array.Copy(da5, 0, data, index, da5.Length)
-            index += da5.Length
+            Array.Copy(dstLabelArr, 0, data, index, dstLabelArr.Length)
+            index += dstLabelArr.Length
             data(index) = &H0
             index += 1
             data(index) = &H3A
             index += 1
 
-            Array.Copy(da4, 0, data, index, da4.Length)
-            index += da4.Length
+            Array.Copy(dstPosArr, 0, data, index, dstPosArr.Length)
+            index += dstPosArr.Length
 
             Return EscapBasicPakcet(EnumCommand.电召命令, data)
         Catch ex As Exception
