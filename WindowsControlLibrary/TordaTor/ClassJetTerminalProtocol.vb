@@ -107,23 +107,23 @@ Namespace TordaTor
             Try
                 Dim data As Byte()
                 Dim bcdDate As Byte() = ModulePacket.ConvertDateToBcd(Now)
-                Dim strFormat As Byte() = System.Text.Encoding.BigEndianUnicode.GetBytes("客户位置")
-                Dim strDstBGS = System.Text.Encoding.BigEndianUnicode.GetBytes("目的地")
+                Dim strSrcLabel As Byte() = System.Text.Encoding.BigEndianUnicode.GetBytes("客户位置")
+                Dim strDstLabel = System.Text.Encoding.BigEndianUnicode.GetBytes("目的地")
                 Dim strSrcPos As Byte() = System.Text.Encoding.BigEndianUnicode.GetBytes(srcStrPos)
                 Dim strDstPos As Byte() = System.Text.Encoding.BigEndianUnicode.GetBytes(dstStrPos)
                 Dim index As Integer
 
                 ' Each ':' and ';' separator takes 2 bytes (00 3A, 00 3B), so it stays a UTF-16BE
                 ' character like the text around it.
-                ReDim data(1 + bcdDate.Length + strFormat.Length + 2 + strSrcPos.Length + 2 + strDstBGS.Length + 2 + strDstPos.Length - 1)
+                ReDim data(1 + bcdDate.Length + strSrcLabel.Length + 2 + strSrcPos.Length + 2 + strDstLabel.Length + 2 + strDstPos.Length - 1)
                 index = 0
                 data(index) = serialNo
                 index += 1
                 Array.Copy(bcdDate, 0, data, index, bcdDate.Length)
                 index += bcdDate.Length
 
-                Array.Copy(strFormat, 0, data, index, strFormat.Length)
-                index += strFormat.Length
+                Array.Copy(strSrcLabel, 0, data, index, strSrcLabel.Length)
+                index += strSrcLabel.Length
                 data(index) = 0
                 index += 1
                 data(index) = &H3A '":"
@@ -135,8 +135,8 @@ Namespace TordaTor
                 data(index) = &H3B '";"
                 index += 1
 
-                Array.Copy(strDstBGS, 0, data, index, strDstBGS.Length)
-                index += strDstBGS.Length
+                Array.Copy(strDstLabel, 0, data, index, strDstLabel.Length)
+                index += strDstLabel.Length
                 data(index) = 0
                 index += 1
                 data(index) = &H3A '":"
