@@ -253,7 +253,7 @@ Namespace TordaTor
             Return data
         End Function
 
-        Private Sub ClassJetProtocol_recProtocolData(ByVal sender As Object, ByVal cmd As EnumCommand, ByVal result As EnumResult, ByVal body As Byte()) Handles Me.recProtocolData
+        Private Sub ClassJetTerminalProtocol_recProtocolData(ByVal sender As Object, ByVal cmd As EnumCommand, ByVal result As EnumResult, ByVal body As Byte()) Handles Me.recProtocolData
             Try
                 Dim tcp As TITCP = CType(sender, TITCP)
                 Dim index As Integer
