@@ -29,7 +29,6 @@ Public Class ClassXFGPSConvert
     Public Function ConvertForGaldaRex(ByVal sm As ClassSendMsg, vno As String, sjh As String) As String
         Try
 
-            Dim TmpStr As String
             Dim X As Short
 
             Dim m_statusStr As String
@@ -73,8 +72,7 @@ Public Class ClassXFGPSConvert
             End Select
 
 
-            TmpStr = str.GetString
-            Return TmpStr
+            Return str.GetString
         Catch ex As Exception
             ' Any failure, including a null sjh or vno, yields an empty string rather than an
             ' exception.
@@ -95,7 +93,6 @@ Public Class ClassXFGPSConvert
     Public Function Convert(ByVal sm As ClassSendMsg, vno As String, sjh As String) As String
         Try
 
-            Dim TmpStr As String
             Dim X As Short
 
             Dim m_statusStr As String
@@ -135,8 +132,7 @@ Public Class ClassXFGPSConvert
                 m_statusStr = ""
             End If
 
-            TmpStr = str.GetString
-            Return TmpStr
+            Return str.GetString
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassXFGPSConvert")
             Return String.Empty
