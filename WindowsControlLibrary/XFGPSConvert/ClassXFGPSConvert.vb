@@ -32,47 +32,47 @@ Public Class ClassXFGPSConvert
             Dim X As Short
 
             Dim m_statusStr As String
-            Dim str As New ClassXFXMLOpr
-            str.Add(EnumXFXMLCommand.MsgType, "GPS99")
-            str.Add(EnumXFXMLCommand.MsgSendTime, Now)
+            Dim xmlOpr As New ClassXFXMLOpr
+            xmlOpr.Add(EnumXFXMLCommand.MsgType, "GPS99")
+            xmlOpr.Add(EnumXFXMLCommand.MsgSendTime, Now)
             ' Left-pads to 11 characters with zeros, so "12345" becomes "00000012345". Longer
             ' values pass through unchanged.
             If sjh.Length < 11 Then
                 sjh = Strings.StrDup(11 - sjh.Length, "0") + sjh
             End If
-            str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.SJHM, sjh)
+            xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.SJHM, sjh)
             ' Runs after the padding, so an empty plate takes the padded number.
             If vno.Length = 0 Then vno = sjh
-            str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CPH, vno)
+            xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CPH, vno)
 
-            str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.X, sm.MyRecLongtitude)
-            str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.Y, sm.MyRecLatitude)
+            xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.X, sm.MyRecLongtitude)
+            xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.Y, sm.MyRecLatitude)
             X = sm.MyRecAngel
             ' Gives 90 minus the angle, wrapped: 0 gives 90, 90 gives 0, 180 gives 270, 270 gives
             ' 180. Inputs from 0 to 359 stay within 0 to 359.
             X = (360 - X + 90) Mod 360
-            str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.FX, X)
-            str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.SD, sm.MyRecSpeed)
+            xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.FX, X)
+            xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.SD, sm.MyRecSpeed)
             m_statusStr = ""
             Select Case sm.IsLoadOn
                 Case EnumLoadOnState.正转
                     m_statusStr = Me.GetStatusString(EnumStatus.[到场])
-                    str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr)
+                    xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr)
                 Case EnumLoadOnState.反转
                     m_statusStr = Me.GetStatusString(EnumStatus.出水)
-                    str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr)
+                    xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr)
 
                 Case EnumLoadOnState.停转
                     m_statusStr = Me.GetStatusString(EnumStatus.返队)
-                    str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr)
+                    xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr)
                 ' Every other load state still writes CLZT with an empty value, so this message
                 ' always carries the element.
                 Case Else
-                    str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr) '状态
+                    xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr) '状态
             End Select
 
 
-            Return str.GetString
+            Return xmlOpr.GetString
         Catch ex As Exception
             ' Any failure, including a null sjh or vno, yields an empty string rather than an
             ' exception.
@@ -96,18 +96,18 @@ Public Class ClassXFGPSConvert
             Dim X As Short
 
             Dim m_statusStr As String
-            Dim str As New ClassXFXMLOpr
-            str.Add(EnumXFXMLCommand.MsgType, "GPS99")
-            str.Add(EnumXFXMLCommand.MsgSendTime, Now)
+            Dim xmlOpr As New ClassXFXMLOpr
+            xmlOpr.Add(EnumXFXMLCommand.MsgType, "GPS99")
+            xmlOpr.Add(EnumXFXMLCommand.MsgSendTime, Now)
             If sjh.Length < 11 Then
                 sjh = Strings.StrDup(11 - sjh.Length, "0") + sjh
             End If
-            str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.SJHM, sjh)
+            xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.SJHM, sjh)
             If vno.Length = 0 Then vno = sjh
-            str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CPH, vno)
+            xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CPH, vno)
 
-            str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.X, sm.MyRecLongtitude)
-            str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.Y, sm.MyRecLatitude)
+            xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.X, sm.MyRecLongtitude)
+            xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.Y, sm.MyRecLatitude)
             X = sm.MyRecAngel
             ' This rotates back by 90 without mirroring, unlike ConvertForGaldaRex: 0 gives 270,
             ' 91 gives 1, 180 gives 90, and 90 gives 360. The range is therefore 1 to 360.
@@ -116,23 +116,23 @@ Public Class ClassXFGPSConvert
             Else
                 X += 270
             End If
-            str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.FX, X)
-            str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.SD, sm.MyRecSpeed)
+            xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.FX, X)
+            xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.SD, sm.MyRecSpeed)
             m_statusStr = ""
             ' IsLoadOn is checked before IsPowerOn, so 正转 wins even with ignition on. When neither
             ' holds, no CLZT element is written.
             If sm.IsLoadOn = EnumLoadOnState.正转 Then
                 m_statusStr = Me.GetStatusString(EnumStatus.[到场])
-                str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr)
+                xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr)
             ElseIf sm.IsPowerOn = EnumIsPowerOn.点火 Then
                 m_statusStr = Me.GetStatusString(EnumStatus.出水)
-                str.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr)
+                xmlOpr.Add(EnumXFXMLCommand.MsgContent, EnumXFXMLSubCommand.CLZT, m_statusStr)
 
             Else
                 m_statusStr = ""
             End If
 
-            Return str.GetString
+            Return xmlOpr.GetString
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassXFGPSConvert")
             Return String.Empty
