@@ -86,8 +86,8 @@ End Class
 Public Class YSplitContainer
     Inherits SplitContainer
 
-    Private color1 As Color = Color.FromArgb(255, 255, 255)
-    Private color2 As Color = Color.FromArgb(241, 242, 244)
+    Private color1 As Color = FillColor1
+    Private color2 As Color = FillColor2
 
     Public Sub New()
         Me.Margin = New System.Windows.Forms.Padding(0)

@@ -4,8 +4,8 @@ Imports System.Drawing.Drawing2D
 Namespace MyControls
 Public Class YDataGridView
     Inherits System.Windows.Forms.DataGridView
-    Private color1 As Color = Color.FromArgb(255, 255, 255)
-    Private color2 As Color = Color.FromArgb(241, 242, 244)
+    Private color1 As Color = FillColor1
+    Private color2 As Color = FillColor2
 
     Public Sub New()
         MyBase.New()
