@@ -329,8 +329,7 @@ Namespace Mapx
         ''' <remarks></remarks>
         Public Function IsContainsPoint(ByVal p As MMapPoint, ByVal distance As Single) As Boolean
             For Each line In MMSubLineListValue.Values
-                Dim isOn As Boolean = IsPointInLine(p, line)
-                If isOn Then Return True
+                If IsPointInLine(p, line) Then Return True
                 Dim myDistance As Double = GetPointToLineDistance(p, line)
                 If myDistance <= distance Then
                     Return True
@@ -364,8 +363,7 @@ Namespace Mapx
             End If
             Dim dbList As New List(Of Double)()
             For Each line In regionLines
-                Dim isOn As Boolean = IsPointInLine(p, line)
-                If isOn Then
+                If IsPointInLine(p, line) Then
                     Return 0
                 End If
                 Dim myDistance As Double = GetPointToLineDistance(p, line)
@@ -387,8 +385,7 @@ Namespace Mapx
             End If
             Dim dbList As New List(Of Double)()
             For Each line In MMSubLineListValue.Values
-                Dim isOn As Boolean = IsPointInLine(p, line)
-                If isOn Then
+                If IsPointInLine(p, line) Then
                     Return 0
                 End If
                 Dim myDistance As Double = GetPointToLineDistance(p, line)
@@ -527,8 +524,7 @@ Namespace Mapx
                 With Me
                     .infoName = mystr(strloc)
                     strloc = strloc + 1
-                    Dim myPoint As String = mystr(strloc)
-                    .points = myPoint
+                    .points = mystr(strloc)
                     strloc = strloc + 1
 
                     If mystr.Length > strloc + 1 Then
