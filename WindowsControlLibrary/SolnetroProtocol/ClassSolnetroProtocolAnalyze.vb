@@ -2025,9 +2025,9 @@ Namespace SolnetroProtocol
                     wdStr = 0
                 End If
 
-                Dim jdStrF1 As Single = wdStr
-                deg_wd = jdStrF1 \ 100
-                minnum_wd = jdStrF1 - (deg_wd * 100)
+                Dim wdStrF1 As Single = wdStr
+                deg_wd = wdStrF1 \ 100
+                minnum_wd = wdStrF1 - (deg_wd * 100)
                 lat = deg_wd + minnum_wd / 60
 
                 Dim jdstr1 As Single = jdStr
@@ -2035,7 +2035,7 @@ Namespace SolnetroProtocol
                 minnum_jd = jdstr1 - (deg_jd * 100)
                 lng = deg_jd + minnum_jd / 60
 
-                jdStrF1 = Nothing
+                wdStrF1 = Nothing
                 deg_wd = Nothing
                 minnum_wd = Nothing
                 jdstr1 = Nothing
