@@ -151,24 +151,24 @@ Public Class ClassTaxiNetCallServer
             Dim ua As UdpClientStateObject = sender
             Dim remoteIp As String = ua.RemoteIp
             Dim remotePort As Integer = ua.RemotePort
-            Dim serialNo As Integer = 2
-            Dim sn As UInt16 = GetShortFromByteArray(entirePacket, serialNo)
-            serialNo += 2
-            Dim cmd As EnumAppUdpCmd = entirePacket(serialNo)
-            serialNo += 1
-            Dim cuserType As EnumClientUserType = entirePacket(serialNo)
-            serialNo += 1
-            Dim deviceType As EnumAccessDeviceType = entirePacket(serialNo)
-            serialNo += 1
-            Dim tidLen As Byte = entirePacket(serialNo)
-            serialNo += 1
-            Dim tid As String = System.Text.ASCIIEncoding.ASCII.GetString(entirePacket, serialNo, tidLen)
-            serialNo += tidLen
+            Dim offset As Integer = 2
+            Dim sn As UInt16 = GetShortFromByteArray(entirePacket, offset)
+            offset += 2
+            Dim cmd As EnumAppUdpCmd = entirePacket(offset)
+            offset += 1
+            Dim cuserType As EnumClientUserType = entirePacket(offset)
+            offset += 1
+            Dim deviceType As EnumAccessDeviceType = entirePacket(offset)
+            offset += 1
+            Dim tidLen As Byte = entirePacket(offset)
+            offset += 1
+            Dim tid As String = System.Text.ASCIIEncoding.ASCII.GetString(entirePacket, offset, tidLen)
+            offset += tidLen
             Dim vehicleSn As Integer = -1
             Dim vi As ClassVehicleInfo = vehicleInfoManager.GetVehicleInfoByTid(tid, _databaseStr, False, False, -1)
             If Not vi Is Nothing Then vehicleSn = vi.Vsn
-            Dim entirePacketLen As UInt16 = GetShortFromByteArray(entirePacket, serialNo)
-            serialNo += 2
+            Dim entirePacketLen As UInt16 = GetShortFromByteArray(entirePacket, offset)
+            offset += 2
 
             Dim al() As Byte = ModulePacket.ConvertShortToArray(sn)
             Dim aub As New ClassAppCommBasic With {.cmd = cmd, .cuserType = cuserType, _
@@ -178,7 +178,7 @@ Public Class ClassTaxiNetCallServer
             Select Case cmd
                 Case EnumAppUdpCmd.上传定位信息
                     '做位置查询
-                    Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
+                    Dim pos As ClassSendMsg = BatchPosition(offset, tid, entirePacket, remoteIp, remotePort)
                     RaiseEvent RecPosition(sender, pos, aub, "", EnumDataTransType.无, vehicleSn)
                     Select Case deviceType
                         Case EnumAccessDeviceType.兆能汽车_实电话, EnumAccessDeviceType.兆能汽车_虚电话
@@ -196,61 +196,61 @@ Public Class ClassTaxiNetCallServer
 
                     SendCommandAckToTer(EnumAppUdpCmd.上传定位信息应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
                 Case EnumAppUdpCmd.上传定位信息到分组
-                    Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
+                    Dim pos As ClassSendMsg = BatchPosition(offset, tid, entirePacket, remoteIp, remotePort)
 
                     SendCommandAckToTer(EnumAppUdpCmd.上传定位信息到分组应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
-                    Dim sendBytesCount As Byte = entirePacket(serialNo)
-                    serialNo += 1
-                    Dim sendTid As String = GetStringFromByteArray(entirePacket, sendBytesCount, serialNo)
+                    Dim sendBytesCount As Byte = entirePacket(offset)
+                    offset += 1
+                    Dim sendTid As String = GetStringFromByteArray(entirePacket, sendBytesCount, offset)
                     '转发定位数据
                     RaiseEvent RecPosition(sender, pos, aub, sendTid, EnumDataTransType.转发给分组, vehicleSn)
 
                 Case EnumAppUdpCmd.上传定位信息到用户
-                    Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
+                    Dim pos As ClassSendMsg = BatchPosition(offset, tid, entirePacket, remoteIp, remotePort)
 
-                    Dim sendBytesCount As Byte = entirePacket(serialNo)
-                    serialNo += 1
-                    Dim sendTid As String = GetStringFromByteArray(entirePacket, sendBytesCount, serialNo)
+                    Dim sendBytesCount As Byte = entirePacket(offset)
+                    offset += 1
+                    Dim sendTid As String = GetStringFromByteArray(entirePacket, sendBytesCount, offset)
                     '转发定位数据
                     RaiseEvent RecPosition(sender, pos, aub, sendTid, EnumDataTransType.转发给用户, vehicleSn)
                     SendCommandAckToTer(EnumAppUdpCmd.上传定位信息到用户应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
                 Case EnumAppUdpCmd.上传多媒体信息
-                    Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
-                    Dim mt As EnumMultiMediaType = entirePacket(serialNo)
-                    serialNo += 1
-                    Dim pathlen As Byte = entirePacket(serialNo)
-                    serialNo += 1
-                    Dim path As String = GetStringFromByteArray(entirePacket, pathlen, serialNo)
+                    Dim pos As ClassSendMsg = BatchPosition(offset, tid, entirePacket, remoteIp, remotePort)
+                    Dim mt As EnumMultiMediaType = entirePacket(offset)
+                    offset += 1
+                    Dim pathlen As Byte = entirePacket(offset)
+                    offset += 1
+                    Dim path As String = GetStringFromByteArray(entirePacket, pathlen, offset)
                     '上传多媒体信息 事件传递
                     RaiseEvent RecMultimedia(Me, pos, path, mt, aub)
 
                 Case EnumAppUdpCmd.上传多媒体信息到分组
-                    Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
-                    Dim mt As EnumMultiMediaType = entirePacket(serialNo)
-                    serialNo += 1
-                    Dim pathlen As Byte = entirePacket(serialNo)
-                    serialNo += 1
-                    Dim path As String = GetStringFromByteArray(entirePacket, pathlen, serialNo)
+                    Dim pos As ClassSendMsg = BatchPosition(offset, tid, entirePacket, remoteIp, remotePort)
+                    Dim mt As EnumMultiMediaType = entirePacket(offset)
+                    offset += 1
+                    Dim pathlen As Byte = entirePacket(offset)
+                    offset += 1
+                    Dim path As String = GetStringFromByteArray(entirePacket, pathlen, offset)
 
-                    serialNo += pathlen
-                    Dim groupTidLen As Byte = entirePacket(serialNo)
-                    serialNo += 1
-                    Dim grouptid As String = GetStringFromByteArray(entirePacket, groupTidLen, serialNo)
+                    offset += pathlen
+                    Dim groupTidLen As Byte = entirePacket(offset)
+                    offset += 1
+                    Dim grouptid As String = GetStringFromByteArray(entirePacket, groupTidLen, offset)
                     '上传多媒体信息到分组信息 事件传递
                     RaiseEvent RecMultimediaGroup(Me, pos, path, mt, grouptid, aub, tid)
                     SendCommandMultiMediaAckToTer(EnumAppUdpCmd.上传多媒体信息到分组应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn, path)
                 Case EnumAppUdpCmd.上传多媒体信息到用户
-                    Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
-                    Dim mt As EnumMultiMediaType = entirePacket(serialNo)
-                    serialNo += 1
-                    Dim pathlen As Byte = entirePacket(serialNo)
-                    serialNo += 1
-                    Dim path As String = GetStringFromByteArray(entirePacket, pathlen, serialNo)
+                    Dim pos As ClassSendMsg = BatchPosition(offset, tid, entirePacket, remoteIp, remotePort)
+                    Dim mt As EnumMultiMediaType = entirePacket(offset)
+                    offset += 1
+                    Dim pathlen As Byte = entirePacket(offset)
+                    offset += 1
+                    Dim path As String = GetStringFromByteArray(entirePacket, pathlen, offset)
 
-                    serialNo += pathlen
-                    Dim groupTidLen As Byte = entirePacket(serialNo)
-                    serialNo += 1
-                    Dim grouptid As String = GetStringFromByteArray(entirePacket, groupTidLen, serialNo)
+                    offset += pathlen
+                    Dim groupTidLen As Byte = entirePacket(offset)
+                    offset += 1
+                    Dim grouptid As String = GetStringFromByteArray(entirePacket, groupTidLen, offset)
                     '上传多媒体信息到用户信息 事件传递
                     RaiseEvent RecMultimediaUser(Me, pos, path, mt, grouptid, aub, tid)
                 Case EnumAppUdpCmd.终端登录
@@ -262,57 +262,57 @@ Public Class ClassTaxiNetCallServer
                 , EnumAppUdpCmd.司机回报_拒绝叫车 _
                 , EnumAppUdpCmd.通知乘客司机身份及车辆信息应答
 
-                    Dim ackSerialNo As UInt16 = GetShortFromByteArray(entirePacket, serialNo)
+                    Dim ackSerialNo As UInt16 = GetShortFromByteArray(entirePacket, offset)
                     RaiseEvent RecClientAck(Me, cmd, ackSerialNo, aub)
                 Case EnumAppUdpCmd.乘客叫车
 
                     Try
                         Dim cm As New ClassTaxiCallMsg
-                        Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
+                        Dim pos As ClassSendMsg = BatchPosition(offset, tid, entirePacket, remoteIp, remotePort)
                         '剩下是callInfo的信息
-                        Dim callInfo(entirePacket.Length - serialNo - 3 - 3 - 1) As Byte
-                        Array.Copy(entirePacket, serialNo, callInfo, 0, callInfo.Length)
+                        Dim callInfo(entirePacket.Length - offset - 3 - 3 - 1) As Byte
+                        Array.Copy(entirePacket, offset, callInfo, 0, callInfo.Length)
                         '起始地坐标
                         With cm
-                            .depLng = GetBCDStr(entirePacket, 4, serialNo) / 100000
-                            serialNo += 4
-                            .depLat = GetBCDStr(entirePacket, 4, serialNo) / 100000
-                            serialNo += 4
-                            Dim l As Byte = entirePacket(serialNo)
-                            serialNo += 1
-                            .depAddr = GetStringFromByteArray(entirePacket, l, serialNo)
-                            serialNo += l
+                            .depLng = GetBCDStr(entirePacket, 4, offset) / 100000
+                            offset += 4
+                            .depLat = GetBCDStr(entirePacket, 4, offset) / 100000
+                            offset += 4
+                            Dim l As Byte = entirePacket(offset)
+                            offset += 1
+                            .depAddr = GetStringFromByteArray(entirePacket, l, offset)
+                            offset += l
                             '目的地坐标
-                            .destLng = GetBCDStr(entirePacket, 4, serialNo) / 100000
-                            serialNo += 4
+                            .destLng = GetBCDStr(entirePacket, 4, offset) / 100000
+                            offset += 4
 
-                            .destLat = GetBCDStr(entirePacket, 4, serialNo) / 100000
-                            serialNo += 4
-                            l = entirePacket(serialNo)
-                            serialNo += 1
-                            .destAddr = GetStringFromByteArray(entirePacket, l, serialNo)
-                            serialNo += l
-                            .personCount = entirePacket(serialNo)
-                            serialNo += 1
-                            .callType = entirePacket(serialNo)
-                            serialNo += 1
-                            .yuYueDate = GetDateFromBCDStr(entirePacket, serialNo)
-                            serialNo += 7
-                            .xiaoFei = entirePacket(serialNo)
-                            serialNo += 1
-                            .navDistance = GetBCDStr(entirePacket, 3, serialNo) / 100
+                            .destLat = GetBCDStr(entirePacket, 4, offset) / 100000
+                            offset += 4
+                            l = entirePacket(offset)
+                            offset += 1
+                            .destAddr = GetStringFromByteArray(entirePacket, l, offset)
+                            offset += l
+                            .personCount = entirePacket(offset)
+                            offset += 1
+                            .callType = entirePacket(offset)
+                            offset += 1
+                            .yuYueDate = GetDateFromBCDStr(entirePacket, offset)
+                            offset += 7
+                            .xiaoFei = entirePacket(offset)
+                            offset += 1
+                            .navDistance = GetBCDStr(entirePacket, 3, offset) / 100
                             .callPhone = tid
-                            serialNo += 3
+                            offset += 3
 
-                            l = entirePacket(serialNo)
-                            serialNo += 1
+                            l = entirePacket(offset)
+                            offset += 1
                             .callLng = pos.MyRecLongtitude
                             .callLat = pos.MyRecLatitude
                             .callSrc = deviceType
                             Dim asi(callInfo.Length - l - 1 - 1) As Byte
                             Array.Copy(callInfo, 0, asi, 0, asi.Length)
                             callInfo = asi
-                            .companyID = GetStringFromByteArray(entirePacket, l, serialNo)
+                            .companyID = GetStringFromByteArray(entirePacket, l, offset)
 
                             '首先判断该叫车消息是否在黑名单列表
                             Dim tcpb As ClassTaxiCallPhoneBlack = CType(blackPhoneHash.Item(.callPhone), ClassTaxiCallPhoneBlack)
@@ -385,8 +385,8 @@ Public Class ClassTaxiNetCallServer
                     End Try
                 Case EnumAppUdpCmd.司机抢单
                     Try
-                        Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
-                        Dim callIndex As UShort = GetShortFromByteArray(entirePacket, serialNo)
+                        Dim pos As ClassSendMsg = BatchPosition(offset, tid, entirePacket, remoteIp, remotePort)
+                        Dim callIndex As UShort = GetShortFromByteArray(entirePacket, offset)
                         Dim auu As ClassTaxiCallUserinfo = taxiCallUserManager.GetDriverInfoByPhone(pos.MyTerminalID)
                         If auu Is Nothing Then
                             My.Application.Log.WriteEntry(String.Format("收到司机抢单，但没有找到司机的注册信息，tid:{0},callIndex:{1},deviceType:{2}, cuserType:{3}", pos.MyTerminalID, callIndex, deviceType, cuserType))
@@ -465,8 +465,8 @@ Public Class ClassTaxiNetCallServer
                         My.Application.Log.WriteException(ex, TraceEventType.Critical, "司机抢单:" & ex.StackTrace)
                     End Try
                 Case EnumAppUdpCmd.司机确认接到乘客
-                    Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
-                    Dim callIndex As UShort = GetShortFromByteArray(entirePacket, serialNo)
+                    Dim pos As ClassSendMsg = BatchPosition(offset, tid, entirePacket, remoteIp, remotePort)
+                    Dim callIndex As UShort = GetShortFromByteArray(entirePacket, offset)
                     Try
                         Dim auu As ClassTaxiCallUserinfo = taxiCallUserManager.GetDriverInfoByPhone(tid)
                         If Not auu Is Nothing Then
@@ -484,11 +484,11 @@ Public Class ClassTaxiNetCallServer
 
                 Case EnumAppUdpCmd.司机确认订单结束
                     Try
-                        Dim pos As ClassSendMsg = BatchPosition(serialNo, tid, entirePacket, remoteIp, remotePort)
-                        Dim callIndex As UShort = GetShortFromByteArray(entirePacket, serialNo)
+                        Dim pos As ClassSendMsg = BatchPosition(offset, tid, entirePacket, remoteIp, remotePort)
+                        Dim callIndex As UShort = GetShortFromByteArray(entirePacket, offset)
 
-                        serialNo += 2
-                        Dim payMode As EnumTaxiPayMode = entirePacket(serialNo)
+                        offset += 2
+                        Dim payMode As EnumTaxiPayMode = entirePacket(offset)
                         Dim auu As ClassTaxiCallUserinfo = taxiCallUserManager.GetDriverInfoByPhone(tid)
                         If auu Is Nothing Then
                             My.Application.Log.WriteEntry(String.Format("{0}未找到对应的注册信息,cmd:{1}", tid, cmd))
@@ -601,20 +601,20 @@ Public Class ClassTaxiNetCallServer
                 , EnumAppUdpCmd.通知司机抢单结果 _
                 , EnumAppUdpCmd.通知订单已取消 _
                 , EnumAppUdpCmd.通知乘客订单结束并提示付款
-                    Dim ackSerialNo As UInt16 = GetShortFromByteArray(entirePacket, serialNo)
+                    Dim ackSerialNo As UInt16 = GetShortFromByteArray(entirePacket, offset)
                     RaiseEvent RecClientAck(Me, cmd, ackSerialNo, aub)
                 Case EnumAppUdpCmd.临时分组变化
-                    Dim oprState As EnumDatabaseOprState = entirePacket(serialNo)
-                    serialNo += 1
-                    Dim oprManLen As Byte = entirePacket(serialNo)
-                    serialNo += 1
-                    Dim oprMan As String = GetStringFromByteArray(entirePacket, oprManLen, serialNo)
-                    serialNo += oprManLen
-                    Dim tempGroupID As Integer = GetInt32FromByteArray(entirePacket, serialNo)
-                    serialNo += 4
-                    Dim tempGroupNameLen As Byte = entirePacket(serialNo)
-                    serialNo += 1
-                    Dim tempGroupName As String = GetStringFromByteArray(entirePacket, tempGroupNameLen, serialNo)
+                    Dim oprState As EnumDatabaseOprState = entirePacket(offset)
+                    offset += 1
+                    Dim oprManLen As Byte = entirePacket(offset)
+                    offset += 1
+                    Dim oprMan As String = GetStringFromByteArray(entirePacket, oprManLen, offset)
+                    offset += oprManLen
+                    Dim tempGroupID As Integer = GetInt32FromByteArray(entirePacket, offset)
+                    offset += 4
+                    Dim tempGroupNameLen As Byte = entirePacket(offset)
+                    offset += 1
+                    Dim tempGroupName As String = GetStringFromByteArray(entirePacket, tempGroupNameLen, offset)
                     '枢纽修改了临时分组信息，广播此通知到所有分组内的用户。
                     Dim tvs As List(Of ClassVehicleInfo) = tempGroupIngManager.GetVehicleListByGroupID(_databaseStr, tempGroupID)
                     If Not tvs Is Nothing Then
@@ -632,17 +632,17 @@ Public Class ClassTaxiNetCallServer
                     SendCommandAckToTer(EnumAppUdpCmd.临时分组变化通知应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
                 Case EnumAppUdpCmd.用户评价
                     Try
-                        Dim callIndex As UShort = GetShortFromByteArray(entirePacket, serialNo)
-                        serialNo += 2
-                        Dim pingJia As EnumPingJiaQi = entirePacket(serialNo)
-                        serialNo += 1
-                        Dim pjNrLen As Byte = entirePacket(serialNo)
-                        serialNo += 1
-                        Dim pjNr As String = GetStringFromByteArray(entirePacket, pjNrLen, serialNo)
-                        serialNo += pjNrLen
-                        Dim companyIDLen As Byte = entirePacket(serialNo)
-                        serialNo += 1
-                        Dim companyID As String = GetStringFromByteArray(entirePacket, companyIDLen, serialNo)
+                        Dim callIndex As UShort = GetShortFromByteArray(entirePacket, offset)
+                        offset += 2
+                        Dim pingJia As EnumPingJiaQi = entirePacket(offset)
+                        offset += 1
+                        Dim pjNrLen As Byte = entirePacket(offset)
+                        offset += 1
+                        Dim pjNr As String = GetStringFromByteArray(entirePacket, pjNrLen, offset)
+                        offset += pjNrLen
+                        Dim companyIDLen As Byte = entirePacket(offset)
+                        offset += 1
+                        Dim companyID As String = GetStringFromByteArray(entirePacket, companyIDLen, offset)
                         My.Application.Log.WriteEntry(String.Format("callIndex:{0}, pingJia:{1}, pingJiaContent:{2}, companyID:{3},tidImei:{4}", callIndex, pingJia, pjNr, companyID, tid))
 
                         Dim auc As ClassAndroidUdpCompany = companyManager.GetAndroidUdpComany(companyID)
@@ -677,9 +677,9 @@ Public Class ClassTaxiNetCallServer
                     End Try
                 Case EnumAppUdpCmd.司机取消叫车
                     Try
-                        Dim callIndex As UShort = GetShortFromByteArray(entirePacket, serialNo)
-                        serialNo += 2
-                        Dim cancelReason As EnumCancelReason = entirePacket(serialNo)
+                        Dim callIndex As UShort = GetShortFromByteArray(entirePacket, offset)
+                        offset += 2
+                        Dim cancelReason As EnumCancelReason = entirePacket(offset)
                         Dim auu As ClassTaxiCallUserinfo = taxiCallUserManager.GetDriverInfoByPhone(tid)
                         If auu Is Nothing Then
                             My.Application.Log.WriteEntry(String.Format("司机取消叫车，但没有找到司机的注册信息，tid:{0},callIndex:{1},deviceType:{2}, cuserType:{3}", tid, callIndex, deviceType, cuserType))
@@ -724,13 +724,13 @@ Public Class ClassTaxiNetCallServer
                     End Try
                 Case EnumAppUdpCmd.乘客取消叫车
                     Try
-                        Dim callIndex As UShort = GetShortFromByteArray(entirePacket, serialNo)
-                        serialNo += 2
-                        Dim cancelReason As EnumCancelReason = entirePacket(serialNo)
-                        serialNo += 1
-                        Dim phoneNumLen As Byte = entirePacket(serialNo)
-                        serialNo += 1
-                        Dim companyid As String = GetStringFromByteArray(entirePacket, phoneNumLen, serialNo)
+                        Dim callIndex As UShort = GetShortFromByteArray(entirePacket, offset)
+                        offset += 2
+                        Dim cancelReason As EnumCancelReason = entirePacket(offset)
+                        offset += 1
+                        Dim phoneNumLen As Byte = entirePacket(offset)
+                        offset += 1
+                        Dim companyid As String = GetStringFromByteArray(entirePacket, phoneNumLen, offset)
                         Dim auc As ClassAndroidUdpCompany = companyManager.GetAndroidUdpComany(companyid)
                         Dim callHash As ClassAndroidUdpClientCallMsg = auc.GetCallHash(callIndex)
                         If Not callHash Is Nothing AndAlso callHash.callPhone <> tid Then
@@ -772,19 +772,19 @@ Public Class ClassTaxiNetCallServer
                     End Try
                 Case EnumAppUdpCmd.数据转发
                     Try
-                        Dim transEntireData(entirePacket.Length - serialNo - 3 - 1) As Byte
-                        Array.Copy(entirePacket, serialNo, transEntireData, 0, transEntireData.Length)
-                        Dim dataTransType As EnumDataTransType = entirePacket(serialNo)
-                        serialNo += 1
-                        Dim dstObjIdLen As Byte = entirePacket(serialNo)
-                        serialNo += 1
-                        Dim dstObjId As String = GetStringFromByteArrayAscii(entirePacket, dstObjIdLen, serialNo)
-                        serialNo += dstObjIdLen
+                        Dim transEntireData(entirePacket.Length - offset - 3 - 1) As Byte
+                        Array.Copy(entirePacket, offset, transEntireData, 0, transEntireData.Length)
+                        Dim dataTransType As EnumDataTransType = entirePacket(offset)
+                        offset += 1
+                        Dim dstObjIdLen As Byte = entirePacket(offset)
+                        offset += 1
+                        Dim dstObjId As String = GetStringFromByteArrayAscii(entirePacket, dstObjIdLen, offset)
+                        offset += dstObjIdLen
 
-                        Dim transLen As UInt16 = GetShortFromByteArray(entirePacket, serialNo)
-                        serialNo += 2
+                        Dim transLen As UInt16 = GetShortFromByteArray(entirePacket, offset)
+                        offset += 2
                         Dim transData(transLen - 1) As Byte
-                        Array.Copy(entirePacket, serialNo, transData, 0, transLen)
+                        Array.Copy(entirePacket, offset, transData, 0, transLen)
 
                         RaiseEvent RecDataTrans(Me, dataTransType, dstObjId, transData, transEntireData, deviceType, cuserType)
                         SendCommandAckToTer(EnumAppUdpCmd.数据转发应答, remoteIp, remotePort, tid, deviceType, cuserType, EnumTaxiCallAckResult.已应答_成功确认, sn)
@@ -887,48 +887,48 @@ Public Class ClassTaxiNetCallServer
         End Try
     End Sub
     Function GetPassengerOnCarAckBytes(ByVal callINdex As UInt16, ByVal ackSerialNo As UInt16) As Byte()
-        Dim serialNo As Integer
+        Dim offset As Integer
         Dim ackContent(3) As Byte
-        serialNo = 0
+        offset = 0
         Dim tempBytes As Byte() = ConvertShortToArray(ackSerialNo)
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
         tempBytes = ConvertShortToArray(callINdex)
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
         GetPassengerOnCarAckBytes = ackContent
     End Function
     Function GetDDOverAckBytes(ByVal callINdex As UInt16, ByVal ackSerialNo As UInt16, ByVal distance As Decimal, ByVal fee As Decimal) As Byte()
-        Dim serialNo As Integer
+        Dim offset As Integer
         Dim ackContent(9) As Byte
-        serialNo = 0
+        offset = 0
         Dim tempBytes As Byte() = ConvertShortToArray(ackSerialNo)
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
         tempBytes = ConvertShortToArray(callINdex)
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
         tempBytes = GetBCDArray(Int(distance * 100), 6, "GetDDOverAckBytes")
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
         tempBytes = GetBCDArray(Int(fee * 100), 6, "GetDDOverAckBytes1")
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
         GetDDOverAckBytes = ackContent
     End Function
     Function GetDDOverAckBytes(ByVal callINdex As UInt16, ByVal distance As Decimal, ByVal fee As Decimal) As Byte()
-        Dim serialNo As Integer
+        Dim offset As Integer
         Dim ackContent(7) As Byte
-        serialNo = 0
+        offset = 0
         Dim tempBytes As Byte() = ConvertShortToArray(callINdex)
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
         tempBytes = GetBCDArray(Int(distance * 100), 6, "GetDDOverAckBytes")
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
         tempBytes = GetBCDArray(Int(fee * 100), 6, "GetDDOverAckBytes1")
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
         GetDDOverAckBytes = ackContent
     End Function
     Function GetNormalAckBytes(ByVal serialNO As UInt16, ByVal ackResult As EnumTaxiCallAckResult) As Byte()
@@ -942,44 +942,44 @@ Public Class ClassTaxiNetCallServer
         GetNormalAckBytes = ackContent
     End Function
     Function GetQiangDanAckToOther(ByVal callINdex As UInt16, ByVal ackResult As EnumTaxiCallAckResult) As Byte()
-        Dim serialNo As Integer
+        Dim offset As Integer
         Dim ackContent(2) As Byte
-        serialNo = 0
+        offset = 0
         Dim tempBytes As Byte() = ConvertShortToArray(callINdex)
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
-        ackContent(serialNo) = ackResult
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
+        ackContent(offset) = ackResult
         GetQiangDanAckToOther = ackContent
     End Function
     Function GetQiangDanDriverAckBytes(ByVal qdResult As EnumTaxiCallAckResult, ByVal callIndex As UInt16, ByVal akcSerialNo As UInt16, ByVal passengerTid As String, ByVal passengerDepartLng As Decimal, passengerDepartLat As Decimal, ByVal passengerPhone As String) As Byte()
-        Dim serialNo As Integer
+        Dim offset As Integer
         Dim passengerTidBytes() As Byte = System.Text.ASCIIEncoding.ASCII.GetBytes(passengerTid)
         Dim passengerPhoneBytes() As Byte = System.Text.ASCIIEncoding.ASCII.GetBytes(passengerPhone)
-        serialNo = 0
+        offset = 0
         Dim ackContent((2 + 4) _
                        + passengerTidBytes.Length + 4 + 4 _
                        + 1 + passengerPhoneBytes.Length - 1) As Byte
         Dim tempBytes As Byte() = ConvertShortToArray(akcSerialNo)
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
-        ackContent(serialNo) = qdResult
-        serialNo += 1
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
+        ackContent(offset) = qdResult
+        offset += 1
         tempBytes = ConvertShortToArray(callIndex)
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
-        ackContent(serialNo) = passengerTidBytes.Length
-        serialNo += 1
-        Array.Copy(passengerTidBytes, 0, ackContent, serialNo, passengerTidBytes.Length)
-        serialNo += passengerTidBytes.Length
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
+        ackContent(offset) = passengerTidBytes.Length
+        offset += 1
+        Array.Copy(passengerTidBytes, 0, ackContent, offset, passengerTidBytes.Length)
+        offset += passengerTidBytes.Length
         tempBytes = GetBCDArray(Int(passengerDepartLng * 100000.0), 8, "GetQiangDanDriverAckBytes")
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
         tempBytes = GetBCDArray(Int(passengerDepartLat * 100000.0), 8, "GetQiangDanDriverAckBytes1")
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
-        ackContent(serialNo) = passengerPhoneBytes.Length
-        serialNo += 1
-        Array.Copy(passengerPhoneBytes, 0, ackContent, serialNo, passengerPhoneBytes.Length)
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
+        ackContent(offset) = passengerPhoneBytes.Length
+        offset += 1
+        Array.Copy(passengerPhoneBytes, 0, ackContent, offset, passengerPhoneBytes.Length)
         GetQiangDanDriverAckBytes = ackContent
     End Function
     ''' <summary>
@@ -993,30 +993,30 @@ Public Class ClassTaxiNetCallServer
         Dim ackVnoBytes() As Byte = ConvertStringToArray(ackVno)
         Dim driverTidBytes() As Byte = ConvertStringToArray(driverTid)
         Dim driverPhoneBytes() As Byte = ConvertStringToArray(driverPhone)
-        Dim serialNo As Integer
+        Dim offset As Integer
         Dim ackContent(3 + ackVnoBytes.Length + 1 + driverTidBytes.Length + 4 + 4 + 1 + driverPhoneBytes.Length - 1) As Byte
-        serialNo = 0
+        offset = 0
 
         Dim tempBytes As Byte() = ConvertShortToArray(callIndex)
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
-        ackContent(serialNo) = ackVnoBytes.Length
-        serialNo += 1
-        Array.Copy(ackVnoBytes, 0, ackContent, serialNo, ackVnoBytes.Length)
-        serialNo += ackVnoBytes.Length
-        ackContent(serialNo) = driverTidBytes.Length
-        serialNo += 1
-        Array.Copy(driverTidBytes, 0, ackContent, serialNo, driverTidBytes.Length)
-        serialNo += driverTidBytes.Length
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
+        ackContent(offset) = ackVnoBytes.Length
+        offset += 1
+        Array.Copy(ackVnoBytes, 0, ackContent, offset, ackVnoBytes.Length)
+        offset += ackVnoBytes.Length
+        ackContent(offset) = driverTidBytes.Length
+        offset += 1
+        Array.Copy(driverTidBytes, 0, ackContent, offset, driverTidBytes.Length)
+        offset += driverTidBytes.Length
         tempBytes = GetBCDArray(Int(driverSm.MyRecLongtitude * 100000.0), 8, "")
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
         tempBytes = GetBCDArray(Int(driverSm.MyRecLatitude * 100000.0), 8, "")
-        Array.Copy(tempBytes, 0, ackContent, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
-        ackContent(serialNo) = driverPhoneBytes.Length
-        serialNo += 1
-        Array.Copy(driverPhoneBytes, 0, ackContent, serialNo, driverPhoneBytes.Length)
+        Array.Copy(tempBytes, 0, ackContent, offset, tempBytes.Length)
+        offset += tempBytes.Length
+        ackContent(offset) = driverPhoneBytes.Length
+        offset += 1
+        Array.Copy(driverPhoneBytes, 0, ackContent, offset, driverPhoneBytes.Length)
         GetCallResultACKBytes = ackContent
     End Function
     Sub SendTransData(ByVal tid As String, ByVal deviceType As EnumAccessDeviceType, ByVal userType As EnumClientUserType, ByVal transEntireData As Byte())
@@ -1051,39 +1051,39 @@ Public Class ClassTaxiNetCallServer
 
     Function GetSendMsgBytes(ByVal content As String) As Byte()
         Dim cb() As Byte = ConvertStringToArray(content)
-        Dim serialNo As Integer
+        Dim offset As Integer
         Dim contentToCar(2 + cb.Length - 1) As Byte
-        serialNo = 0
+        offset = 0
         Dim tempBytes() As Byte = ConvertShortToArray(cb.Length)
-        Array.Copy(tempBytes, 0, contentToCar, serialNo, tempBytes.Length)
-        serialNo += tempBytes.Length
-        Array.Copy(cb, 0, contentToCar, serialNo, cb.Length)
+        Array.Copy(tempBytes, 0, contentToCar, offset, tempBytes.Length)
+        offset += tempBytes.Length
+        Array.Copy(cb, 0, contentToCar, offset, cb.Length)
         GetSendMsgBytes = contentToCar
     End Function
     Function GetPassengerVoiceCallMsgBytes(ByVal phone As String, ByVal depAddr As String, ByVal destAddr As String) As Byte()
         Dim depBytes() As Byte = ConvertStringToArray(depAddr)
         Dim destBytes() As Byte = ConvertStringToArray(destAddr)
         Dim phoneBytes() As Byte = ConvertStringToArray(phone)
-        Dim serialNo As Integer
+        Dim offset As Integer
         Dim contentToCar(2 + phoneBytes.Length + 2 + depBytes.Length + 2 + destBytes.Length - 1) As Byte
-        serialNo = 0
+        offset = 0
         Dim tempbytes() As Byte = ConvertShortToArray(phoneBytes.Length)
-        Array.Copy(tempbytes, 0, contentToCar, serialNo, tempbytes.Length)
-        serialNo += tempbytes.Length
-        Array.Copy(phoneBytes, 0, contentToCar, serialNo, phoneBytes.Length)
-        serialNo += phoneBytes.Length
+        Array.Copy(tempbytes, 0, contentToCar, offset, tempbytes.Length)
+        offset += tempbytes.Length
+        Array.Copy(phoneBytes, 0, contentToCar, offset, phoneBytes.Length)
+        offset += phoneBytes.Length
 
         tempbytes = ConvertShortToArray(depBytes.Length)
-        Array.Copy(tempbytes, 0, contentToCar, serialNo, tempbytes.Length)
-        serialNo += tempbytes.Length
-        Array.Copy(depBytes, 0, contentToCar, serialNo, depBytes.Length)
-        serialNo += depBytes.Length
+        Array.Copy(tempbytes, 0, contentToCar, offset, tempbytes.Length)
+        offset += tempbytes.Length
+        Array.Copy(depBytes, 0, contentToCar, offset, depBytes.Length)
+        offset += depBytes.Length
 
         tempbytes = ConvertShortToArray(destBytes.Length)
-        Array.Copy(tempbytes, 0, contentToCar, serialNo, tempbytes.Length)
-        serialNo += tempbytes.Length
-        Array.Copy(destBytes, 0, contentToCar, serialNo, destBytes.Length)
-        serialNo += destBytes.Length
+        Array.Copy(tempbytes, 0, contentToCar, offset, tempbytes.Length)
+        offset += tempbytes.Length
+        Array.Copy(destBytes, 0, contentToCar, offset, destBytes.Length)
+        offset += destBytes.Length
         GetPassengerVoiceCallMsgBytes = contentToCar
     End Function
 
@@ -1128,40 +1128,40 @@ Public Class ClassTaxiNetCallServer
         End If
     End Sub
     Function Escape(ByVal tid As String, ByVal content() As Byte, ByVal cmd As EnumAppUdpCmd, ByVal deviceType As EnumAccessDeviceType, ByVal userType As EnumClientUserType, ByRef sendSerialNo As UInt16) As Byte()
-        Dim serialNo As Integer
+        Dim offset As Integer
         Dim tidBytes() As Byte = System.Text.ASCIIEncoding.ASCII.GetBytes(tid)
 
         Dim sendData(5 + tidBytes.Length + 2 + 1 + 2 + content.Length + 1 + 2 - 1) As Byte
-        serialNo = 0
+        offset = 0
 
         Dim serialNoBytes() As Byte = {}
-        Array.Copy(headBytes, 0, sendData, serialNo, headBytes.Length)
-        serialNo += headBytes.Length
+        Array.Copy(headBytes, 0, sendData, offset, headBytes.Length)
+        offset += headBytes.Length
 
 
         sendSerialNo = GetSerialNo()
         serialNoBytes = ConvertShortToArray(sendSerialNo)
-        Array.Copy(serialNoBytes, 0, sendData, serialNo, serialNoBytes.Length)
-        serialNo += serialNoBytes.Length
+        Array.Copy(serialNoBytes, 0, sendData, offset, serialNoBytes.Length)
+        offset += serialNoBytes.Length
 
-        sendData(serialNo) = cmd
-        serialNo += 1
-        sendData(serialNo) = userType
-        serialNo += 1
-        sendData(serialNo) = deviceType
-        serialNo += 1
-        sendData(serialNo) = tidBytes.Length
-        serialNo += 1
-        Array.Copy(tidBytes, 0, sendData, serialNo, tidBytes.Length)
-        serialNo += tidBytes.Length
+        sendData(offset) = cmd
+        offset += 1
+        sendData(offset) = userType
+        offset += 1
+        sendData(offset) = deviceType
+        offset += 1
+        sendData(offset) = tidBytes.Length
+        offset += 1
+        Array.Copy(tidBytes, 0, sendData, offset, tidBytes.Length)
+        offset += tidBytes.Length
 
         serialNoBytes = ConvertShortToArray(content.Length)
-        Array.Copy(serialNoBytes, 0, sendData, serialNo, serialNoBytes.Length)
-        serialNo += serialNoBytes.Length
-        Array.Copy(content, 0, sendData, serialNo, content.Length)
-        serialNo += content.Length
-        serialNo += 1
-        Array.Copy(endBytes, 0, sendData, serialNo, endBytes.Length)
+        Array.Copy(serialNoBytes, 0, sendData, offset, serialNoBytes.Length)
+        offset += serialNoBytes.Length
+        Array.Copy(content, 0, sendData, offset, content.Length)
+        offset += content.Length
+        offset += 1
+        Array.Copy(endBytes, 0, sendData, offset, endBytes.Length)
         Escape = sendData
     End Function
     '发送多媒体信息文件名应答
@@ -1169,15 +1169,15 @@ Public Class ClassTaxiNetCallServer
         Try
             Dim dirBytes() As Byte = ConvertStringToArray(multiMediaDir)
             Dim content(3 + dirBytes.Length + 1 + 1 - 1) As Byte
-            Dim serialNo As Integer = 0
+            Dim offset As Integer = 0
             Dim contentSerialData() As Byte = ConvertShortToArray(ackSerialNo)
-            Array.Copy(contentSerialData, 0, content, serialNo, contentSerialData.Length)
-            serialNo += contentSerialData.Length
-            content(serialNo) = result
-            serialNo += 1
-            content(serialNo) = dirBytes.Length
-            serialNo += 1
-            Array.Copy(dirBytes, 0, content, serialNo, dirBytes.Length)
+            Array.Copy(contentSerialData, 0, content, offset, contentSerialData.Length)
+            offset += contentSerialData.Length
+            content(offset) = result
+            offset += 1
+            content(offset) = dirBytes.Length
+            offset += 1
+            Array.Copy(dirBytes, 0, content, offset, dirBytes.Length)
             Dim sendSerialNo As UInt16
             Dim sendBytes() As Byte = Escape(tid, content, cmd, clientType, userType, sendSerialNo)
             RaiseEvent NeedSendToTerminal(sendBytes, ip, port, sendBytes)
@@ -1190,19 +1190,19 @@ Public Class ClassTaxiNetCallServer
         Try
             Dim failReasonBytes() As Byte = ConvertStringToArray(failReason)
             Dim content(3 + 2 + 1 + failReasonBytes.Length - 1) As Byte
-            Dim serialNo As Integer = 0
+            Dim offset As Integer = 0
             Dim contentSerialData() As Byte = ConvertShortToArray(ackSerialNo)
-            Array.Copy(contentSerialData, 0, content, serialNo, contentSerialData.Length)
-            serialNo += contentSerialData.Length
-            content(serialNo) = result
-            serialNo += 1
+            Array.Copy(contentSerialData, 0, content, offset, contentSerialData.Length)
+            offset += contentSerialData.Length
+            content(offset) = result
+            offset += 1
             contentSerialData = ConvertShortToArray(callIndex)
-            Array.Copy(contentSerialData, 0, content, serialNo, contentSerialData.Length)
+            Array.Copy(contentSerialData, 0, content, offset, contentSerialData.Length)
 
-            serialNo += contentSerialData.Length
-            content(serialNo) = failReasonBytes.Length
-            serialNo += 1
-            Array.Copy(failReasonBytes, 0, content, serialNo, failReasonBytes.Length)
+            offset += contentSerialData.Length
+            content(offset) = failReasonBytes.Length
+            offset += 1
+            Array.Copy(failReasonBytes, 0, content, offset, failReasonBytes.Length)
             Dim sendSerialNo As UInt16
             Dim sendBytes() As Byte = Escape(tid, content, cmd, clientType, userType, sendSerialNo)
             RaiseEvent NeedSendToTerminal(sendBytes, ip, port, sendBytes)
@@ -1228,19 +1228,19 @@ Public Class ClassTaxiNetCallServer
             Dim oprManBytes() As Byte = ConvertStringToArray(oprMan)
             Dim tempGroupNameBytes() As Byte = ConvertStringToArray(tempGroupName)
             Dim content(2 + oprManBytes.Length + 4 + 1 + tempGroupNameBytes.Length - 1) As Byte
-            Dim serialNo As Integer = 0
-            content(serialNo) = oprState
-            serialNo += 1
-            content(serialNo) = oprManBytes.Length
-            serialNo += 1
-            Array.Copy(oprManBytes, 0, content, serialNo, oprManBytes.Length)
-            serialNo += oprManBytes.Length
+            Dim offset As Integer = 0
+            content(offset) = oprState
+            offset += 1
+            content(offset) = oprManBytes.Length
+            offset += 1
+            Array.Copy(oprManBytes, 0, content, offset, oprManBytes.Length)
+            offset += oprManBytes.Length
             Dim tempGroupIdBytes() As Byte = ConvertInt32ToArray(tempGroupId)
-            Array.Copy(tempGroupIdBytes, 0, content, serialNo, tempGroupIdBytes.Length)
-            serialNo += tempGroupIdBytes.Length
-            content(serialNo) = tempGroupNameBytes.Length
-            serialNo += 1
-            Array.Copy(tempGroupNameBytes, 0, content, serialNo, tempGroupNameBytes.Length)
+            Array.Copy(tempGroupIdBytes, 0, content, offset, tempGroupIdBytes.Length)
+            offset += tempGroupIdBytes.Length
+            content(offset) = tempGroupNameBytes.Length
+            offset += 1
+            Array.Copy(tempGroupNameBytes, 0, content, offset, tempGroupNameBytes.Length)
             Dim sendSerialNo As UInt16
             Dim sendBytes() As Byte = Escape(tid, content, EnumAppUdpCmd.临时分组变化通知, clientType, userType, sendSerialNo)
             RaiseEvent NeedSendToTerminal(sendBytes, ip, port, sendBytes)
@@ -1251,11 +1251,11 @@ Public Class ClassTaxiNetCallServer
     Sub SendCommandAckToTer(ByVal cmd As EnumAppUdpCmd, ByVal ip As String, ByVal port As Integer, ByVal tid As String, ByVal clientType As EnumAccessDeviceType, ByVal userType As EnumClientUserType, ByVal result As EnumTaxiCallAckResult, ByVal ackSerialNo As UInt16)
         Try
             Dim content(2) As Byte
-            Dim serialNo As Integer = 0
+            Dim offset As Integer = 0
             Dim contentSerialData() As Byte = ConvertShortToArray(ackSerialNo)
-            Array.Copy(contentSerialData, 0, content, serialNo, contentSerialData.Length)
-            serialNo += contentSerialData.Length
-            content(serialNo) = result
+            Array.Copy(contentSerialData, 0, content, offset, contentSerialData.Length)
+            offset += contentSerialData.Length
+            content(offset) = result
             Dim sendSerialNo As UInt16
             Dim sendBytes() As Byte = Escape(tid, content, cmd, clientType, userType, sendSerialNo)
             RaiseEvent NeedSendToTerminal(sendBytes, ip, port, sendBytes)
@@ -1302,18 +1302,18 @@ Public Class ClassTaxiNetCallServer
         Try
             Dim failReasonBytes() As Byte = ConvertStringToArray(failReason)
             Dim content(3 + 2 + 1 + failReasonBytes.Length - 1) As Byte
-            Dim serialNo As Integer = 0
+            Dim offset As Integer = 0
             Dim contentSerialData() As Byte = ConvertShortToArray(ackSerialNo)
-            Array.Copy(contentSerialData, 0, content, serialNo, contentSerialData.Length)
-            serialNo += contentSerialData.Length
-            content(serialNo) = result
-            serialNo += 1
+            Array.Copy(contentSerialData, 0, content, offset, contentSerialData.Length)
+            offset += contentSerialData.Length
+            content(offset) = result
+            offset += 1
             contentSerialData = ConvertShortToArray(callIndex)
-            Array.Copy(contentSerialData, 0, content, serialNo, contentSerialData.Length)
-            serialNo += contentSerialData.Length
-            content(serialNo) = failReasonBytes.Length
-            serialNo += 1
-            Array.Copy(failReasonBytes, 0, content, serialNo, failReasonBytes.Length)
+            Array.Copy(contentSerialData, 0, content, offset, contentSerialData.Length)
+            offset += contentSerialData.Length
+            content(offset) = failReasonBytes.Length
+            offset += 1
+            Array.Copy(failReasonBytes, 0, content, offset, failReasonBytes.Length)
             SendCommandToTerDirect(cmd, content, tid, clientType, userType)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "SendCommandCallMsgAckToTer")
