@@ -11,10 +11,9 @@ Namespace Voice
     End Sub
 
     Public Overrides Function ToString() As String
-        Dim value As ClassTaxiVoiceSendCacheBase = Me
         ' BitConverter.ToString prints the bytes as dash-separated hex pairs, such as "0A-1B", and
         ' throws if SendBytes is Nothing.
-        Return String.Format("msgId:{0},ba:{1},st:{2},tid:{3}", value.MsgID, BitConverter.ToString(value.SendBytes), value.SendTime, Me.Tid)
+        Return String.Format("msgId:{0},ba:{1},st:{2},tid:{3}", Me.MsgID, BitConverter.ToString(Me.SendBytes), Me.SendTime, Me.Tid)
     End Function
 
     Private sendBytesValue() As Byte
