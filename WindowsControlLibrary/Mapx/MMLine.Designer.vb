@@ -479,18 +479,16 @@ Namespace Mapx
         ''' <remarks></remarks>
         Public Function ToStringRoadPointsForTrans() As String
             Try
-                Dim th As MMLine = Me
-
                 Dim roadpoints As String = String.Empty
-                Dim mapxpoints() As MMapPoint = th.GetPts
+                Dim mapxpoints() As MMapPoint = Me.GetPts
                 For Each onepoint In mapxpoints
                     roadpoints = roadpoints & onepoint.X.ToString("f5") & "//" & onepoint.Y.ToString("f5") & "*"
                 Next
                 roadpoints = RemoveSamePoints(roadpoints)
 
-                Return th.infoName & "," & If(mapxpoints.Length > 0, roadpoints, th.points) & "," & th.csn & "," & _
-                    ConvertBooleanToByte(th.isVisible) & "," & th.lineColor.ToArgb & "," & th.sn & "," & th.lineType & "," & th.lineWidth & "," & _
-                    CInt(th.infoType) & "," & ConvertBooleanToByte(th.IsShowAll) & "," & th.DisplayContent
+                Return Me.infoName & "," & If(mapxpoints.Length > 0, roadpoints, Me.points) & "," & Me.csn & "," & _
+                    ConvertBooleanToByte(Me.isVisible) & "," & Me.lineColor.ToArgb & "," & Me.sn & "," & Me.lineType & "," & Me.lineWidth & "," & _
+                    CInt(Me.infoType) & "," & ConvertBooleanToByte(Me.IsShowAll) & "," & Me.DisplayContent
             Catch ex As Exception
             End Try
             Return String.Empty
