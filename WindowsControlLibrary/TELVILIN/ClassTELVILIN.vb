@@ -53,9 +53,9 @@ Public Class ClassTELVILIN
             Dim counter As Integer
             Dim magicCommand As EnumMagicCommand
             Select Case result
-                Case 1
+                Case EnumErrorCode.成功
                     magicCommand = EnumMagicCommand.成功响应包
-                Case 0
+                Case EnumErrorCode.查询失败
                     magicCommand = EnumMagicCommand.失败响应包
             End Select
             ReDim respAckPacket(11)
