@@ -239,15 +239,15 @@ Public Class ClassCAR_BIZ_DONEManager
             Using cmd As New SqlCommand(sqlstr, sqlConn)
                 cmd.Parameters.AddWithValue("@ORG_NAME", Trim(orgName))
                 Using rd As SqlDataReader = cmd.ExecuteReader()
-                    Dim foo As ClassCAR_BIZ_DONE
+                    Dim item As ClassCAR_BIZ_DONE
                     ' An empty result gives an empty list, while Nothing signals a failure;
                     ' callers can tell the two apart.
                     Dim list As List(Of ClassCAR_BIZ_DONE) = New List(Of ClassCAR_BIZ_DONE)
                     While rd.Read
-                        foo = GetClassFromReader(rd)
+                        item = GetClassFromReader(rd)
                         ' Rows that fail to map are dropped silently, so the count can be lower
                         ' than the number of matching rows.
-                        If foo IsNot Nothing Then list.Add(foo)
+                        If item IsNot Nothing Then list.Add(item)
                     End While
                     Return list
                 End Using
@@ -281,11 +281,11 @@ Public Class ClassCAR_BIZ_DONEManager
             Using cmd As New SqlCommand(sqlstr, sqlConn)
                 cmd.Parameters.AddWithValue("@ORG_CODE", Trim(orgCode))
                 Using rd As SqlDataReader = cmd.ExecuteReader()
-                    Dim foo As ClassCAR_BIZ_DONE
+                    Dim item As ClassCAR_BIZ_DONE
                     Dim list As List(Of ClassCAR_BIZ_DONE) = New List(Of ClassCAR_BIZ_DONE)
                     While rd.Read
-                        foo = GetClassFromReader(rd)
-                        If foo IsNot Nothing Then list.Add(foo)
+                        item = GetClassFromReader(rd)
+                        If item IsNot Nothing Then list.Add(item)
                     End While
                     Return list
                 End Using
@@ -317,11 +317,11 @@ Public Class ClassCAR_BIZ_DONEManager
                 cmd.Parameters.AddWithValue("@ORG_CODE", Trim(orgCode))
                 cmd.Parameters.AddWithValue("@APPLY_SUBJECT", Trim(APPLY_SUBJECT))
                 Using rd As SqlDataReader = cmd.ExecuteReader()
-                    Dim foo As ClassCAR_BIZ_DONE
+                    Dim item As ClassCAR_BIZ_DONE
                     Dim list As List(Of ClassCAR_BIZ_DONE) = New List(Of ClassCAR_BIZ_DONE)
                     While rd.Read
-                        foo = GetClassFromReader(rd)
-                        If foo IsNot Nothing Then list.Add(foo)
+                        item = GetClassFromReader(rd)
+                        If item IsNot Nothing Then list.Add(item)
                     End While
                     Return list
                 End Using
