@@ -121,53 +121,53 @@
     Public Function Add(sm As ClassSendMsg, lastSm As ClassSendMsg, Optional i As Integer = 0) As Boolean
         Try
 
-            Dim ex2 As ClassSendMsg
-            ' The tables store ex2. sm itself only receives the two duration fields set below.
-            ex2 = sm.Clone
+            Dim smCopy As ClassSendMsg
+            ' The tables store smCopy. sm itself only receives the two duration fields set below.
+            smCopy = sm.Clone
             Try
                 '存储每个车当天最新状态，用于点火时间计算
-                If Not todayFirstSmHash.ContainsKey(ex2.MyTerminalID) Then
+                If Not todayFirstSmHash.ContainsKey(smCopy.MyTerminalID) Then
                     ' The first record seen for a terminal becomes its start of day.
-                    todayFirstSmHash.Add(ex2.MyTerminalID, ex2)
+                    todayFirstSmHash.Add(smCopy.MyTerminalID, smCopy)
                 Else '表示已经存在。则判断是否跨越密度
-                    Dim lastFirstSm As ClassSendMsg = todayFirstSmHash.Item(ex2.MyTerminalID)
+                    Dim lastFirstSm As ClassSendMsg = todayFirstSmHash.Item(smCopy.MyTerminalID)
                     If lastSm IsNot Nothing Then
                         ' A zero distance after a larger one takes the previous distance, and this
                         ' record becomes the day start.
-                        If ex2.Distance = 0 And (ex2.Distance < lastSm.Distance) Then
-                            ex2.Distance = lastSm.Distance
-                            todayFirstSmHash.Item(ex2.MyTerminalID) = ex2
+                        If smCopy.Distance = 0 And (smCopy.Distance < lastSm.Distance) Then
+                            smCopy.Distance = lastSm.Distance
+                            todayFirstSmHash.Item(smCopy.MyTerminalID) = smCopy
                         End If
                     End If
                     ' The whole date is compared. A new record becomes the day start when its day
                     ' differs from the stored one.
-                    If lastFirstSm.MyRecDate.Date <> ex2.MyRecDate.Date Then
+                    If lastFirstSm.MyRecDate.Date <> smCopy.MyRecDate.Date Then
                         '更新定位
-                        todayFirstSmHash.Item(ex2.MyTerminalID) = ex2
+                        todayFirstSmHash.Item(smCopy.MyTerminalID) = smCopy
                     End If
                 End If
 
             Catch ex As Exception
-                My.Application.Log.WriteException(ex, TraceEventType.Critical, "ACCReport_Add3:" & ex.StackTrace & " sm:" & ex2.ToString)
+                My.Application.Log.WriteException(ex, TraceEventType.Critical, "ACCReport_Add3:" & ex.StackTrace & " sm:" & smCopy.ToString)
             End Try
 
-            ' On a terminal's first record tmpSmState is ex2 itself, so the same-state branch runs
+            ' On a terminal's first record tmpSmState is smCopy itself, so the same-state branch runs
             ' with a duration of 0 seconds.
-            If Not lastStateHash.ContainsKey(ex2.MyTerminalID) Then
-                lastStateHash.Add(ex2.MyTerminalID, ex2)
+            If Not lastStateHash.ContainsKey(smCopy.MyTerminalID) Then
+                lastStateHash.Add(smCopy.MyTerminalID, smCopy)
             End If
-            Dim tmpSmState As ClassSendMsg = lastStateHash.Item(ex2.MyTerminalID)
+            Dim tmpSmState As ClassSendMsg = lastStateHash.Item(smCopy.MyTerminalID)
             Try
                 ' The anchor in lastStateHash is not moved here, so CurAccStateTime grows with
                 ' each record. A change at 08:00:00 and a record at 08:05:30 give 330.
-                If tmpSmState.IsPowerOn = ex2.IsPowerOn Then
+                If tmpSmState.IsPowerOn = smCopy.IsPowerOn Then
                     '熄火状态不变
                     Try
-                        ' DateDiff counts second boundaries crossed and is negative when ex2 is
+                        ' DateDiff counts second boundaries crossed and is negative when smCopy is
                         ' older than the anchor.
-                        Dim sec As Double = DateDiff(DateInterval.Second, tmpSmState.MyRecDate, ex2.MyRecDate)
-                        ex2.CurAccStateTime = sec
-                        ex2.LastAccStateTime = tmpSmState.LastAccStateTime
+                        Dim sec As Double = DateDiff(DateInterval.Second, tmpSmState.MyRecDate, smCopy.MyRecDate)
+                        smCopy.CurAccStateTime = sec
+                        smCopy.LastAccStateTime = tmpSmState.LastAccStateTime
 
                         sm.CurAccStateTime = sec
                         sm.LastAccStateTime = tmpSmState.LastAccStateTime
@@ -179,28 +179,28 @@
                     Try
                         ' This is the duration of the state being left, measured from the record
                         ' that started it.
-                        ex2.LastAccStateTime = DateDiff(DateInterval.Second, tmpSmState.MyRecDate, ex2.MyRecDate)
-                        ex2.CurAccStateTime = 0
+                        smCopy.LastAccStateTime = DateDiff(DateInterval.Second, tmpSmState.MyRecDate, smCopy.MyRecDate)
+                        smCopy.CurAccStateTime = 0
                         '解决持续时间上报问题（上一状态停留时间总为0）
-                        tmpSmState.LastAccStateTime = ex2.LastAccStateTime
+                        tmpSmState.LastAccStateTime = smCopy.LastAccStateTime
                         '计算点火熄火统计次数
                         If tmpSmState.IsPowerOn = EnumIsPowerOn.点火 Then
                             ' The event is named after the state that just ended: leaving
                             ' ignition-on raises ACC_PowerOn.
-                            ex2.AccPowerOnCount = tmpSmState.AccPowerOnCount + 1
-                            ACC_PowerOn_Event(tmpSmState, ex2, i)
+                            smCopy.AccPowerOnCount = tmpSmState.AccPowerOnCount + 1
+                            ACC_PowerOn_Event(tmpSmState, smCopy, i)
                         Else
                             ' Any earlier state other than ignition-on, unknown included, is
                             ' handled as an ending ignition-off.
-                            ex2.AccPowerOffCount = tmpSmState.AccPowerOffCount + 1
-                            ACC_PowerOff_Event(tmpSmState, ex2, i)
+                            smCopy.AccPowerOffCount = tmpSmState.AccPowerOffCount + 1
+                            ACC_PowerOff_Event(tmpSmState, smCopy, i)
                         End If
                         '更新停留时间的最近一个状态
-                        lastStateHash.Item(ex2.MyTerminalID) = ex2
+                        lastStateHash.Item(smCopy.MyTerminalID) = smCopy
 
 
                         sm.CurAccStateTime = 0
-                        sm.LastAccStateTime = ex2.LastAccStateTime
+                        sm.LastAccStateTime = smCopy.LastAccStateTime
                     Catch ex As Exception
                         My.Application.Log.WriteException(ex, TraceEventType.Critical, "ACCReport_Add22:" & ex.StackTrace & " sm:" & sm.ToString)
                     End Try
