@@ -505,14 +505,14 @@
                         ' Hashtable.Item returns Nothing for an absent key, and the checks below
                         ' handle that case.
                         tmpPreSm = lastHash.Item(termID)
-                        Dim tmplastStateHash As ClassSendMsg = lastStateHash.Item(termID)
-                        If (tmplastStateHash IsNot Nothing) And (tmpPreSm IsNot Nothing) Then
+                        Dim lastStateSm As ClassSendMsg = lastStateHash.Item(termID)
+                        If (lastStateSm IsNot Nothing) And (tmpPreSm IsNot Nothing) Then
                             ' Both records take the counts of the last state-change record, so the
                             ' report carries current totals.
-                            tmpCurSm.AccPowerOffCount = tmplastStateHash.AccPowerOffCount
-                            tmpPreSm.AccPowerOffCount = tmplastStateHash.AccPowerOffCount
-                            tmpCurSm.AccPowerOnCount = tmplastStateHash.AccPowerOnCount
-                            tmpPreSm.AccPowerOnCount = tmplastStateHash.AccPowerOnCount
+                            tmpCurSm.AccPowerOffCount = lastStateSm.AccPowerOffCount
+                            tmpPreSm.AccPowerOffCount = lastStateSm.AccPowerOffCount
+                            tmpCurSm.AccPowerOnCount = lastStateSm.AccPowerOnCount
+                            tmpPreSm.AccPowerOnCount = lastStateSm.AccPowerOnCount
                         End If
                         If tmpPreSm IsNot Nothing Then
                             '昨天有定位，当天有第一个定位
