@@ -27,8 +27,7 @@ Public Class ClassAddr
     ''' </summary>
     Public ReadOnly Property XY As KeyValuePair(Of Decimal, Decimal)
         Get
-            Dim ss = New KeyValuePair(Of Decimal, Decimal)(X, Y)
-            Return ss
+            Return New KeyValuePair(Of Decimal, Decimal)(X, Y)
         End Get
     End Property
 

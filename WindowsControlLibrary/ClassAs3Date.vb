@@ -239,8 +239,7 @@ Imports Newtonsoft.Json
     ''' </summary>
     Public Function ToDate() As DateTime
         With Me
-            Dim date1 As New DateTime(.fullYear, .month, ._date, .hours, .minutes, .seconds)
-            Return date1
+            Return New DateTime(.fullYear, .month, ._date, .hours, .minutes, .seconds)
         End With
     End Function
 

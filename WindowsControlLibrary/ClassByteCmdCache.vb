@@ -108,8 +108,7 @@ Public Class ClassByteCmdCache
             With Me.sendCmdCache
                 If .ContainsKey(terminalid) Then
                     Dim lhQue As LhCmdQueue = CType(Me.sendCmdCache(terminalid), LhCmdQueue)
-                    Dim tmp As Byte() = lhQue.GetFirstCmd()
-                    Return tmp
+                    Return lhQue.GetFirstCmd()
                 End If
             End With
 

@@ -745,8 +745,7 @@ Public Class ClassDriverManager
                     .Parameters.AddWithValue("@DriverICCard", DriverICCard)
                     Using r As SqlClient.SqlDataReader = .ExecuteReader
                         While r.Read
-                            Dim d As ClassDriver = GetClassDriverFromReader(r, False, False)
-                            Return d
+                            Return GetClassDriverFromReader(r, False, False)
                         End While
                     End Using
                 End With
@@ -778,8 +777,7 @@ Public Class ClassDriverManager
                 cmd.Parameters.AddWithValue("@DriverName", Trim(driverName))
                 Using r As SqlClient.SqlDataReader = cmd.ExecuteReader
                     While r.Read
-                        Dim d As ClassDriver = GetClassDriverFromReader(r, False, False)
-                        Return d
+                        Return GetClassDriverFromReader(r, False, False)
 
                     End While
                 End Using
@@ -811,8 +809,7 @@ Public Class ClassDriverManager
                 cmd.Parameters.AddWithValue("@Other", Trim(driverName))
                 Using r As SqlClient.SqlDataReader = cmd.ExecuteReader
                     While r.Read
-                        Dim d As ClassDriver = GetClassDriverFromReader(r, False, False)
-                        Return d
+                        Return GetClassDriverFromReader(r, False, False)
 
                     End While
                 End Using
@@ -883,8 +880,7 @@ Public Class ClassDriverManager
                 cmd.Parameters.AddWithValue("@DriverPhone", If(driverPhone, ""))
                 Using r As SqlClient.SqlDataReader = cmd.ExecuteReader
                     While r.Read
-                        Dim d As ClassDriver = GetClassDriverFromReader(r, False, False)
-                        Return d
+                        Return GetClassDriverFromReader(r, False, False)
                     End While
                 End Using
             End Using
@@ -912,8 +908,7 @@ Public Class ClassDriverManager
                     .Parameters.AddWithValue("@DriverID", driverID)
                     Using r As SqlClient.SqlDataReader = .ExecuteReader
                         While r.Read
-                            Dim d As ClassDriver = GetClassDriverFromReader(r, False, False)
-                            Return d
+                            Return GetClassDriverFromReader(r, False, False)
                         End While
                     End Using
                 End With

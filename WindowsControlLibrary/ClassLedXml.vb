@@ -349,8 +349,7 @@ Public Class ClassLedXml
 
     Public Function CreateNode(ByVal doc As XmlDocument, ByVal nodeName As String) As XmlNode
         Try
-            Dim nd As XmlNode = doc.CreateNode(XmlNodeType.Element, nodeName, "")
-            Return nd
+            Return doc.CreateNode(XmlNodeType.Element, nodeName, "")
         Catch ex As Exception
             myLog.WriteException(ex, TraceEventType.Critical, "CreateNode")
         End Try
