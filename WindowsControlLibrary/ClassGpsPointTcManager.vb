@@ -271,16 +271,16 @@ Public Class ClassGpsPointTcManager
                         ' timeout when TimeLimite is 1500. A TimeLimite of 0 or less never times
                         ' out.
                         Dim t As Integer = DateDiff(DateInterval.Second, tcb.StartSm.MyRecDate, tcb.EndSm.MyRecDate)
-                        Dim bastete As Boolean = False
+                        Dim isTimeOut As Boolean = False
                         If tcb.CurrentTc.TimeLimite > 0 Then
                             If t > tcb.CurrentTc.TimeLimite Then
-                                bastete = True
+                                isTimeOut = True
                             End If
                         End If
                         ' The log row is stamped with this machine's clock (Now), while the event
                         ' carries the fix's own MyRecDate.
-                        WriteGpsPointTcLog(dbstr, tcb.CurrentTc.VehicleNo, Now, EnumIsPointInRadius.在终点范围内, tcb.CurrentTc.EndPtName, t, bastete)
-                        RaiseEvent arrivalGpsPoint(sm, tcb.CurrentTc.VehicleNo, sm.MyRecDate, tcb.CurrentTc.EndPtName, t, bastete, sm.MyTerminalID)
+                        WriteGpsPointTcLog(dbstr, tcb.CurrentTc.VehicleNo, Now, EnumIsPointInRadius.在终点范围内, tcb.CurrentTc.EndPtName, t, isTimeOut)
+                        RaiseEvent arrivalGpsPoint(sm, tcb.CurrentTc.VehicleNo, sm.MyRecDate, tcb.CurrentTc.EndPtName, t, isTimeOut, sm.MyTerminalID)
 
                         ' The status stays at end, so further fixes in the end radius do not log a
                         ' second arrival.
