@@ -139,18 +139,18 @@ Public Class ClassRoadTransReport
         SingleLineTotalList.Clear()
 
         If Not (rtps Is Nothing) Then
-            Dim tmpCourtNameList = GetZonesNameList(rtps)
+            Dim tmpZonesNameList = GetZonesNameList(rtps)
 
-            Dim tmpCourtNameCount = GetZonesNameCount(tmpCourtNameList, rtps)
+            Dim tmpZonesNameCount = GetZonesNameCount(tmpZonesNameList, rtps)
 
             ' Sorts by visit count, highest first, so item 0 is the zone visited most often. Tied
             ' zones have no fixed order.
-            tmpCourtNameCount.Sort(Function(k1, k2) k2.ZIndexList.Count.CompareTo(k1.ZIndexList.Count))
+            tmpZonesNameCount.Sort(Function(k1, k2) k2.ZIndexList.Count.CompareTo(k1.ZIndexList.Count))
 
-            If Not tmpCourtNameCount.Count > 0 Then Exit Sub
+            If Not tmpZonesNameCount.Count > 0 Then Exit Sub
 
-            Dim tmpZonesName = tmpCourtNameCount(0).ZoneNAme
-            Dim tmpZonesIndexList = tmpCourtNameCount(0).ZIndexList '从0开始
+            Dim tmpZonesName = tmpZonesNameCount(0).ZoneNAme
+            Dim tmpZonesIndexList = tmpZonesNameCount(0).ZIndexList '从0开始
 
             ' Fewer than two visits to the busiest zone produce no trips, and the list stays
             ' empty.
