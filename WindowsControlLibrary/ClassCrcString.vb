@@ -66,8 +66,8 @@ Public Class ClassCrcSendString
                 Else
                     isNew = (CType(centerCrcList(TITCP.socketHandle), ClassCenterCrcStringManager).GetCrcCount = 0)
                 End If
-                Dim hash As ClassCenterCrcStringManager = centerCrcList(TITCP.socketHandle)
-                crcString = hash.Add(cmd, TITCP)
+                Dim crcManager As ClassCenterCrcStringManager = centerCrcList(TITCP.socketHandle)
+                crcString = crcManager.Add(cmd, TITCP)
             End SyncLock
             ' Only the first command for a handle with no entry, or with an empty queue, is sent at once. Later commands
             ' wait in the queue until Remove acknowledges the previous serial and sends the next
@@ -110,8 +110,8 @@ Public Class ClassCrcSendString
     Public Sub RemoveDisConnect(ByVal itcp As TITCP)
         Try
             If centerCrcList.ContainsKey(itcp.socketHandle) Then
-                Dim hash As ClassCenterCrcStringManager = centerCrcList(itcp.socketHandle)
-                hash.Clear()
+                Dim crcManager As ClassCenterCrcStringManager = centerCrcList(itcp.socketHandle)
+                crcManager.Clear()
                 centerCrcList.Remove(itcp.socketHandle)
             End If
         Catch ex As Exception
@@ -125,8 +125,8 @@ Public Class ClassCrcSendString
     Public Sub RemoveDisConnect(ByVal socketHandle As Integer)
         Try
             If centerCrcList.ContainsKey(socketHandle) Then
-                Dim hash As ClassCenterCrcStringManager = centerCrcList(socketHandle)
-                hash.Clear()
+                Dim crcManager As ClassCenterCrcStringManager = centerCrcList(socketHandle)
+                crcManager.Clear()
                 centerCrcList.Remove(socketHandle)
             End If
         Catch ex As Exception
