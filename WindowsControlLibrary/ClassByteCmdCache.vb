@@ -67,15 +67,15 @@ Public Class ClassByteCmdCache
     End Function
 
     Public Sub ReadMemFile()
-        Dim queensHash As Hashtable = ReadMemFile2Hashtable(Me.memFile)
+        Dim queuesHash As Hashtable = ReadMemFile2Hashtable(Me.memFile)
         ' If the read fails, the current table is kept, so commands already queued stay in
         ' memory.
-        If queensHash Is Nothing Then
+        If queuesHash Is Nothing Then
             My.Application.Log.WriteEntry("读取文件缓存失败")
             Return
         End If
         ' Replaces the whole table, so anything added before this call is dropped.
-        Me.sendCmdCache = queensHash
+        Me.sendCmdCache = queuesHash
 
     End Sub
 

@@ -87,8 +87,8 @@ Public Class ClassDataTransitManagerSingleServer
 
     Public Sub SendData(tid As String, smStr As String)
         Try
-            Dim needToQueen As Boolean = (_tcpClient Is Nothing OrElse _tcpClient.IsConnected = False)
-            If needToQueen = False Then
+            Dim needToQueue As Boolean = (_tcpClient Is Nothing OrElse _tcpClient.IsConnected = False)
+            If needToQueue = False Then
                 _tcpClient.Send(smStr)
             Else
                 '队列数据
