@@ -358,8 +358,8 @@ Public Class ClassAppCommServer
 
                 Case EnumAppUdpCmd.数据转发
                     Try
-                        Dim tamperEntirePacket(entirePacket.Length - i - 3 - 1) As Byte
-                        Array.Copy(entirePacket, i, tamperEntirePacket, 0, tamperEntirePacket.Length)
+                        Dim transEntireData(entirePacket.Length - i - 3 - 1) As Byte
+                        Array.Copy(entirePacket, i, transEntireData, 0, transEntireData.Length)
 
 
                         Dim datatransType As EnumDataTransType = entirePacket(i)
@@ -373,11 +373,11 @@ Public Class ClassAppCommServer
                         i += 2
 
 
-                        Dim tamperData(toutchuanLen - 1) As Byte
-                        Array.Copy(entirePacket, i, tamperData, 0, toutchuanLen)
+                        Dim transData(toutchuanLen - 1) As Byte
+                        Array.Copy(entirePacket, i, transData, 0, toutchuanLen)
 
 
-                        RaiseEvent RecDataTrans(Me, datatransType, dstObj, tamperData, tamperEntirePacket, clientType, userType)
+                        RaiseEvent RecDataTrans(Me, datatransType, dstObj, transData, transEntireData, clientType, userType)
                         SendCommandAckToTer(EnumAppUdpCmd.数据转发应答, ip, port, imei, clientType, userType, _
                                         EnumTaxiCallAckResult.已应答_成功确认, serialNo)
                     Catch ex As Exception
