@@ -285,11 +285,11 @@ Public Class ClassDriverManager
             Dim sqlstr As String = "SELECT Driver.*, Vehicle.TerminalID,Vehicle.VehicleNO,Vehicle.VehicleSN  FROM Driver INNER JOIN  DriverVehicle ON Driver.DriverID = DriverVehicle.DriverID INNER JOIN  Vehicle ON DriverVehicle.VehicleSN = Vehicle.VehicleSN"
             Using r As SqlClient.SqlDataReader = SqlGetReader(sqlConn, sqlstr, "GetAllDriverVehicleListFromVehicle")
                 Dim ret As New List(Of ClassDriver)
-                Dim dv As ClassDriver
+                Dim cd As ClassDriver
                 While r.Read
-                    dv = GetClassDriverFromReaderContainsTid(r)
-                    If Not dv Is Nothing Then
-                        ret.Add(dv)
+                    cd = GetClassDriverFromReaderContainsTid(r)
+                    If Not cd Is Nothing Then
+                        ret.Add(cd)
                     End If
                 End While
                 Return ret
