@@ -109,9 +109,9 @@ Public Class ClassDriverManager
                                 ' Removing any entry with the same DriverID before appending keeps
                                 ' one entry per driver per terminal; the re-added driver moves to
                                 ' the end of the name list.
-                                Dim id As Integer = IsContainsCDByDriverID(cd.DriverID, tmpList)
-                                If Not id = -1 Then
-                                    tmpList.RemoveAt(id)
+                                Dim index As Integer = IsContainsCDByDriverID(cd.DriverID, tmpList)
+                                If Not index = -1 Then
+                                    tmpList.RemoveAt(index)
                                 End If
                                 tmpList.Add(cd)
                                 driverListHash.Item(cd.terminalid) = tmpList
@@ -126,9 +126,9 @@ Public Class ClassDriverManager
                             ' so the table never keeps an empty list and the add paths create a
                             ' fresh one.
                             If Not tmpList Is Nothing AndAlso tmpList.Count > 0 Then
-                                Dim id As Integer = IsContainsCDByDriverID(cd.DriverID, tmpList)
-                                If Not id = -1 Then
-                                    tmpList.RemoveAt(id)
+                                Dim index As Integer = IsContainsCDByDriverID(cd.DriverID, tmpList)
+                                If Not index = -1 Then
+                                    tmpList.RemoveAt(index)
                                 End If
                                 If (tmpList.Count > 0) Then
                                     driverListHash.Item(cd.terminalid) = tmpList
@@ -344,12 +344,12 @@ Public Class ClassDriverManager
     ''' </summary>
     Public Function IsContainsCDByDriverID(ByVal cd As ClassDriver, ByVal tmpList As List(Of ClassDriver)) As Integer
         Try
-            Dim id As Integer = 0
+            Dim index As Integer = 0
             For Each c As ClassDriver In tmpList
                 If c.DriverID = cd.DriverID Then
-                    Return id
+                    Return index
                 End If
-                id = id + 1
+                index = index + 1
             Next
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "IsContainsCDByDriverID")
@@ -361,12 +361,12 @@ Public Class ClassDriverManager
     ''' </summary>
     Public Function IsContainsCDByDriverID(ByVal driverID As Integer, ByVal tmpList As List(Of ClassDriver)) As Integer
         Try
-            Dim id As Integer = 0
+            Dim index As Integer = 0
             For Each c As ClassDriver In tmpList
                 If c.DriverID = driverID Then
-                    Return id
+                    Return index
                 End If
-                id = id + 1
+                index = index + 1
             Next
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "IsContainsCDByDriverID")
