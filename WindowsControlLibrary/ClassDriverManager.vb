@@ -585,8 +585,7 @@ Public Class ClassDriverManager
                     .Parameters.Add("@rowCOunt", SqlDbType.Int)
                     .Parameters.Item("@rowCOunt").Direction = ParameterDirection.ReturnValue
                     .ExecuteNonQuery()
-                    Dim i As Integer = .Parameters.Item("@rowCOunt").Value
-                    Return i
+                    Return .Parameters.Item("@rowCOunt").Value
                 End With
             End Using
         Catch ex As Exception
