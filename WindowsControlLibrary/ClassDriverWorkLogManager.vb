@@ -307,8 +307,8 @@ Public Class ClassDriverWorkLogManager
             Using r As SqlDataReader = SqlGetReader(sqlConn, sql, "GetDriverWorkLogListByTid")
                 Dim ls = New List(Of ClassDriverWorkLog)
                 While r.Read()
-                    Dim net = GetDriverWorkLogFromReader(r, True, True, "GetDriverWorkLogListByTid")
-                    If net IsNot Nothing Then ls.Add(net)
+                    Dim wl = GetDriverWorkLogFromReader(r, True, True, "GetDriverWorkLogListByTid")
+                    If wl IsNot Nothing Then ls.Add(wl)
                 End While
                 Return ls
             End Using
@@ -343,8 +343,8 @@ Public Class ClassDriverWorkLogManager
             Using r As SqlDataReader = SqlGetReader(sqlConn, sql, "GetDriverWorkLogListByDriverName")
                 Dim ls = New List(Of ClassDriverWorkLog)
                 While r.Read()
-                    Dim net = GetDriverWorkLogFromReader(r, True, True, "GetDriverWorkLogListByDriverName")
-                    If net IsNot Nothing Then ls.Add(net)
+                    Dim wl = GetDriverWorkLogFromReader(r, True, True, "GetDriverWorkLogListByDriverName")
+                    If wl IsNot Nothing Then ls.Add(wl)
                 End While
                 Return ls
             End Using
@@ -377,8 +377,8 @@ Public Class ClassDriverWorkLogManager
             Using r As SqlDataReader = SqlGetReader(sqlConn, sql, "GetAllLastDriverWorkLogByWorkState")
                 Dim ls = New List(Of ClassDriverWorkLog)
                 While r.Read()
-                    Dim net = GetDriverWorkLogFromReader(r, False, False, "GetAllLastDriverWorkLogByWorkState")
-                    If net IsNot Nothing Then ls.Add(net)
+                    Dim wl = GetDriverWorkLogFromReader(r, False, False, "GetAllLastDriverWorkLogByWorkState")
+                    If wl IsNot Nothing Then ls.Add(wl)
                 End While
                 Return ls
             End Using
