@@ -532,8 +532,8 @@ Public Class ClassDriverWorkLogManager
                 "  and _Grouping.CenterSN=" & csn & " and "
             Dim sb As New StringBuilder
             sb.Append("(")
-            For Each getway In tidArr
-                sb.Append(" DriverWorkLog.terminalid='" & SqlText(getway) & "' or ")
+            For Each tid In tidArr
+                sb.Append(" DriverWorkLog.terminalid='" & SqlText(tid) & "' or ")
             Next
             ' The builder holds only "(" when no ids were added, so any length above 1 means at
             ' least one clause.
