@@ -73,13 +73,13 @@ Public Class ClassGalteVexLedManager
             Select Case command
                 ' Heartbeat: answered at once with 0x82 and content 0x01, and the connection is
                 ' kept in mainTcp.
-                Case 2 'led发送到服务器
-                    tcp.Send(EscapeBasic(&H82, tid, New Byte() {&H1}))
+                Case EnumGalteVexLed.HeartSpToSvr 'led发送到服务器
+                    tcp.Send(EscapeBasic(EnumGalteVexLed.HeartSvrToSp, tid, New Byte() {&H1}))
                     mainTcp = tcp
 
                 Case EnumGalteVexLed.LedDataSpToSvr
                     RaiseEvent RecLedDataSpToSvr(Me, content, tid)
-                Case &H5 '客户端请求区域信息
+                Case EnumGalteVexLed.RegionSpToSvr '客户端请求区域信息
                     Dim receivedRecord As Byte
                     Dim totalRecord As Byte
                     pt = 0
@@ -90,7 +90,7 @@ Public Class ClassGalteVexLedManager
                     ' needs both counter bytes, or the index error is logged and the request
                     ' dropped.
                     RaiseEvent RecRegionReq(tcp, tid, receivedRecord, totalRecord)
-                Case &H6 '客户端请求车辆信息
+                Case EnumGalteVexLed.vehicleSpToSvr '客户端请求车辆信息
                     Dim receivedRecord As Byte
                     Dim totalRecord As Byte
                     pt = 0
