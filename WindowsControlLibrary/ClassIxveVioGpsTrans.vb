@@ -433,7 +433,7 @@ Public Class ClassIxveVioGpsTrans
                         Case EnumKMHGPSCmdCmdPacket.车载台缓冲区复位
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             RaiseEvent recResetTerminalMemory(entirePacket, tid, itcp)
-                        Case 52
+                        Case EnumKMHGPSCmdCmdPacket.定距跟踪
                             Dim interval As Integer
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             index += 7
@@ -444,7 +444,7 @@ Public Class ClassIxveVioGpsTrans
                             index += 1
                             interval += data(index)
                             RaiseEvent recSetDistance(entirePacket, tid, interval, itcp)
-                        Case 51
+                        Case EnumKMHGPSCmdCmdPacket.定时跟踪
                             Dim interval As Integer
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             index += 7
@@ -453,14 +453,14 @@ Public Class ClassIxveVioGpsTrans
                             index += 1
                             interval += data(index)
                             RaiseEvent recSetInterval(entirePacket, tid, interval, itcp)
-                        Case 16
+                        Case EnumKMHGPSCmdCmdPacket.读模拟电压
                         Case EnumKMHGPSCmdCmdPacket.断油
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             RaiseEvent recBreakOil(entirePacket, tid, itcp)
                         Case EnumKMHGPSCmdCmdPacket.解除抢劫报警
                             tid = System.Text.Encoding.Default.GetString(data, index, 7)
                             RaiseEvent recRelieveAlarm(entirePacket, tid, itcp)
-                        ' VB Select Case does not fall through, so these empty cases and case 16
+                        ' VB Select Case does not fall through, so these empty cases and 读模拟电压
                         ' raise no event. Only 停止查询 itself reaches recStopPosition.
                         Case EnumKMHGPSCmdCmdPacket.连续追踪On
                         Case EnumKMHGPSCmdCmdPacket.连续追踪Off
