@@ -372,27 +372,27 @@ Public Class ClassIxveVioGpsTrans
                     ' decimal number, 2 angle, 3 speed, 4 longitude, 5 latitude, 6 date, 7
                     ' skipped, 8 terminal ID. The extension field after it is not read. A missing
                     ' field or a non-numeric status throws and is logged, and no event is raised.
-                    Dim lengths As String() = packetStr.Split(",")
+                    Dim fields As String() = packetStr.Split(",")
                     Dim sm As New ClassSendMsg
                     index = 0
                     index += 1 '包头
-                    Dim posStr As String = lengths(index)
+                    Dim posStr As String = fields(index)
                     Dim isOverSpeed As Boolean
                     Dim isEmergencyAlert As Boolean
                     GetStatusFromUinteger(sm, CUInt(posStr), isOverSpeed, isEmergencyAlert)
                     index += 1
-                    sm.MyRecAngel = lengths(index) '方向角
+                    sm.MyRecAngel = fields(index) '方向角
                     index += 1
-                    sm.MyRecSpeed = lengths(index) '速度
+                    sm.MyRecSpeed = fields(index) '速度
                     index += 1
-                    sm.MyRecLongtitude = lengths(index) '经度
+                    sm.MyRecLongtitude = fields(index) '经度
                     index += 1
-                    sm.MyRecLatitude = lengths(index) '纬度
+                    sm.MyRecLatitude = fields(index) '纬度
                     index += 1
-                    sm.MyRecDate = lengths(index) '日期
+                    sm.MyRecDate = fields(index) '日期
                     index += 1
                     index += 1
-                    sm.MyTerminalID = lengths(index)
+                    sm.MyTerminalID = fields(index)
                     index += 1
                     index += 1
                     ' Received positions are tagged as interval positions whatever the status bits
