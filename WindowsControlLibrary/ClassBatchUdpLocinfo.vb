@@ -121,7 +121,7 @@ Public Class ClassBatchUdpLocinfo
                         Dim locType As Byte = recBytes(index)
                         index += 1
 
-                        Dim lng As Integer = GetShortFromByteArray(recBytes, index)
+                        Dim mcc As Integer = GetShortFromByteArray(recBytes, index)
                         index += 2
                         Dim channel As Byte = recBytes(index)
                         index += 1
@@ -136,7 +136,7 @@ Public Class ClassBatchUdpLocinfo
                             .ILocCell = irbs
                             .ILocSub = irbs_sub
                             .LocOpr = EnumLocOpr.查询基站信息
-                            .MCC = lng
+                            .MCC = mcc
                         End With
                         ' The sender's ip and port go with the event so the handler can reply to
                         ' that terminal.
@@ -161,7 +161,7 @@ Public Class ClassBatchUdpLocinfo
             index += 2
             Dim lacCount As Byte = entirePacket(index)
             index += 1
-            Dim lng As UInt16 = GetShortFromByteArray(entirePacket, index)
+            Dim mcc As UInt16 = GetShortFromByteArray(entirePacket, index)
             index += 2
             Dim channel As EnumChinaTelcom = entirePacket(index)
             index += 1
@@ -190,7 +190,7 @@ Public Class ClassBatchUdpLocinfo
                     .Lat = lat
                     .Lng = lon
                     .LocOpr = EnumLocOpr.无
-                    .MCC = lng
+                    .MCC = mcc
                 End With
 
 
