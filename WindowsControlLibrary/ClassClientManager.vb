@@ -101,12 +101,12 @@ Public Class ClassClientManager
     ''' </summary>
     Public Sub Remove(ByVal csn As Integer)
         Try
-            Dim vi As ClassClient
+            Dim client As ClassClient
             SyncLock clientList.SyncRoot
                 If clientList.ContainsKey(csn) Then
-                    vi = DirectCast(clientList.Item(csn), ClassClient)
-                    If socketClientList.ContainsKey(vi.Itcp.socketHandle) Then
-                        socketClientList.Remove(vi.Itcp.socketHandle)
+                    client = DirectCast(clientList.Item(csn), ClassClient)
+                    If socketClientList.ContainsKey(client.Itcp.socketHandle) Then
+                        socketClientList.Remove(client.Itcp.socketHandle)
                     End If
                     clientList.Remove(csn)
                 End If
