@@ -52,7 +52,7 @@ Public Class ClassCR6061OilManager
             If Single.IsPositiveInfinity(oPercent) Then
                 oPercent = 0
             End If
-            Return CSng((oPercent))
+            Return oPercent
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "BatchOilCompute")
         End Try
