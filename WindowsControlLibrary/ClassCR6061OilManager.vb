@@ -77,22 +77,22 @@ Public Class ClassCR6061OilManager
                 Dim mySelectQuery As String = "SELECT Vehicle.TerminalID, ComOil.vsn, ComOil.comType, ComOil.fullOil, ComOil.oilBoxHeight, ComOil.oilSensorLen, " & _
                                                " ComOil.isRoll, ComOil.isEnable FROM  ComOil INNER JOIN Vehicle ON ComOil.vsn = Vehicle.VehicleSN" & _
                                                " and ComOil.isEnable='true'"
-                Dim mySqlClient As SqlClient.SqlDataReader = ModuleSql.SqlGetReader(sCN, mySelectQuery, "ReadOilTerminalConfig")
-                If mySqlClient Is Nothing Then Exit Sub
+                Dim reader As SqlClient.SqlDataReader = ModuleSql.SqlGetReader(sCN, mySelectQuery, "ReadOilTerminalConfig")
+                If reader Is Nothing Then Exit Sub
                 oilTerminalList.Clear()
-                While (mySqlClient.Read())
+                While (reader.Read())
                     ' A row that fails to convert is logged and skipped without stopping the rest.
                     Try
                         Dim ot As New ClassOilTerminal()
                         With ot
-                            .isOilEnable = ConvertByteToBoolean(CByte(mySqlClient("isEnable")))
-                            .isRoll = mySqlClient("isRoll")
-                            .fullOil = mySqlClient("fullOil")
-                            .oilBoxHeight = mySqlClient("oilBoxHeight")
-                            .sensorLen = mySqlClient("oilSensorLen")
-                            .comType = mySqlClient("comType")
-                            .tid = mySqlClient("TerminalID")
-                            .VSN = mySqlClient("vsn")
+                            .isOilEnable = ConvertByteToBoolean(CByte(reader("isEnable")))
+                            .isRoll = reader("isRoll")
+                            .fullOil = reader("fullOil")
+                            .oilBoxHeight = reader("oilBoxHeight")
+                            .sensorLen = reader("oilSensorLen")
+                            .comType = reader("comType")
+                            .tid = reader("TerminalID")
+                            .VSN = reader("vsn")
                         End With
                         ' Add throws on a repeated TerminalID, so that row is logged and skipped
                         ' and the first one is kept.
@@ -121,19 +121,19 @@ Public Class ClassCR6061OilManager
                 Dim mySelectQuery As String = "SELECT Vehicle.TerminalID, ComOil.vsn, ComOil.comType, ComOil.fullOil, ComOil.oilBoxHeight, ComOil.oilSensorLen, " & _
                                              "ComOil.isRoll ,ComOil.isEnable FROM  ComOil INNER JOIN Vehicle ON ComOil.vsn = Vehicle.VehicleSN" & _
                                              " where ComOil.isEnable='true' and  ComOil.vsn=" & vsn
-                Dim mySqlClient As SqlClient.SqlDataReader = ModuleSql.SqlGetReader(sCN, mySelectQuery, "ReadOilTerminalConfig")
-                While (mySqlClient.Read())
+                Dim reader As SqlClient.SqlDataReader = ModuleSql.SqlGetReader(sCN, mySelectQuery, "ReadOilTerminalConfig")
+                While (reader.Read())
                     Try
                         Dim ot As New ClassOilTerminal()
                         With ot
-                            .isOilEnable = ConvertByteToBoolean(CByte(mySqlClient("isEnable")))
-                            .isRoll = ConvertByteToBoolean(CByte(mySqlClient("isRoll")))
-                            .fullOil = CInt(mySqlClient("fullOil"))
-                            .oilBoxHeight = CSng(mySqlClient("oilBoxHeight"))
-                            .sensorLen = CSng(mySqlClient("oilSensorLen"))
-                            .comType = CInt(mySqlClient("comType"))
-                            .tid = CStr(mySqlClient("TerminalID"))
-                            .VSN = CInt(mySqlClient("vsn"))
+                            .isOilEnable = ConvertByteToBoolean(CByte(reader("isEnable")))
+                            .isRoll = ConvertByteToBoolean(CByte(reader("isRoll")))
+                            .fullOil = CInt(reader("fullOil"))
+                            .oilBoxHeight = CSng(reader("oilBoxHeight"))
+                            .sensorLen = CSng(reader("oilSensorLen"))
+                            .comType = CInt(reader("comType"))
+                            .tid = CStr(reader("TerminalID"))
+                            .VSN = CInt(reader("vsn"))
                         End With
                         ' Replacing by key instead of calling Add keeps a reload of an already
                         ' known terminal from throwing.
