@@ -93,14 +93,12 @@ Public Class ClassComOil
     End Property
 
     Public Overrides Function ToString() As String
-        Dim oilStr As String = ""
         ' Field order is Vsn, isEnable, isRoll, fullOil, oilBoxHeight, oilSensorLen, ComType, with
         ' booleans written as bytes. Fractional numbers are formatted with the invariant culture,
         ' and FromStr parses them the same way.
-        oilStr = Vsn & "," & ConvertBooleanToByte(isEnable) & "," & ConvertBooleanToByte(isRoll) & "," & _
+        Return Vsn & "," & ConvertBooleanToByte(isEnable) & "," & ConvertBooleanToByte(isRoll) & "," & _
           fullOil & "," & oilBoxHeight.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
           oilSensorLen.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & ComType
-        Return oilStr
     End Function
     Function FromStr(ByVal recStr As String, Optional ByVal j As Integer = 3) As Boolean
         ' recStr must not be Nothing, because the split runs outside any Try.
