@@ -85,9 +85,9 @@ Public Class ClassCrcSendString
     Public Sub Remove(ByVal sno As Integer, ByVal itcp As TITCP)
         Try
             If centerCrcList.ContainsKey(itcp.socketHandle) Then
-                Dim crcString As ClassCenterCrcStringManager
-                crcString = centerCrcList(itcp.socketHandle)
-                crcString.Remove(sno)
+                Dim crcManager As ClassCenterCrcStringManager
+                crcManager = centerCrcList(itcp.socketHandle)
+                crcManager.Remove(sno)
             End If
             Dim crcLists As ClassCenterCrcStringManager = centerCrcList(itcp.socketHandle)
             If Not crcLists Is Nothing Then
@@ -137,10 +137,10 @@ Public Class ClassCrcSendString
     Public Sub Resend(ByVal sno As Integer, ByVal itcp As TITCP)
         Try
             If centerCrcList.ContainsKey(itcp.socketHandle) Then
-                Dim crcstring As ClassCenterCrcStringManager
-                crcstring = centerCrcList(itcp.socketHandle)
-                If Not crcstring Is Nothing Then
-                    crcstring.Resend(sno)
+                Dim crcManager As ClassCenterCrcStringManager
+                crcManager = centerCrcList(itcp.socketHandle)
+                If Not crcManager Is Nothing Then
+                    crcManager.Resend(sno)
                 End If
             End If
         Catch ex As Exception
