@@ -151,8 +151,8 @@ Public Class ClassDailyReportManager
     ''' </summary>
     Public Function GetDailyReportFromReader(ByVal r As SqlClient.SqlDataReader) As ClassDailyReport
         Try
-            Dim dr As New ClassDailyReport
-            With dr
+            Dim report As New ClassDailyReport
+            With report
                 .accCount = r("accCount")
                 .angle = r("angle")
                 .currentTime = r("currentTime")
@@ -168,7 +168,7 @@ Public Class ClassDailyReportManager
                 .endLng = r("endLng")
                 .endLat = r("endLat")
             End With
-            Return dr
+            Return report
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetDailyReportFromReader")
         End Try
