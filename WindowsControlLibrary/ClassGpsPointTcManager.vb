@@ -364,8 +364,7 @@ Public Class ClassGpsPointTcManager
             If dis <= tcb.radius Then Return EnumIsPointInRadius.在起点范围内
             dis = GetDistance(tcb.EndLng, tcb.EndLat, lng, lat) * 1000
             If dis <= tcb.radius Then Return EnumIsPointInRadius.在终点范围内
-            Dim bool1 As Boolean = IsPointInRect(New MMapPoint(tcb.StartLng, tcb.StartLat), New MMapPoint(tcb.EndLng, tcb.EndLat), New MMapPoint(lng, lat))
-            If bool1 Then Return EnumIsPointInRadius.从起点到终点
+            If IsPointInRect(New MMapPoint(tcb.StartLng, tcb.StartLat), New MMapPoint(tcb.EndLng, tcb.EndLat), New MMapPoint(lng, lat)) Then Return EnumIsPointInRadius.从起点到终点
             Return EnumIsPointInRadius.不在起点也不在终点
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "IsLngLatInCurrentPointConfig")
