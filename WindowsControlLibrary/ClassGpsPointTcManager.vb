@@ -480,14 +480,14 @@ Public Class ClassGpsPointTcManager
                     .CommandType = CommandType.StoredProcedure
                     .Parameters.AddWithValue("@csn", csn)
                     Using r As SqlClient.SqlDataReader = .ExecuteReader
-                        Dim gpsPointTcL1 As New List(Of ClassGpsPointTC)
+                        Dim tcList As New List(Of ClassGpsPointTC)
                         While r.Read
                             Dim gpsPointTc As ClassGpsPointTC = GetGPSPointTcFromReader(r)
                             If Not gpsPointTc Is Nothing Then
-                                gpsPointTcL1.Add(gpsPointTc)
+                                tcList.Add(gpsPointTc)
                             End If
                         End While
-                        Return gpsPointTcL1
+                        Return tcList
                     End Using
                 End With
             End Using
