@@ -612,7 +612,7 @@ Public Class ClassGroupManager
             Dim g As New ClassGroup()
             ' Fewer than 7 fields yields an empty ClassGroup, not Nothing, so Add still stores it.
             If mystr.Length < 7 Then Return g
-            Dim b As Boolean = g.FromStr(mystr, ii)
+            g.FromStr(mystr, ii)
             Return g
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetGroupInfoFromStr")
