@@ -602,17 +602,17 @@ Public Class ClassGroupManager
     Public Function GetGroupFromStr(ByVal mystr() As String, ByVal isClient As EnumIsClient) As ClassGroup
         Try
             ' Field offset for FromStr: 4 for Client, 3 for Server and for any other value.
-            Dim ii As Integer = 3
+            Dim startIndex As Integer = 3
             Select Case isClient
                 Case WindowsControlLibrary.EnumIsClient.客户端
-                    ii = 4
+                    startIndex = 4
                 Case WindowsControlLibrary.EnumIsClient.服务器端
-                    ii = 3
+                    startIndex = 3
             End Select
             Dim g As New ClassGroup()
             ' Fewer than 7 fields yields an empty ClassGroup, not Nothing, so Add still stores it.
             If mystr.Length < 7 Then Return g
-            g.FromStr(mystr, ii)
+            g.FromStr(mystr, startIndex)
             Return g
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetGroupInfoFromStr")
