@@ -20,12 +20,12 @@ Public Class ClassGroupingManager
             Dim str As String = "select * from _grouping where centersn=" & centersn
             Dim list As New List(Of ClassGrouping)
             Using readert = ModuleSql.SqlGetReader(sqlConn, str, "GetGroupingListByCsn")
-                Dim centerv As ClassGrouping = Nothing
+                Dim grouping As ClassGrouping = Nothing
                 Do While readert.Read
-                    centerv = GetGroupingFromReader(readert)
+                    grouping = GetGroupingFromReader(readert)
                     ' GetGroupingFromReader returns Nothing for a row it cannot convert, so such
                     ' rows are skipped rather than stopping the read.
-                    If centerv IsNot Nothing Then list.Add(centerv)
+                    If grouping IsNot Nothing Then list.Add(grouping)
                 Loop
             End Using
             ' An empty result becomes Nothing here. The other list getters in this class return an
@@ -124,10 +124,10 @@ Public Class ClassGroupingManager
             Dim str As String = "select  * from _grouping WHERE VehicleSN = " & vehiclesn
             Using readert = ModuleSql.SqlGetReader(sqlConn, str, "GetGroupingListByVehicleSN")
                 Dim list As New List(Of ClassGrouping)
-                Dim centerv As ClassGrouping = Nothing
+                Dim grouping As ClassGrouping = Nothing
                 Do While readert.Read
-                    centerv = GetGroupingFromReader(readert)
-                    If centerv IsNot Nothing Then list.Add(centerv)
+                    grouping = GetGroupingFromReader(readert)
+                    If grouping IsNot Nothing Then list.Add(grouping)
                 Loop
                 Return list
             End Using
@@ -315,10 +315,10 @@ Public Class ClassGroupingManager
             Dim str As String = "select  * from _grouping WHERE groupID = " & groupID
             Using readert = ModuleSql.SqlGetReader(sqlConn, str, "GetGroupingByGroupID")
                 Dim list As New List(Of ClassGrouping)
-                Dim centerv As ClassGrouping = Nothing
+                Dim grouping As ClassGrouping = Nothing
                 Do While readert.Read
-                    centerv = GetGroupingFromReader(readert)
-                    If centerv IsNot Nothing Then list.Add(centerv)
+                    grouping = GetGroupingFromReader(readert)
+                    If grouping IsNot Nothing Then list.Add(grouping)
                 Loop
                 Return list
             End Using
@@ -346,10 +346,10 @@ Public Class ClassGroupingManager
             Dim str As String = "select  * from _grouping WHERE groupID = " & groupID & " AND CenterSN = " & centerSn
             Dim list As New List(Of ClassGrouping)
             Using readert = ModuleSql.SqlGetReader(sqlConn, str, "GetGroupingByGroupidCenterSN")
-                Dim centerv As ClassGrouping = Nothing
+                Dim grouping As ClassGrouping = Nothing
                 Do While readert.Read
-                    centerv = GetGroupingFromReader(readert)
-                    If centerv IsNot Nothing Then list.Add(centerv)
+                    grouping = GetGroupingFromReader(readert)
+                    If grouping IsNot Nothing Then list.Add(grouping)
                 Loop
                 Return list
             End Using
