@@ -99,9 +99,7 @@ Public Class ClassHighWayBlockInfoManager
         Try
             Dim sqlStr As String = String.Format("select top 1 highwayInfo from highwayinfo order by createdate desc")
             Dim lastInfoStr As String = SqlGetExecuteScalar(sqlConn, sqlStr)
-            Dim lastInfo As List(Of ClassHighWayBlockDetailInfo)
-            lastInfo = JsonConvert.DeserializeObject(Of List(Of ClassHighWayBlockDetailInfo))(lastInfoStr)
-            Return lastInfo
+            Return JsonConvert.DeserializeObject(Of List(Of ClassHighWayBlockDetailInfo))(lastInfoStr)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassHighWayBlockInfoManager_Getlastinfo")
             Return Nothing
