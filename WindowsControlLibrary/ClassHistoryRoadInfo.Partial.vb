@@ -88,11 +88,11 @@ Public Class ClassHistoryRoadInfo
         Dim split2 As Char() = New Char() {"/"c}
         Dim ptsList(-1) As Byte
 
-        For Each nextTime As String In arys1
+        For Each pointStr As String In arys1
           Try
             ' Removing empty entries turns "x//y" into two parts; the empty piece after the final
             ' "*" is skipped.
-            Dim s1 As String() = nextTime.Split(split2, StringSplitOptions.RemoveEmptyEntries)
+            Dim s1 As String() = pointStr.Split(split2, StringSplitOptions.RemoveEmptyEntries)
             If s1.Length >= 2 Then
               Dim x, y As Single
               If Single.TryParse(s1(0), x) And Single.TryParse(s1(1), y) Then
