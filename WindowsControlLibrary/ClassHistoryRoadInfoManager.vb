@@ -350,7 +350,7 @@ Implements InterfaceSqlCommon(Of ClassHistoryRoadInfo).Delete
                 cmdStr &= " and distance<>0 "
             End If
             If vt <> 0 Then
-                cmdStr &= " and category_type=" & CInt(vt)
+                cmdStr &= " and category_type=" & vt
             End If
 
             Dim res As New List(Of ClassHistoryRoadInfo)
