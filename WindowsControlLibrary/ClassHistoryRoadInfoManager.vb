@@ -228,9 +228,7 @@ Implements InterfaceSqlCommon(Of ClassHistoryRoadInfo).Delete
             " and terminalid='" & Trim(tid).Replace("'", "''") & "' and vehicleno='" & Trim(vehicleNo).Replace("'", "''") & "'"
             Using rd As SqlClient.SqlDataReader = SqlGetReader(sqlConn, cmdStr, "GetClassByRoadNameTidVehicleno")
                 While rd.Read
-                    Dim tClass As ClassHistoryRoadInfo
-                    tClass = GetClassFromReader(rd)
-                    Return tClass
+                    Return GetClassFromReader(rd)
                 End While
             End Using
         Catch ex As Exception
@@ -257,9 +255,7 @@ Implements InterfaceSqlCommon(Of ClassHistoryRoadInfo).Delete
             Dim cmdStr As String = "select * from historyRoadInfo where roadName='" & Trim(roadName).Replace("'", "''") & "'"
             Using rd As SqlClient.SqlDataReader = SqlGetReader(sqlConn, cmdStr, "GetClassByRoadName")
                 While rd.Read
-                    Dim tClass As ClassHistoryRoadInfo
-                    tClass = GetClassFromReader(rd)
-                    Return tClass
+                    Return GetClassFromReader(rd)
                 End While
             End Using
         Catch ex As Exception
