@@ -46,9 +46,9 @@ Public Class ClassInfoPointManager
                             If str.Length > 0 Then
                                 ' Only points in the same network are matched, so links into other
                                 ' networks are ignored.
-                                Dim ipListTmp As List(Of ClassInfoPoint) = GetNextInfoPoint(str, gw)
-                                If ipListTmp IsNot Nothing Then
-                                    For Each ipNext As ClassInfoPoint In ipListTmp
+                                Dim nextInfoPoints As List(Of ClassInfoPoint) = GetNextInfoPoint(str, gw)
+                                If nextInfoPoints IsNot Nothing Then
+                                    For Each ipNext As ClassInfoPoint In nextInfoPoints
                                         ' The first point that has a link seeds the ordering, so
                                         ' every later insert has an anchor in sortedGw.
                                         If sortedGw.Count = 0 Then sortedGw.Add(ip)
@@ -84,9 +84,9 @@ Public Class ClassInfoPointManager
                                 ' This runs once per non-empty token of ip's nextJings. After the
                                 ' first run, the upstream points it finds are already placed, so
                                 ' the later runs insert nothing.
-                                Dim ipListTmp2 As List(Of ClassInfoPoint) = GetUpInfoPoint(ip.jingBianHao, gw)
-                                If ipListTmp2 IsNot Nothing Then
-                                    For Each ipUp As ClassInfoPoint In ipListTmp2
+                                Dim upInfoPoints As List(Of ClassInfoPoint) = GetUpInfoPoint(ip.jingBianHao, gw)
+                                If upInfoPoints IsNot Nothing Then
+                                    For Each ipUp As ClassInfoPoint In upInfoPoints
                                         If sortedGw.Count = 0 Then sortedGw.Add(ip)
                                         Dim index As Integer = Me.GetInfoPointIndexByJingBianHao(ip.jingBianHao, sortedGw)
                                         If index = -1 Then
