@@ -176,17 +176,13 @@ Public Class ClassJSONHelper
     ''' time.
     ''' </summary>
     Public Function ConvertJsonDateToDateString(ByVal m As System.Text.RegularExpressions.Match) As String
-        Dim result As String = String.Empty
         Dim dt As Date = New DateTime(1970, 1, 1)
         dt = dt.AddMilliseconds(Long.Parse(m.Groups(1).Value))
         dt = dt.ToLocalTime
-        result = dt.ToString("yyyy-MM-dd HH:mm:ss")
-        Return result
+        Return dt.ToString("yyyy-MM-dd HH:mm:ss")
     End Function
 
     Public Function ConvertDateStringToJsonDate(ByVal m As Match) As String
-        Dim result As String = String.Empty
-
         ' The whole match is parsed as a date. Its Kind is Unspecified, so ToUniversalTime treats
         ' it as local time.
         Dim dt As DateTime = DateTime.Parse(m.Groups(0).Value)
@@ -194,7 +190,6 @@ Public Class ClassJSONHelper
         ' The epoch also parses as Unspecified, so this counts milliseconds from 1970-01-01 UTC.
         ' At UTC+0, 1970-01-02 00:00:00 gives 86400000.
         Dim ts As TimeSpan = dt - DateTime.Parse("1970-01-01")
-        result = String.Format("\/Date({0})\/", ts.TotalMilliseconds)
-        Return result
+        Return String.Format("\/Date({0})\/", ts.TotalMilliseconds)
     End Function
 End Class
