@@ -335,8 +335,8 @@ Public Class ClassLedXml
     Public Function CreateNode(ByVal doc As XmlDocument, ByVal nodeName As String, ByVal subCommandName As EnumLedCommand, ByVal subCommandSN As Integer) As XmlNode
         Try
             Dim nd As XmlNode = doc.CreateNode(XmlNodeType.Element, nodeName, "")
-            Dim sn As String = [Enum].GetName(GetType(EnumLedCommand), subCommandName)
-            AppendAttr(doc, nd, "name", sn)
+            Dim cmdName As String = [Enum].GetName(GetType(EnumLedCommand), subCommandName)
+            AppendAttr(doc, nd, "name", cmdName)
             AppendAttr(doc, nd, "sn", subCommandSN)
             AppendAttr(doc, nd, "version", version)
 
