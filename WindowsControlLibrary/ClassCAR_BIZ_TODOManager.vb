@@ -156,9 +156,9 @@ Public Class ClassCAR_BIZ_TODOManager
             ' surrounding spaces in the argument do not affect the match.
             Dim strSql = "SELECT * FROM CAR_BIZ_TODO WHERE BIZ_ID='" & QuoteSql(Trim(bizID)) & "' AND ID<>" & id
             Dim r = New List(Of ClassCAR_BIZ_TODO)
-            Using da = SqlGetReader(sqlConn, strSql, "GetClassByIdAndBizIDNotEqualID")
-                While da.Read
-                    Dim model = GetClassFromReader(da)
+            Using reader = SqlGetReader(sqlConn, strSql, "GetClassByIdAndBizIDNotEqualID")
+                While reader.Read
+                    Dim model = GetClassFromReader(reader)
                     ' A row that GetClassFromReader could not map is skipped, so the list may be
                     ' shorter than the number of matching rows.
                     If model IsNot Nothing Then
@@ -195,9 +195,9 @@ Public Class ClassCAR_BIZ_TODOManager
         Try
             Dim strSql = "SELECT * FROM CAR_BIZ_TODO WHERE BIZ_ID='" & QuoteSql(Trim(bizID)) & "' AND ID=" & id
             Dim r = New List(Of ClassCAR_BIZ_TODO)
-            Using da = SqlGetReader(sqlConn, strSql, "GetClassByIdAndBizIDEqualID")
-                While da.Read
-                    Dim model = GetClassFromReader(da)
+            Using reader = SqlGetReader(sqlConn, strSql, "GetClassByIdAndBizIDEqualID")
+                While reader.Read
+                    Dim model = GetClassFromReader(reader)
                     If model IsNot Nothing Then
                         r.Add(model)
                     End If
@@ -221,11 +221,11 @@ Public Class ClassCAR_BIZ_TODOManager
         Try
             Dim strSql = "select * from  CAR_BIZ_TODO where id=" & id
 
-            Using da = SqlGetReader(sqlConn, strSql, "ClassCAR_BIZ_TODOManager_ GetClassById")
+            Using reader = SqlGetReader(sqlConn, strSql, "ClassCAR_BIZ_TODOManager_ GetClassById")
                 ' The Return inside the loop stops after the first row. Any further rows with the
                 ' same id are ignored.
-                While da.Read
-                    Return GetClassFromReader(da)
+                While reader.Read
+                    Return GetClassFromReader(reader)
                 End While
             End Using
         Catch ex As Exception
@@ -319,11 +319,11 @@ Public Class ClassCAR_BIZ_TODOManager
             ' or _ typed in orgCode acts as a wildcard, because QuoteSql only doubles quotes.
             Dim strSql = "select * from CAR_BIZ_TODO where ORG_CODE like '%" & QuoteSql(Trim(orgCode)) & "%' order by RECEIVE_TIME desc"
 
-            Using da = SqlGetReader(sqlConn, strSql, "GetListByOrgCode")
+            Using reader = SqlGetReader(sqlConn, strSql, "GetListByOrgCode")
                 Dim r = New List(Of ClassCAR_BIZ_TODO)
-                While da.Read
+                While reader.Read
 
-                    Dim model = GetClassFromReader(da)
+                    Dim model = GetClassFromReader(reader)
                     If model IsNot Nothing Then
                         r.Add(model)
                     End If
@@ -363,11 +363,11 @@ Public Class ClassCAR_BIZ_TODOManager
         Try
             Dim strSql = "select * from CAR_BIZ_TODO where ORG_CODE like '%" & QuoteSql(Trim(orgCode)) & "%' and APPLY_SUBJECT like '%" & QuoteSql(Trim(applySubject)) & "%' order by RECEIVE_TIME desc"
 
-            Using da = SqlGetReader(sqlConn, strSql, "GetListByOrgCode")
+            Using reader = SqlGetReader(sqlConn, strSql, "GetListByOrgCode")
                 Dim r = New List(Of ClassCAR_BIZ_TODO)
-                While da.Read
+                While reader.Read
 
-                    Dim model = GetClassFromReader(da)
+                    Dim model = GetClassFromReader(reader)
                     If model IsNot Nothing Then
                         r.Add(model)
                     End If
