@@ -155,19 +155,19 @@ Public Class ClassCAR_BIZ_TODOManager
             ' bizID is trimmed before matching, and stored BIZ_ID values are trimmed on write, so
             ' surrounding spaces in the argument do not affect the match.
             Dim strSql = "SELECT * FROM CAR_BIZ_TODO WHERE BIZ_ID='" & QuoteSql(Trim(bizID)) & "' AND ID<>" & id
-            Dim r = New List(Of ClassCAR_BIZ_TODO)
+            Dim result = New List(Of ClassCAR_BIZ_TODO)
             Using reader = SqlGetReader(sqlConn, strSql, "GetClassByIdAndBizIDNotEqualID")
                 While reader.Read
                     Dim model = GetClassFromReader(reader)
                     ' A row that GetClassFromReader could not map is skipped, so the list may be
                     ' shorter than the number of matching rows.
                     If model IsNot Nothing Then
-                        r.Add(model)
+                        result.Add(model)
                     End If
                 End While
             End Using
 
-            Return r
+            Return result
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetClassByIdAndBizIDNotEqualID")
         End Try
@@ -194,17 +194,17 @@ Public Class ClassCAR_BIZ_TODOManager
     Public Function GetClassByIdAndBizIDEqualID(ByVal sqlConn As SqlConnection, ByVal id As Integer, ByVal bizID As String) As List(Of ClassCAR_BIZ_TODO)
         Try
             Dim strSql = "SELECT * FROM CAR_BIZ_TODO WHERE BIZ_ID='" & QuoteSql(Trim(bizID)) & "' AND ID=" & id
-            Dim r = New List(Of ClassCAR_BIZ_TODO)
+            Dim result = New List(Of ClassCAR_BIZ_TODO)
             Using reader = SqlGetReader(sqlConn, strSql, "GetClassByIdAndBizIDEqualID")
                 While reader.Read
                     Dim model = GetClassFromReader(reader)
                     If model IsNot Nothing Then
-                        r.Add(model)
+                        result.Add(model)
                     End If
                 End While
             End Using
 
-            Return r
+            Return result
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetClassByIdAndBizIDEqualID")
         End Try
@@ -320,15 +320,15 @@ Public Class ClassCAR_BIZ_TODOManager
             Dim strSql = "select * from CAR_BIZ_TODO where ORG_CODE like '%" & QuoteSql(Trim(orgCode)) & "%' order by RECEIVE_TIME desc"
 
             Using reader = SqlGetReader(sqlConn, strSql, "GetListByOrgCode")
-                Dim r = New List(Of ClassCAR_BIZ_TODO)
+                Dim result = New List(Of ClassCAR_BIZ_TODO)
                 While reader.Read
 
                     Dim model = GetClassFromReader(reader)
                     If model IsNot Nothing Then
-                        r.Add(model)
+                        result.Add(model)
                     End If
                 End While
-                Return r
+                Return result
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassCAR_BIZ_TODOManager_ GetListByOrgCode")
@@ -364,15 +364,15 @@ Public Class ClassCAR_BIZ_TODOManager
             Dim strSql = "select * from CAR_BIZ_TODO where ORG_CODE like '%" & QuoteSql(Trim(orgCode)) & "%' and APPLY_SUBJECT like '%" & QuoteSql(Trim(applySubject)) & "%' order by RECEIVE_TIME desc"
 
             Using reader = SqlGetReader(sqlConn, strSql, "GetListByOrgCode")
-                Dim r = New List(Of ClassCAR_BIZ_TODO)
+                Dim result = New List(Of ClassCAR_BIZ_TODO)
                 While reader.Read
 
                     Dim model = GetClassFromReader(reader)
                     If model IsNot Nothing Then
-                        r.Add(model)
+                        result.Add(model)
                     End If
                 End While
-                Return r
+                Return result
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassCAR_BIZ_TODOManager_ GetListByOrgCode")
