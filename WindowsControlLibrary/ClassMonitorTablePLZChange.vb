@@ -150,7 +150,7 @@ Public Class ClassMonitorTablePLZChange
                     For Each mml As Mapx.MMLine In mmlList
                         ' A row whose oprState is none of these three values raises no event. It
                         ' is still logged and deleted with the rest.
-                        Select Case CType(mml.DbOprState, EnumDatabaseOprState)
+                        Select Case mml.DbOprState
                             Case EnumDatabaseOprState.更新
                                 RaiseEvent PointsTableUpdateEvent(sender, e, mml)
                             Case EnumDatabaseOprState.删除
@@ -195,7 +195,7 @@ Public Class ClassMonitorTablePLZChange
 
                     For Each mmlAlertSet As ClassZoneAlertSet In mmlAlertSetList
 
-                        Select Case CType(mmlAlertSet.OprState, EnumDatabaseOprState)
+                        Select Case mmlAlertSet.OprState
                             Case EnumDatabaseOprState.更新
                                 RaiseEvent PointsAlertSetTableUpdateEvent(sender, e, mmlAlertSet)
                             Case EnumDatabaseOprState.删除
@@ -226,7 +226,7 @@ Public Class ClassMonitorTablePLZChange
             If roadList IsNot Nothing Then
                 If roadList.Count > 0 Then
                     For Each road As Mapx.MMLine In roadList
-                        Select Case CType(road.DbOprState, EnumDatabaseOprState)
+                        Select Case road.DbOprState
                             Case EnumDatabaseOprState.更新
                                 RaiseEvent roadTableUpdateEvent(sender, e, road)
                             Case EnumDatabaseOprState.删除
@@ -257,7 +257,7 @@ Public Class ClassMonitorTablePLZChange
             If roadAlertSetList IsNot Nothing Then
                 If roadAlertSetList.Count > 0 Then
                     For Each road As ClassZoneAlertSet In roadAlertSetList
-                        Select Case CType(road.OprState, EnumDatabaseOprState)
+                        Select Case road.OprState
                             Case EnumDatabaseOprState.更新
                                 RaiseEvent roadAlertSetTableUpdateEvent(sender, e, road)
                             Case EnumDatabaseOprState.删除
@@ -306,7 +306,7 @@ Public Class ClassMonitorTablePLZChange
             If tangCiSetList IsNot Nothing Then
                 If tangCiSetList.Count > 0 Then
                     For Each tangCiSet As ClassTangCiSet In tangCiSetList
-                        Select Case CType(tangCiSet.oprState, EnumDatabaseOprState)
+                        Select Case tangCiSet.oprState
                             Case EnumDatabaseOprState.更新
                                 RaiseEvent tangCiSetTableModifyEvent(sender, e, tangCiSet)
                             Case EnumDatabaseOprState.删除
@@ -339,7 +339,7 @@ Public Class ClassMonitorTablePLZChange
             If mmlZoneAlertSetList IsNot Nothing Then
                 If mmlZoneAlertSetList.Count > 0 Then
                     For Each mmlZoneAlertSet As ClassZoneAlertSet In mmlZoneAlertSetList
-                        Select Case CType(mmlZoneAlertSet.OprState, EnumDatabaseOprState)
+                        Select Case mmlZoneAlertSet.OprState
                             Case EnumDatabaseOprState.更新
                                 RaiseEvent zoneAlertSetTableUpdateEvent(sender, e, mmlZoneAlertSet)
                             Case EnumDatabaseOprState.删除
@@ -369,7 +369,7 @@ Public Class ClassMonitorTablePLZChange
                 If zoneList.Count > 0 Then
                     For Each zone As Mapx.MMLine In zoneList
 
-                        Select Case CType(zone.DbOprState, EnumDatabaseOprState)
+                        Select Case zone.DbOprState
                             Case EnumDatabaseOprState.更新
                                 RaiseEvent zoneTableUpdateEvent(sender, e, zone)
                             Case EnumDatabaseOprState.删除
@@ -398,7 +398,7 @@ Public Class ClassMonitorTablePLZChange
             If croList IsNot Nothing Then
                 If croList.Count > 0 Then
                     For Each cro As ClassRoadOrders In croList
-                        Select Case CType(cro.oprState, EnumDatabaseOprState)
+                        Select Case cro.oprState
                             Case EnumDatabaseOprState.更新
                                 RaiseEvent roadOrdersTableUpdateEvent(sender, e, cro)
                             Case EnumDatabaseOprState.删除
