@@ -241,7 +241,7 @@ Public Class ClassMailSetting
             Dim sts As String() = sendTimerStr.Split(",")
             For Each s In sts
                 If IsNumeric(s) Then
-                    Dim i As integer = CStr(s)
+                    Dim i As integer = s
                     If i >= 0 And i < 24 Then
                         ConvertSendTimerstr2List.Add(i)
                     End If
