@@ -6,7 +6,7 @@ Imports WindowsControlLibrary.ZenriRen
 Public Class ClassMonitorManager
 
     Private loadOn As String = String.Empty
-    Private loadFlase As String = String.Empty
+    Private loadReverse As String = String.Empty
     Private loadStop As String = String.Empty
 
     ''' <summary>
@@ -14,7 +14,7 @@ Public Class ClassMonitorManager
     ''' order: on, reverse, stop.
     ''' </summary>
     Public Sub New(ByVal lo As String, ByVal lf As String, ByVal ls As String)
-        loadFlase = lf
+        loadReverse = lf
         loadOn = lo
         loadStop = ls
     End Sub
@@ -179,7 +179,7 @@ Public Class ClassMonitorManager
     Public Function GetLoadOnFromStr(ByVal loadOnStr As String) As EnumLoadOnState
         Try
             Select Case loadOnStr
-                Case loadFlase
+                Case loadReverse
                     Return EnumLoadOnState.反转
                 Case loadOn
                     Return EnumLoadOnState.正转
