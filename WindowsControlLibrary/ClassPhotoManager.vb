@@ -543,20 +543,20 @@ Public Class ClassPhotoManager
             SyncLock checkList.SyncRoot
                 If checkList.Count > 0 Then
                     Dim tmpList As Hashtable = Hashtable.Synchronized(New Hashtable())
-                    For Each aa As Object In checkList
-                        Dim xx As DictionaryEntry = aa
+                    For Each item As Object In checkList
+                        Dim entry As DictionaryEntry = item
                         '超过3秒检测
-                        If DateDiff(DateInterval.Second, xx.Value, Now) > 3 Then
-                            If cameraList(xx.Key) IsNot Nothing Then
-                                CheckIsEntirePhotoNow(cameraList(xx.Key))
+                        If DateDiff(DateInterval.Second, entry.Value, Now) > 3 Then
+                            If cameraList(entry.Key) IsNot Nothing Then
+                                CheckIsEntirePhotoNow(cameraList(entry.Key))
                             End If
-                            tmpList.Add(xx.Key, xx.Value)
+                            tmpList.Add(entry.Key, entry.Value)
                         End If
                     Next
 
-                    For Each ll As Object In tmpList
-                        Dim xx As DictionaryEntry = ll
-                        checkList.Remove(xx.Key)
+                    For Each item As Object In tmpList
+                        Dim entry As DictionaryEntry = item
+                        checkList.Remove(entry.Key)
                     Next
                     tmpList = Nothing
                 Else
