@@ -48,8 +48,7 @@ Public Class ClassPhotoManager
             ' either side. The dates are concatenated through CStr, so the text follows the
             ' current culture and must be one SQL Server can parse.
             Dim sqlstr = "delete from " & tablename & " where VehicleSN=" & vsn & " and systemtime>'" & DateAdd(DateInterval.Second, -1, systemtime) & "' and systemtime<'" & DateAdd(DateInterval.Second, 1, systemtime) & "'"
-            Dim sqlNum = SqlExecuteNonQuery(sqlconn, sqlstr)
-            Return sqlNum
+            Return SqlExecuteNonQuery(sqlconn, sqlstr)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "DeletePhotoByVsnSystemTime")
         End Try
@@ -356,8 +355,7 @@ Public Class ClassPhotoManager
         Try
             ' A packet made only of the empty-flag byte is dropped before any event or caching. An
             ' empty array also counts as empty.
-            Dim isEmp As Boolean = IsEmptyPhoto(photoData, CByte(emptyFlag))
-            If isEmp Then Return Nothing
+            If IsEmptyPhoto(photoData, CByte(emptyFlag)) Then Return Nothing
             RaiseEvent RecProcess(camera, photoPackNum, tid, photoData)
 
             Dim key As KeyValuePair(Of String, Int32) = New KeyValuePair(Of String, Integer)(tid, camera)
