@@ -684,10 +684,9 @@ Public Class ClassPhotoManager
                     ' GetMaxPhotoNum returns. For example, 12 gives a request for 13. At most five
                     ' such requests are sent, because RetryCount is never reset here.
                     If .RetryCount < 5 Then
-                        Dim mid As Integer = cc.GetMaxPhotoNum
-                        Dim mcc As ClassCamera = cc
-                        mcc.Tag = mid + 1
-                        RaiseEvent NeedResendEvent(Now, mcc)
+                        Dim maxPhotoNum As Integer = cc.GetMaxPhotoNum
+                        cc.Tag = maxPhotoNum + 1
+                        RaiseEvent NeedResendEvent(Now, cc)
                         .RetryCount += 1
                     End If
                 End If
