@@ -65,13 +65,12 @@ Public Class ClassMyDataManager
         Try
             Dim p As Integer = GetEndFlagPosition(data)
             If p <> -1 Then
-                Dim pIndex As Integer = p
-                Dim tData(pIndex) As Byte
+                Dim tData(p) As Byte
                 Array.Copy(data, 0, tData, 0, tData.Length)
                 RaiseEvent RecEntireData(enableThread, tData, srcTcp)
-                If pIndex <> data.Length - 1 Then
-                    Dim nData(data.Length - 1 - pIndex - 1) As Byte
-                    Array.Copy(data, pIndex + 1, nData, 0, nData.Length)
+                If p <> data.Length - 1 Then
+                    Dim nData(data.Length - 1 - p - 1) As Byte
+                    Array.Copy(data, p + 1, nData, 0, nData.Length)
                     BatchData(nData, srcTcp, enableThread)
                 End If
             Else
@@ -158,7 +157,6 @@ Public Class ClassMyDataManager
             Dim enableThread As Boolean = o(0)
             Dim receiveData() As Byte = o(1)
             Dim srcTcp As TITCP = o(2)
-            Dim myTcp As TITCP = srcTcp
             If receiveData.Length < 6 Then
                 Return
             End If
@@ -178,9 +176,8 @@ Public Class ClassMyDataManager
                         Return
                     End If
                     Dim cr As New ClassPhotoReturn
-                    Dim res As Boolean = cr.GetUnCodePhotoClass(strExp)
-                    If res Then
-                        RaiseEvent RecPhotoData(enableThread, cr, receiveData, myTcp)
+                    If cr.GetUnCodePhotoClass(strExp) Then
+                        RaiseEvent RecPhotoData(enableThread, cr, receiveData, srcTcp)
                     End If
                 Case Me.ledcmd
                     Dim index As Integer = 7
@@ -209,21 +206,21 @@ Public Class ClassMyDataManager
 
                     Dim transInfo As StruLedTransInfo
                     transInfo.data = data
-                    transInfo.itcp = myTcp
+                    transInfo.itcp = srcTcp
                     transInfo.tid = tid
                     transInfo.vsn = vsn
                     transInfo.command = command
                     transInfo.subCmd = subCmd
                     transInfo.cmdName = cmdName
                     transInfo.cmdSn = cmdSn
-                    RaiseEvent RecLedData(strExp, transInfo, myTcp)
+                    RaiseEvent RecLedData(strExp, transInfo, srcTcp)
                 Case Else '多条指令进行分析
                     Dim ts = System.Text.Encoding.Default.GetString(receiveData)
                     Dim strArr() As String = ts.Split(";")
                     For Each myRecStr As String In strArr
                         myRecStr = myRecStr.Replace(";", "")
                         If myRecStr.Length > 0 Then
-                            RaiseEvent RecNormalCmd(enableThread, myRecStr, myTcp)
+                            RaiseEvent RecNormalCmd(enableThread, myRecStr, srcTcp)
                         End If
                     Next
             End Select
