@@ -455,9 +455,9 @@ Public Class ClassNormalGate
                                 ' sa(3) chooses the action: 0, 1 and 2 map to the three
                                 ' members below. Any other value leaves actiont at the enum's
                                 ' zero value. The camera passed on is sa(6).
-                                Dim camera As Byte = sa(3)
+                                Dim actionCode As Byte = sa(3)
                                 Dim actiont As EnumSetModePara
-                                Select Case camera
+                                Select Case actionCode
                                     Case 0
                                         actiont = EnumSetModePara.查询
                                     Case 1
