@@ -568,8 +568,7 @@ Public Class ClassNormalGate
                                 Dim mml As New Mapx.MMLine
                                 ' The route is parsed from field 3 onward, but the ack is set
                                 ' even when parsing fails and no route event is raised.
-                                Dim fb As Boolean = mml.FromStrForTrans(sa, 3)
-                                If fb Then RaiseEvent RecNaviRoute(sa, ti, jsonStr, mml)
+                                If mml.FromStrForTrans(sa, 3) Then RaiseEvent RecNaviRoute(sa, ti, jsonStr, mml)
                                 ack = AckInfo.NaviRoute
                             End If
                         Case EnumCommCmd.cmdTaxiFeeSet 'taxifeeset,csn,tid,taxifeesetjsonstr
