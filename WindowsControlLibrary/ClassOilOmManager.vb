@@ -518,10 +518,10 @@ Public Class ClassOilOmManager
         End Try
     End Sub
     Private Sub SynOilOmRow(ByVal rows As List(Of ClassOilOm), ByVal row As ClassOilOm)
-        BatchSynOilOm(row.Vsn, row.OilOmList, CType(CByte(row.sensorType), EnumSensorType))
+        BatchSynOilOm(row.Vsn, row.OilOmList, row.sensorType)
         For Each st As EnumSensorType In {EnumSensorType.油量传感器, EnumSensorType.称量传感器}
-            If CByte(st) <> CByte(row.sensorType) AndAlso
-               Not rows.Exists(Function(x) x.Vsn = row.Vsn AndAlso CByte(x.sensorType) = CByte(st)) Then
+            If st <> row.sensorType AndAlso
+               Not rows.Exists(Function(x) x.Vsn = row.Vsn AndAlso x.sensorType = st) Then
                 BatchSynOilOm(row.Vsn, row.OilOmList, st)
             End If
         Next
