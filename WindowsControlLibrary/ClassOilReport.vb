@@ -129,8 +129,7 @@ Public Class ClassOilReport
         Dim dt2 As Long = p2.SystemTime.ToFileTimeUtc
         ' The slope is oil change per FILETIME tick of 100 ns. For example, a rise of 10 over one
         ' minute (600,000,000 ticks) gives about 1.67E-08.
-        Dim x As Single = CSng((p2.Oil - p1.Oil) / (dt2 - dt1))
-        Return x
+        Return CSng((p2.Oil - p1.Oil) / (dt2 - dt1))
       Else
         Return 0
       End If
@@ -223,8 +222,7 @@ Public Class ClassOilReport
         Dim dt1 As Long = p1.SystemTime.ToFileTimeUtc
         Dim dt2 As Long = p2.SystemTime.ToFileTimeUtc
         ' The slope is weight change per 100 ns FILETIME tick. Equal SystemTime values return 0.
-        Dim x As Single = CSng((p2.weight - p1.weight) / (dt2 - dt1))
-        Return x
+        Return CSng((p2.weight - p1.weight) / (dt2 - dt1))
       Else
         Return 0
       End If
@@ -346,8 +344,7 @@ Public Class ClassOilReport
         ' about 0.01 become 0 and count as steady. For example, a step of 0.05 gives 50 \ 10 = 5,
         ' a rise, while 0.008 gives 8 \ 10 = 0.
         Dim s As Integer = (extendInfoList(c).Oil - extendInfoList(c - 1).Oil) * 1000 \ 10
-        Dim i As Integer = s
-        Select Case i
+        Select Case s
           Case 0
             ' The first step seeds the direction, so index 1 is kept whenever it rises or falls.
             If c = 1 Then
@@ -477,8 +474,7 @@ Public Class ClassOilReport
     Do While c < extendInfoList.Count
       If c >= 1 And c < extendInfoList.Count - 1 Then
         Dim s As Integer = (extendInfoList(c).Oil - extendInfoList(c - 1).Oil) * 1000 \ 10
-        Dim i As Integer = s
-        Select Case i
+        Select Case s
           Case 0
             If c = 1 Then
               myOilChangeType = EnumOilChangeType.稳定
