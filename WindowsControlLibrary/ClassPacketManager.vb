@@ -109,13 +109,13 @@ Public Class ClassPacketManager
             Dim escapFlag As Byte
             Select Case f
                 Case FlagPro._5A01
-                    escapFlag = &H5B
+                    escapFlag = PlatFormFlag.platHeadFlag
                 Case FlagPro._5A02
-                    escapFlag = &H5A
+                    escapFlag = PlatFormFlag.platHeadReplaceFlag
                 Case FlagPro._5E01
-                    escapFlag = &H5D
+                    escapFlag = PlatFormFlag.platEndFlag
                 Case FlagPro._5E02
-                    escapFlag = &H5E
+                    escapFlag = PlatFormFlag.platEndReplaceFlag
             End Select
             Dim pos As Integer = IsContainsFlagUnEscape(b, f, startPos)
             If pos = -1 Then Exit Sub
@@ -145,16 +145,16 @@ Public Class ClassPacketManager
             Dim escapSeq() As Byte = New Byte(1) {}
             Select Case f
                 Case FlagPro._5A01
-                    escapSeq(0) = &H5A
+                    escapSeq(0) = PlatFormFlag.platHeadReplaceFlag
                     escapSeq(1) = &H1
                 Case FlagPro._5A02
-                    escapSeq(0) = &H5A
+                    escapSeq(0) = PlatFormFlag.platHeadReplaceFlag
                     escapSeq(1) = &H2
                 Case FlagPro._5E01
-                    escapSeq(0) = &H5E
+                    escapSeq(0) = PlatFormFlag.platEndReplaceFlag
                     escapSeq(1) = &H1
                 Case FlagPro._5E02
-                    escapSeq(0) = &H5E
+                    escapSeq(0) = PlatFormFlag.platEndReplaceFlag
                     escapSeq(1) = &H2
             End Select
             ' The loop stops at the second-last byte so that b(i + 1) stays in range. Arrays
@@ -185,9 +185,9 @@ Public Class ClassPacketManager
         ' The output is the escaped body with one marker added at each end. For example, body 5B
         ' 10 becomes 5A 01 10 and is framed as 5B 5A 01 10 5D.
         Dim outBy(b.Length + 1) As Byte
-        outBy(0) = &H5B
+        outBy(0) = PlatFormFlag.platHeadFlag
         Array.Copy(b, 0, outBy, 1, b.Length)
-        outBy(outBy.Length - 1) = &H5D
+        outBy(outBy.Length - 1) = PlatFormFlag.platEndFlag
         Return outBy
     End Function
 
@@ -203,16 +203,16 @@ Public Class ClassPacketManager
             Select Case f
                 Case PlatFormFlag.platHeadFlag
                     escap = &H1
-                    repChar = &H5A
+                    repChar = PlatFormFlag.platHeadReplaceFlag
                 Case PlatFormFlag.platHeadReplaceFlag
                     escap = &H2
-                    repChar = &H5A
+                    repChar = PlatFormFlag.platHeadReplaceFlag
                 Case PlatFormFlag.platEndFlag
                     escap = &H1
-                    repChar = &H5E
+                    repChar = PlatFormFlag.platEndReplaceFlag
                 Case PlatFormFlag.platEndReplaceFlag
                     escap = &H2
-                    repChar = &H5E
+                    repChar = PlatFormFlag.platEndReplaceFlag
             End Select
             Dim pos As Integer = IsContainsFlag(b, f, startPos)
             If pos = -1 Then Exit Sub
