@@ -324,20 +324,20 @@ Public Class ClassPhotoReturn
                 Array.Copy(.PackData, 0, totalArray, index, .PackData.Length)
                 index += .PackData.Length
 
-                Dim asciiBytes() As Byte = System.Text.Encoding.UTF8.GetBytes(addr)
-                Array.Resize(totalArray, totalArray.Length + 2 + asciiBytes.Length)
-                bb = ConvertShortToArray(asciiBytes.Length)
+                Dim utf8Bytes() As Byte = System.Text.Encoding.UTF8.GetBytes(addr)
+                Array.Resize(totalArray, totalArray.Length + 2 + utf8Bytes.Length)
+                bb = ConvertShortToArray(utf8Bytes.Length)
                 Array.Copy(bb, 0, totalArray, index, bb.Length)
                 index += bb.Length
-                Array.Copy(asciiBytes, 0, totalArray, index, asciiBytes.Length)
-                index += asciiBytes.Length
+                Array.Copy(utf8Bytes, 0, totalArray, index, utf8Bytes.Length)
+                index += utf8Bytes.Length
 
 
-                asciiBytes = System.Text.Encoding.UTF8.GetBytes(.vno)
-                Array.Resize(totalArray, totalArray.Length + 1 + asciiBytes.Length)
-                totalArray(index) = asciiBytes.Length
+                utf8Bytes = System.Text.Encoding.UTF8.GetBytes(.vno)
+                Array.Resize(totalArray, totalArray.Length + 1 + utf8Bytes.Length)
+                totalArray(index) = utf8Bytes.Length
                 index += 1
-                Array.Copy(asciiBytes, 0, totalArray, index, asciiBytes.Length)
+                Array.Copy(utf8Bytes, 0, totalArray, index, utf8Bytes.Length)
 
                 Return totalArray
             End With
