@@ -691,11 +691,11 @@ Public Class ClassPlanetDataManager
             Dim sArr As String() = vsnList.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
             Dim vsnCondition As String = String.Empty
             Dim vsnValues As New List(Of Object)
-            For Each vnoTemp As String In sArr
+            For Each vsnTemp As String In sArr
                 ' Builds "planetdata.VehicleSN = @p0 or planetdata.VehicleSN = @p1 or "; the
                 ' trailing "or " is cut below.
                 vsnCondition = vsnCondition & "planetdata.VehicleSN = @p" & vsnValues.Count & " or "
-                vsnValues.Add(vnoTemp)
+                vsnValues.Add(vsnTemp)
             Next
             ' With no entries the condition is empty and Mid gets start -2 and throws, so an empty
             ' list returns Nothing.
