@@ -13,7 +13,7 @@ Public Class ClassSaveLine
     Public Sub BatchSaveSingleLine(ByVal mml As MMLine)
         Try
             If mml.infoName.Length > 0 Then
-                Dim temp As String = String.Empty
+                Dim latLngString As String = String.Empty
                 Dim i As Integer = 1
                 Dim tmpPts As New MMLine
                 Dim pts As MMapPoint() = mml.GetPts
@@ -23,7 +23,7 @@ Public Class ClassSaveLine
                     Try
                         Select Case i
                             Case 1
-                                SaveLine(pts(i), temp, tmpPts)
+                                SaveLine(pts(i), latLngString, tmpPts)
                             Case Else
                                 Dim p0 As MMapPoint = pts(i - 1)
                                 Dim p2 As MMapPoint = pts(i)
@@ -36,13 +36,13 @@ Public Class ClassSaveLine
                                         Dim k1 As Double = GetK(p0, p2)
                                         Dim k2 As Double = GetK(p2, p3)
                                         If k1 <> k2 Then
-                                            SaveLine(p2, temp, tmpPts)
+                                            SaveLine(p2, latLngString, tmpPts)
                                         End If
                                     Else
                                         ' On a horizontal run, the point is kept where the next
                                         ' segment leaves that Y.
                                         If p3.Y <> p2.Y Then
-                                            SaveLine(p2, temp, tmpPts)
+                                            SaveLine(p2, latLngString, tmpPts)
                                         End If
                                     End If
                                 Else
@@ -50,10 +50,10 @@ Public Class ClassSaveLine
                                         ' On a run with the same X, the point is kept where the
                                         ' next segment leaves that X.
                                         If p3.X <> p2.X Then
-                                            SaveLine(p2, temp, tmpPts)
+                                            SaveLine(p2, latLngString, tmpPts)
                                         End If
                                     Else
-                                        SaveLine(p2, temp, tmpPts)
+                                        SaveLine(p2, latLngString, tmpPts)
                                     End If
                                 End If
                         End Select
@@ -63,17 +63,17 @@ Public Class ClassSaveLine
                     i = i + 1
                 End While
 
-                If temp <> String.Empty Then
+                If latLngString <> String.Empty Then
                     tmpPts.infoName = mml.infoName
                     tmpPts.lineWidth = mml.lineWidth
                     tmpPts.lineColor = mml.lineColor
                     tmpPts.isVisible = mml.isVisible
                     tmpPts.lineType = mml.lineType
-                    tmpPts.points = temp
+                    tmpPts.points = latLngString
                     tmpPts.DisplayContent = mml.DisplayContent
                     tmpPts.IsShowAll = mml.IsShowAll
 
-                    Dim zt As String = ModuleZip.Zip(temp)
+                    Dim zt As String = ModuleZip.Zip(latLngString)
                     ' Rounds up to whole 512-character packets. For example, 1100 characters gives
                     ' 3 packets of 512, 512 and 76.
                     Dim iPacketCount As Integer = zt.Length \ 512
@@ -104,7 +104,7 @@ Public Class ClassSaveLine
                     End While
                     RaiseEvent SaveLineEnd(tmpPts, tmpPts.infoName & "," & iPacketCount & "," & tmpPts.ToStringRoadPointsForTrans, tmpPts)
 
-                    temp = String.Empty
+                    latLngString = String.Empty
                     tmpPts.ClearPts()
                 End If
             End If
