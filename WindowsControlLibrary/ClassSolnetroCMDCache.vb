@@ -62,8 +62,7 @@ Public Class ClassSolnetroCmdCache
 
     Public Sub SaveMemFile()
         ' FileMode.Create overwrites any existing file at this path.
-        Dim bSendCmdCache = SaveMemFileFromHashtable(memFile, sendCmdCache, "sendCmdCache", FileMode.Create)
-        If Not bSendCmdCache Then
+        If Not SaveMemFileFromHashtable(memFile, sendCmdCache, "sendCmdCache", FileMode.Create) Then
             My.Application.Log.WriteEntry("保存内存文件失败")
         End If
     End Sub
