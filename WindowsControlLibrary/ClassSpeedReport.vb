@@ -129,8 +129,8 @@ Public Class ClassSpeedReport
             sn = extendInfoList.Count
             ' An empty list fails here on index -1. This is caught below, and then no closing
             ' event is raised.
-            Dim curSpeed1 As Single = extendInfoList(sn - 1).MyRecSpeed
-            Select Case curSpeed1
+            Dim lastSpeed As Single = extendInfoList(sn - 1).MyRecSpeed
+            Select Case lastSpeed
                 Case 0
                     '当前速度为0，停止状态
                     If curState = EnumSpeedChangeType.停止状态 Then
