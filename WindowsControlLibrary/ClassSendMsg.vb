@@ -17,51 +17,51 @@ Public Class ClassSendMsg
 #Region ".toAndroidUdp"
     Public Function ToAndroidUdp() As Byte()
 
-        ' The buffer is 25 bytes. jj advances by each piece's own length, so pieces are packed
+        ' The buffer is 25 bytes. index advances by each piece's own length, so pieces are packed
         ' back to back and must total at most 25 bytes; any bytes left unfilled stay zero.
         Dim ms(24) As Byte
-        Dim jj = 0
+        Dim index = 0
 
         Dim myBytes() As Byte = {}
 
 
         myBytes = ConvertDateToBcdFullYear(MyRecDate)
-        Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-        jj += myBytes.Length
+        Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+        index += myBytes.Length
 
         ' Values are scaled to integers: longitude 116.03612 becomes 11603612, speed 60 becomes
         ' 600, altitude 50 becomes 500, and voltage 12.5 becomes 1250.
         myBytes = ConvertInt32ToArray(MyRecLongtitude * 100000.0)
-        Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-        jj += myBytes.Length
+        Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+        index += myBytes.Length
 
         myBytes = ConvertInt32ToArray(MyRecLatitude * 100000.0)
-        Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-        jj += myBytes.Length
+        Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+        index += myBytes.Length
 
         myBytes = ConvertShortToArray(MyRecSpeed * 10)
-        Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-        jj += myBytes.Length
+        Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+        index += myBytes.Length
 
         myBytes = ConvertShortToArray(altitude * 10)
-        Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-        jj += myBytes.Length
+        Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+        index += myBytes.Length
 
-        ms(jj) = IsValideGpsInfo
-        jj += 1
+        ms(index) = IsValideGpsInfo
+        index += 1
 
         myBytes = ConvertShortToArray(MyRecAngel)
-        Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-        jj += myBytes.Length
+        Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+        index += myBytes.Length
 
-        ms(jj) = IsLoadOn
-        jj += 1
+        ms(index) = IsLoadOn
+        index += 1
 
 
         myBytes = ConvertShortToArray(voltage * 100)
-        Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
+        Array.Copy(myBytes, 0, ms, index, myBytes.Length)
 
-        jj += myBytes.Length
+        index += myBytes.Length
 
         Return ms
 
@@ -1747,10 +1747,10 @@ Public Class ClassSendMsg
 
         ' The packet is 48 bytes with fixed offsets: ID 0-14, date 15-21, longitude 22-25,
         ' latitude 26-29, speed 30-31, altitude 32-33, validity 34, temp 35-36, angle 37-38,
-        ' voltage 39-40, oil 41-43, distance 44-47. jj advances by these fixed widths rather than
+        ' voltage 39-40, oil 41-43, distance 44-47. index advances by these fixed widths rather than
         ' by what each helper returns, so every helper must return exactly that many bytes.
         Dim ms(47) As Byte
-        Dim jj = 0
+        Dim index = 0
 
         Dim myBytes() As Byte
         With Me
@@ -1764,59 +1764,59 @@ Public Class ClassSendMsg
                 IIf(.MyTerminalID.Length = 15, .MyTerminalID, _
                     ModulePacket.StrDup(.MyTerminalID, 15))
             myBytes = ConvertStringToArray(.MyTerminalID, 15)
-            Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-            jj += 15
+            Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+            index += 15
 
 
             myBytes = ConvertDateToBcdFullYear(.MyRecDate)
-            Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-            jj += 7
+            Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+            index += 7
 
             ' Coordinates go in as 8 BCD digits of the value times 100000; 116.03612 gives
             ' 11603612.
             myBytes = GetBCDArray(Convert.ToInt64(.MyRecLongtitude * 100000.0) / 1, 8, "")
-            Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-            jj += 4
+            Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+            index += 4
 
             myBytes = GetBCDArray(Convert.ToInt64(.MyRecLatitude * 100000.0) / 1, 8, "")
-            Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-            jj += 4
+            Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+            index += 4
 
             myBytes = ConvertShortToArray(.MyRecSpeed)
-            Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-            jj += 2
+            Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+            index += 2
 
             myBytes = ConvertShortToArray(.altitude)
-            Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-            jj += 2
+            Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+            index += 2
 
-            ms(jj) = .IsValideGpsInfo
-            jj += 1
+            ms(index) = .IsValideGpsInfo
+            index += 1
 
             ' Two decimals are kept in a 4-digit BCD field, so 25.5 gives 2550.
             myBytes = GetBCDArray(Convert.ToInt64(.temp * 100) / 1, 4, "")
 
-            Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-            jj += 2
+            Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+            index += 2
 
             myBytes = ConvertShortToArray(.MyRecAngel * 100)
 
-            Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-            jj += 2
+            Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+            index += 2
 
 
             myBytes = GetBCDArray(Convert.ToInt64(.voltage * 100) / 1, 4, "")
-            Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
+            Array.Copy(myBytes, 0, ms, index, myBytes.Length)
 
-            jj += 2
+            index += 2
 
             ' Oil times 100 goes into 6 BCD digits (3 bytes), so 1234.56 gives 123456.
             myBytes = GetBCDArray(Convert.ToInt64(.Oil * 100) / 1, 6, "")
-            Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
-            jj += 3
+            Array.Copy(myBytes, 0, ms, index, myBytes.Length)
+            index += 3
 
             myBytes = GetBCDArray(Convert.ToInt64(.Distance) / 1, 8, "")
-            Array.Copy(myBytes, 0, ms, jj, myBytes.Length)
+            Array.Copy(myBytes, 0, ms, index, myBytes.Length)
 
         End With
 
