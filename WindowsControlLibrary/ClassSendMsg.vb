@@ -1418,16 +1418,13 @@ Public Class ClassSendMsg
                 Dim rec As Byte = Me.IsValideGpsInfo
 
 
-                Dim str As String = String.Format("{0}*{1}*{2}*{3}*{4}*{5}*{6}*{7}*{8}*{9}*{10}*{11}*{12}*{13}*{14}*{15}*{16}*{17}*{18}*{19}*{20}*{21}*{22}*{23}*{24}*{25}*{26}*{27}*{28}", _
+                Return String.Format("{0}*{1}*{2}*{3}*{4}*{5}*{6}*{7}*{8}*{9}*{10}*{11}*{12}*{13}*{14}*{15}*{16}*{17}*{18}*{19}*{20}*{21}*{22}*{23}*{24}*{25}*{26}*{27}*{28}", _
                        .MyRecAngel, .altitudeValue, .Distance.ToString("f2"), _
                        .Oil.ToString("f4"), .temp.ToString("f4"), .SystemTime.ToString(), _
                         power, .MyRecLatitude.ToString("f4"), .MyRecLongtitude.ToString("f4"), _
                         .MyRecSpeed.ToString(), .VehicleSN, .Vno, .voltage.ToString("f2"), _
                        load, rec, .Tag, .presure, .weight, .AccX, .AccY, .AccZ, .ps1, .ps2, .ps3, .ps4, _
                          .pd1, .pd2, .pd3, .pd4)
-
-
-                Return str
 
 
             End With
