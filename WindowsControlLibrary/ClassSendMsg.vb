@@ -1340,9 +1340,9 @@ Public Class ClassSendMsg
 
 
             '9
-            Dim dingwei = CInt(Me.MyRecAngel / 1)
+            Dim angle = CInt(Me.MyRecAngel / 1)
             ' Angle and speed are written in hex: 270 gives 10E and 60 gives 3C.
-            sb.Append(Hex(dingwei))
+            sb.Append(Hex(angle))
 
             sb.Append("|")
 
