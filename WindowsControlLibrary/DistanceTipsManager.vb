@@ -229,17 +229,17 @@ Public Class DistanceTipsManager
                 & "ON Vehicle.TerminalID = DistanceTips.terminalID " _
                 & " WHERE (DistanceTips.batched = 'false') AND (_Grouping.CenterSN =" & csn & ") "
 
-            Dim oils As New List(Of ClassDistanceTipsLog)
+            Dim logs As New List(Of ClassDistanceTipsLog)
             Using r As SqlClient.SqlDataReader = ModuleSql.SqlGetReader(sqlConn, sql, "GetDistanceTipsLogNoBatchByCsn")
-                Dim oil As ClassDistanceTipsLog
+                Dim log As ClassDistanceTipsLog
                 While r.Read()
-                    oil = GetDistanceTipsLogFromReader(r)
-                    If Not oil Is Nothing Then
-                        oils.Add(oil)
+                    log = GetDistanceTipsLogFromReader(r)
+                    If Not log Is Nothing Then
+                        logs.Add(log)
                     End If
                 End While
             End Using
-            Return oils
+            Return logs
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetDistanceTipsLogNoBatchByCsn")
         End Try
@@ -301,16 +301,16 @@ Public Class DistanceTipsManager
             End If
 
             Using r As SqlClient.SqlDataReader = ModuleSql.SqlGetReader(myConn, sql, "GetDistanceTipsLogByCsn")
-                Dim oils As New List(Of ClassDistanceTipsLog)
-                Dim oil As ClassDistanceTipsLog
+                Dim logs As New List(Of ClassDistanceTipsLog)
+                Dim log As ClassDistanceTipsLog
                 While r.Read()
-                    oil = GetDistanceTipsLogFromReader(r)
-                    If Not oil Is Nothing Then
-                        oils.Add(oil)
+                    log = GetDistanceTipsLogFromReader(r)
+                    If Not log Is Nothing Then
+                        logs.Add(log)
                     End If
                 End While
                 ' Returning inside Using still disposes the reader.
-                Return oils
+                Return logs
             End Using
 
         Catch ex As Exception
