@@ -7,11 +7,11 @@ Public Class ClassOilOm
     Public Function BatchFromTxt(sr As System.IO.StreamReader, ByRef unformatStr As String) As List(Of ClassOilOm)
         Try
             Dim myDic As New Dictionary(Of String, List(Of ClassOilSampling))
-            Dim cc As Integer = 0
+            Dim lineIndex As Integer = 0
             Do While sr.EndOfStream = False
                 Dim r As String = sr.ReadLine
-                ' The first line (cc = 0) is never parsed or added to unformatStr.
-                If cc > 0 Then
+                ' The first line (lineIndex = 0) is never parsed or added to unformatStr.
+                If lineIndex > 0 Then
                     Dim sgp As New ClassOilSampling
                     Select Case sgp.FromTxtLine(r)
                         Case True
@@ -30,7 +30,7 @@ Public Class ClassOilOm
                             unformatStr += vbCrLf & r
                     End Select
                 End If
-                cc += 1
+                lineIndex += 1
             Loop
             Dim sdfl As New List(Of ClassOilOm)
             For Each msg In myDic
