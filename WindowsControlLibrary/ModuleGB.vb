@@ -1,9 +1,8 @@
 Module ModuleGB
     Public Function BatchMsgHeadCombin(ByVal msgId As GBPlatform.EnumGBMsgDefine, ByVal isPacketSplit As GBPlatform.IsPacketSplit, ByVal isEncrypt As GBPlatform.IsEncrypt, _
                                ByVal simCard As String, ByVal msgSerialNo As UInt16, ByVal bodyLen As UInt16, ByVal subMsgTotal As UInt16, ByVal subMsgSerialNo As UInt16) As Array
-        Dim destSubMsgArea = isPacketSplit
         Dim subLen As Byte = 0
-        If destSubMsgArea <> 0 Then
+        If isPacketSplit <> 0 Then
             subLen = 4
         End If
 
