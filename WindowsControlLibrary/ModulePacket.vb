@@ -26,8 +26,7 @@ Public Module ModulePacket
             s = s.Replace("H", 0)
             Dim j = 0
             While j < 6
-                Dim ListN5 = CByte(Mid(s, j * 2 + 1, 2))
-                br(j) = ListN5
+                br(j) = CByte(Mid(s, j * 2 + 1, 2))
                 j += 1
             End While
         Catch ex As Exception
@@ -242,8 +241,7 @@ Public Module ModulePacket
     ''' </summary>
     Public Function GetDateFromUtc(t As Long) As DateTime
         Dim d As DateTime = New DateTime(1970, 1, 1, 0, 0, 0)
-        Dim dt As Date = DateAdd(DateInterval.Second, t, d)
-        Return dt
+        Return DateAdd(DateInterval.Second, t, d)
     End Function
     ''' <summary>
     ''' d is measured from the epoch as given, without conversion to UTC, so a local time is offset
@@ -251,8 +249,7 @@ Public Module ModulePacket
     ''' </summary>
     Public Function ConvertDateToUtc(d As DateTime) As Long
         Dim d1 As DateTime = New DateTime(1970, 1, 1, 0, 0, 0)
-        Dim t As Long = DateDiff(DateInterval.Second, d1, d)
-        Return t
+        Return DateDiff(DateInterval.Second, d1, d)
     End Function
     Public Function GetDateFromUtcMs(t As Long) As DateTime
         Dim d As DateTime = New DateTime(1970, 1, 1, 0, 0, 0)
@@ -276,8 +273,7 @@ Public Module ModulePacket
             ' Hex prints each BCD byte as its two digits, and VB adds a numeric string to a number
             ' numerically, so year byte 0x31 gives 31 + 2000. Seconds are fixed at 0, and any
             ' failure returns DateTime.MinValue.
-            Dim d As DateTime = New DateTime(Hex(tmp(0)) + 2000, Hex(tmp(1)), Hex(tmp(2)), Hex(tmp(3)), Hex(tmp(4)), 0)
-            Return d
+            Return New DateTime(Hex(tmp(0)) + 2000, Hex(tmp(1)), Hex(tmp(2)), Hex(tmp(3)), Hex(tmp(4)), 0)
 
         Catch ex As Exception
         End Try
@@ -288,8 +284,7 @@ Public Module ModulePacket
             Dim tmp(length - 1) As Byte
             Array.Copy(bcd, index, tmp, 0, tmp.Length)
             ' The two year bytes are joined as text, so 0x12 0x34 gives "1234" before conversion.
-            Dim d As DateTime = New DateTime(Hex(tmp(0)) + tmp(1).ToString("X2"), Hex(tmp(2)), Hex(tmp(3)), Hex(tmp(4)), Hex(tmp(5)), 0)
-            Return d
+            Return New DateTime(Hex(tmp(0)) + tmp(1).ToString("X2"), Hex(tmp(2)), Hex(tmp(3)), Hex(tmp(4)), Hex(tmp(5)), 0)
 
         Catch ex As Exception
         End Try
@@ -302,8 +297,7 @@ Public Module ModulePacket
             Array.Copy(bcd, index, tmp, 0, tmp.Length)
             ' Seven BCD bytes. The year is read from two bytes as four digits, so 0x12 0x34 gives
             ' 1234.
-            Dim d As DateTime = New DateTime(GetBCDStr(tmp, 2, 0), GetBCDStr(tmp, 1, 2), GetBCDStr(tmp, 1, 3), GetBCDStr(tmp, 1, 4), GetBCDStr(tmp, 1, 5), GetBCDStr(tmp, 1, 6))
-            Return d
+            Return New DateTime(GetBCDStr(tmp, 2, 0), GetBCDStr(tmp, 1, 2), GetBCDStr(tmp, 1, 3), GetBCDStr(tmp, 1, 4), GetBCDStr(tmp, 1, 5), GetBCDStr(tmp, 1, 6))
 
         Catch ex As Exception
         End Try
@@ -349,9 +343,7 @@ Public Module ModulePacket
             Dim o(-1) As Byte
             Return o
         End If
-        Dim b As Array
-        b = Text.Encoding.GetEncoding("GBK").GetBytes(s)
-        Return b
+        Return Text.Encoding.GetEncoding("GBK").GetBytes(s)
     End Function
     ''' <summary>
     ''' Builds a fixed-length field. Short text is followed by zero bytes, and longer text is cut to
@@ -376,9 +368,7 @@ Public Module ModulePacket
     ''' </summary>
     Public Function ConvertStringToDouble(s As String) As Double
         If IsNumeric(s) Then
-            Dim d As Double
-            d = CDbl(s)
-            Return d
+            Return CDbl(s)
         End If
         Return 0
     End Function
@@ -407,9 +397,7 @@ Public Module ModulePacket
             s = Left(s, l)
         End If
         s = StrDup(s, l)
-        Dim c() As Byte
-        c = Text.Encoding.GetEncoding("GBK").GetBytes(s)
-        Return c
+        Return Text.Encoding.GetEncoding("GBK").GetBytes(s)
     End Function
     ''' <summary>
     ''' s is truncated by characters but copied by bytes, so its GBK form must fit in l bytes or
@@ -634,8 +622,7 @@ Public Module ModulePacket
         i += 1
         Dim s As Byte = recBytes(i)
         i += 1
-        Dim time As New DateTime(y + 2000, mo, d, h, m, s)
-        Return time
+        Return New DateTime(y + 2000, mo, d, h, m, s)
     End Function
     ''' <summary>
     ''' BitConverter reads in machine order, which is little-endian on x86 and x64, so reversing the
@@ -702,25 +689,21 @@ Public Module ModulePacket
     End Function
     Public Function ConvertBcdHexToDate(bcd() As Byte) As DateTime
         ' Expects six BCD bytes in yyMMddHHmmss order; 0x31 in the first byte gives year 2031.
-        Dim d As DateTime = New DateTime(Hex(bcd(0)) + 2000, Hex(bcd(1)), Hex(bcd(2)), Hex(bcd(3)), Hex(bcd(4)), Hex(bcd(5)))
-        Return d
+        Return New DateTime(Hex(bcd(0)) + 2000, Hex(bcd(1)), Hex(bcd(2)), Hex(bcd(3)), Hex(bcd(4)), Hex(bcd(5)))
     End Function
     Public Function ConvertBcdHexToDateFullYear(bcd() As Byte) As DateTime
         ' ToString("d2") followed by Hex turns the first year byte back into its BCD digits, and
         ' ToString("X2") keeps both digits of the second; they are then concatenated: 0x12 0x34
         ' gives year 1234.
-        Dim d As DateTime = New DateTime(Hex(bcd(0).ToString("d2")) + bcd(1).ToString("X2"), Hex(bcd(2)), Hex(bcd(3)), Hex(bcd(4)), Hex(bcd(5)), Hex(bcd(6)))
-        Return d
+        Return New DateTime(Hex(bcd(0).ToString("d2")) + bcd(1).ToString("X2"), Hex(bcd(2)), Hex(bcd(3)), Hex(bcd(4)), Hex(bcd(5)), Hex(bcd(6)))
     End Function
     Public Function ConvertBcdHexToDateYYYYMMDD(bcd() As Byte) As DateTime
-        Dim d As DateTime = New DateTime(Hex(bcd(0).ToString("d2")) + bcd(1).ToString("X2"), Hex(bcd(2)), Hex(bcd(3)))
-        Return d
+        Return New DateTime(Hex(bcd(0).ToString("d2")) + bcd(1).ToString("X2"), Hex(bcd(2)), Hex(bcd(3)))
     End Function
     Public Function ConvertBcdHexToDateFullYear(recBytes() As Byte, startIndex As Integer) As DateTime
         Dim st(6) As Byte
         Array.Copy(recBytes, startIndex, st, 0, st.Length)
-        Dim d As DateTime = New DateTime(Hex(st(0).ToString("d2")) + st(1).ToString("X2"), Hex(st(2)), Hex(st(3)), Hex(st(4)), Hex(st(5)), Hex(st(6)))
-        Return d
+        Return New DateTime(Hex(st(0).ToString("d2")) + st(1).ToString("X2"), Hex(st(2)), Hex(st(3)), Hex(st(4)), Hex(st(5)), Hex(st(6)))
     End Function
     Public Function ConvertBcdHexToDateFullYear(bcdStr As String) As DateTime
         Try
@@ -761,8 +744,7 @@ Public Module ModulePacket
     ''' makes CULng throw.
     ''' </summary>
     Public Function ConvertBcdToUInt(bcd() As Byte) As UInt64
-        Dim d As UInt64 = CULng(BitConverter.ToString(bcd).Replace("-", ""))
-        Return d
+        Return CULng(BitConverter.ToString(bcd).Replace("-", ""))
     End Function
     ''' <summary>
     ''' Reverses the bytes first, so the least significant digit pair comes first: 34 12 gives 1234.
@@ -771,30 +753,25 @@ Public Module ModulePacket
         Dim arr(len - 1) As Byte
         Array.Copy(data, startIndex, arr, 0, len)
         Array.Reverse(arr)
-        Dim d As UInt64 = CULng(BitConverter.ToString(arr).Replace("-", ""))
-        Return d
+        Return CULng(BitConverter.ToString(arr).Replace("-", ""))
     End Function
     Public Function ConvertBcdToUInt(data() As Byte, startIndex As Integer, len As Integer) As UInt64
         Dim arr(len - 1) As Byte
         Array.Copy(data, startIndex, arr, 0, len)
-        Dim d As UInt64 = CULng(BitConverter.ToString(arr).Replace("-", ""))
-        Return d
+        Return CULng(BitConverter.ToString(arr).Replace("-", ""))
     End Function
     Public Function ConvertBcdToDate(bcd() As Byte) As DateTime
         ' Bytes are used as plain numbers, not BCD, so month 12 must arrive as 0x0C.
-        Dim d As DateTime = New DateTime(bcd(0) + 2000, bcd(1), bcd(2), bcd(3), bcd(4), bcd(5))
-        Return d
+        Return New DateTime(bcd(0) + 2000, bcd(1), bcd(2), bcd(3), bcd(4), bcd(5))
     End Function
     Public Function ConvertBcdToDateFullYear(bcd() As Byte) As DateTime
         ' ToString("d2") keeps leading zeros, so bytes 19 and 5 give year "1905".
-        Dim d As DateTime = New DateTime((bcd(0).ToString("d2") + bcd(1).ToString("d2")), bcd(2), bcd(3), bcd(4), bcd(5), bcd(6))
-        Return d
+        Return New DateTime((bcd(0).ToString("d2") + bcd(1).ToString("d2")), bcd(2), bcd(3), bcd(4), bcd(5), bcd(6))
     End Function
     Public Function ConvertBcdToDateFullYear(recBytes() As Byte, startIndex As Integer) As DateTime
         Dim st(6) As Byte
         Array.Copy(recBytes, startIndex, st, 0, st.Length)
-        Dim d As DateTime = New DateTime((st(0).ToString("d2") + st(1).ToString("d2")), st(2), st(3), st(4), st(5), st(6))
-        Return d
+        Return New DateTime((st(0).ToString("d2") + st(1).ToString("d2")), st(2), st(3), st(4), st(5), st(6))
     End Function
     Public Function ConvertBcdToDateFullYear(bcdStr As String) As DateTime
         Try
@@ -848,8 +825,7 @@ Public Module ModulePacket
         Dim m As Integer = Mid(ds, index, 2)
         index += 2
         Dim s As Integer = Mid(ds, index, 2)
-        Dim time As New DateTime(y, mm, d, h, m, s)
-        Return time
+        Return New DateTime(y, mm, d, h, m, s)
     End Function
     Public Function ConvertDateToBcd(d As DateTime) As Byte()
         ' Twelve digits from yyMMddHHmmss fill exactly the 6 bytes that GetBCDArray(s) produces.
@@ -1014,8 +990,7 @@ Public Module ModulePacket
         Dim arr() As String = hexStr.Split("-")
         Dim b(arr.Length - 1) As Byte
         For index As Integer = 0 To arr.Length - 1
-            Dim str = arr(index)
-            b(index) = Convert.ToByte(str, 16)
+            b(index) = Convert.ToByte(arr(index), 16)
         Next
         Return b
     End Function
