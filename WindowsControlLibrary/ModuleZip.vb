@@ -9,7 +9,6 @@ Public Module ModuleZip
     ''' Returns Nothing for null or empty input and after a logged exception.
     ''' </summary>
     Public Function ZipNs(ByVal s As String, ByVal b64o As Base64FormattingOptions) As String
-        Dim result = String.Empty
         Try
             If Not String.IsNullOrEmpty(s) Then
                 Dim sBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(s)
@@ -43,7 +42,6 @@ Public Module ModuleZip
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function ZipNsUnicode(ByVal s As String, ByVal b64o As Base64FormattingOptions) As String
-        Dim result = String.Empty
         Try
             If Not String.IsNullOrEmpty(s) Then
                 ' These are UTF-16 bytes, so the prefix is twice the character count; for example,
@@ -132,7 +130,6 @@ Public Module ModuleZip
         Try
             If Not String.IsNullOrEmpty(s) Then
                 Dim bytes() As Byte = Convert.FromBase64String(s)
-                Dim rawSize As Integer = 0
                 Dim rawData(bytes.Length - 4 - 1) As Byte
                 Array.Copy(bytes, 4, rawData, 0, rawData.Length)
                 result = System.Text.Encoding.UTF8.GetString(rawData)
