@@ -4,20 +4,20 @@
 ''' </summary>
 Public Class PCodeManager
     Private pCodeList As List(Of PCode)
-    Private currentDir As String
+    Private pCodeFile As String
 
     Public Sub New()
         pCodeList = New List(Of PCode)
         Try
             With My.Computer.FileSystem
-                currentDir = .CurrentDirectory & "\pcode.txt"
+                pCodeFile = .CurrentDirectory & "\pcode.txt"
                 ' Each line is name,code with spaces trimmed. Short lines and non-numeric codes
                 ' are skipped, and a missing file leaves the list empty.
-                If .FileExists(currentDir) Then
+                If .FileExists(pCodeFile) Then
                     '打开文件
                     Dim strArr() As String = {","}
 
-                    Using MyReader As Microsoft.VisualBasic.FileIO.TextFieldParser = .OpenTextFieldParser(currentDir, strArr)
+                    Using MyReader As Microsoft.VisualBasic.FileIO.TextFieldParser = .OpenTextFieldParser(pCodeFile, strArr)
                     '直接使用Microsoft.VisualBasic.FileIO.FileSystem.OpenTextFieldParser也是一样的
                     MyReader.TrimWhiteSpace = True
 
