@@ -47,8 +47,7 @@ Public Class PCodeManager
     ''' </summary>
     Public Sub Add(area As String, pcode As String)
         Try
-            Dim tempPCode As New PCode With {.gt = Convert.ToInt32(pcode), .Privince = area}
-            pCodeList.Add(tempPCode)
+            pCodeList.Add(New PCode With {.gt = Convert.ToInt32(pcode), .Privince = area})
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "PCodeManager_Add")
         End Try
