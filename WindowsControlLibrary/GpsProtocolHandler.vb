@@ -523,15 +523,15 @@ Public Class GpsProtocolHandler
                 ' In status byte 0, bit 0 is GPS validity and bit 1 is emergency. Bits 2 and 3
                 ' form a two-bit state in which 0 leaves IsLoadOn unchanged. &H0D gives valid,
                 ' no emergency, state 3.
-                Dim tmp As Byte = ArrayStatus(0)
-                If (tmp And &H1) = 1 Then
+                Dim statusByte As Byte = ArrayStatus(0)
+                If (statusByte And &H1) = 1 Then
                     .IsValideGpsInfo = EnumIsValideGps.高精度
                 Else
                     .IsValideGpsInfo = EnumIsValideGps.无效
                 End If
 
                 '紧急报警
-                If ((tmp >> 1) And 1) <> 0 Then
+                If ((statusByte >> 1) And 1) <> 0 Then
                     ' Alerts are raised while the With block is still filling sMsg. At this
                     ' point only altitude, distance and GPS validity are set, so alert
                     ' handlers cannot rely on time, position or speed.
@@ -539,7 +539,7 @@ Public Class GpsProtocolHandler
                 End If
 
                 '震动状态
-                Select Case (tmp >> 2) And 3
+                Select Case (statusByte >> 2) And 3
                     Case 0
                     Case 1
                         .IsLoadOn = EnumLoadOnState.停转
@@ -551,34 +551,34 @@ Public Class GpsProtocolHandler
 
                 ' Bit 6 of this byte sets IsPowerOn, but bit 0 of the third status byte
                 ' replaces it below. Bits 4, 0 and 1 raise alerts.
-                tmp = ArrayStatus(1)
+                statusByte = ArrayStatus(1)
                 '充电状态
-                If ((tmp >> 6) And 1) <> 0 Then
+                If ((statusByte >> 6) And 1) <> 0 Then
                     .IsPowerOn = EnumIsPowerOn.点火
                 Else
                     .IsPowerOn = EnumIsPowerOn.熄火
                 End If
 
                 '超速报警
-                If ((tmp >> 4) And 1) <> 0 Then
+                If ((statusByte >> 4) And 1) <> 0 Then
                     RaiseEvent recAlert(o, itcp, sMsg, EnumAlertBit.超速报警)
                 End If
 
                 '欠压报警
-                If (tmp And 1) <> 0 Then
+                If (statusByte And 1) <> 0 Then
                     RaiseEvent recAlert(o, itcp, sMsg, EnumAlertBit.欠压报警)
                 End If
 
                 '断电报警
-                If ((tmp >> 1) And 1) <> 0 Then
+                If ((statusByte >> 1) And 1) <> 0 Then
                     RaiseEvent recAlert(o, itcp, sMsg, EnumAlertBit.断电报警)
                 End If
 
-                tmp = ArrayStatus(2)
+                statusByte = ArrayStatus(2)
 
                 '点火状态
 
-                If (tmp And 1) <> 0 Then
+                If (statusByte And 1) <> 0 Then
                     .IsPowerOn = EnumIsPowerOn.点火
                 Else
                     .IsPowerOn = EnumIsPowerOn.熄火
@@ -640,7 +640,7 @@ Public Class GpsProtocolHandler
 
             Dim tid As String
             Dim cmd As EnumXWRJCmdType
-            Dim tmp As EnumXWRJOprAckCode
+            Dim oprAckCode As EnumXWRJOprAckCode
             Dim MWPara As Byte()
             Dim MWPara1 As Byte()
             Dim seq As ULong
@@ -657,7 +657,7 @@ Public Class GpsProtocolHandler
 
             index = index + 6
             '明文加密标识 有效信息长度 要素信息
-            tmp = body(index)
+            oprAckCode = body(index)
             index = index + 1
 
             seq = GetInt32FromByteArray(body, index)
@@ -667,7 +667,7 @@ Public Class GpsProtocolHandler
             index = index + 1
 
 
-            Select Case tmp
+            Select Case oprAckCode
                 Case EnumXWRJOprAckCode.明文
 
                     Select Case cmd
