@@ -599,8 +599,7 @@ Public Class ClassPlanetDataManager
                 Do While sqlreader.Read
                     ' The first row is returned even if mapping gave Nothing; later rows are not
                     ' tried.
-                    Dim sm As ClassSendMsg = GetPlanetDataFromReader(sqlreader, sqlreader("TerminalID"), True, isCorrect)
-                    Return sm
+                    Return GetPlanetDataFromReader(sqlreader, sqlreader("TerminalID"), True, isCorrect)
                 Loop
             End Using
         Catch ex As Exception
