@@ -52,8 +52,7 @@ Public Class ClassPAlert
 
     '只有告警时使用. 其他地方不行
     Public Function FromStrShort(recStr As String) As Boolean
-        Dim strArr As String() = recStr.Split(",")
-        Return FromStrShort(strArr)
+        Return FromStrShort(recStr.Split(","))
 
     End Function
 

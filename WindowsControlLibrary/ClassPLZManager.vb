@@ -87,10 +87,9 @@ Public Class ClassPLZManager
             ' logged, and nothing is added.
             Dim tid As String = GetTidByVsn(CInt(myStr(2)), vl)
             Dim v As ClassZoneAlertSet = New ClassZoneAlertSet
-            Dim rzl As Boolean = v.FromStr(myStr, 2)
             ' Sets that FromStr rejects are dropped. Accepted ones go in as 未动, so they do not
             ' count as pending changes.
-            If rzl Then
+            If v.FromStr(myStr, 2) Then
 
                 Add(tid, v, ClassZoneAlertSet.EnumChangeType.未动)
             End If
@@ -135,8 +134,7 @@ Public Class ClassPLZManager
                 End If
             Else
                 map.ChangeType = changeType
-                Dim z As ClassVehicleMoveAlertProperty = New ClassVehicleMoveAlertProperty(changeType, map, tid)
-                vmaList.Add(z)
+                vmaList.Add(New ClassVehicleMoveAlertProperty(changeType, map, tid))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassPLZManager_Add")
@@ -161,8 +159,7 @@ Public Class ClassPLZManager
                     vmaList(x).MAP.Add(map)
                 End If
             Else
-                Dim z As ClassVehicleMoveAlertProperty = New ClassVehicleMoveAlertProperty(ClassZoneAlertSet.EnumChangeType.新加, map, tid)
-                vmaList.Add(z)
+                vmaList.Add(New ClassVehicleMoveAlertProperty(ClassZoneAlertSet.EnumChangeType.新加, map, tid))
             End If
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassPLZManager_Add")

@@ -1543,8 +1543,7 @@ Public Class ClassSendMsg
     Public Sub FromStrForExtend(ByVal recEntireStr As String)
 
         Try
-            Dim str = recEntireStr.Split("*")
-            FromArrayForExtend(str)
+            FromArrayForExtend(recEntireStr.Split("*"))
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassExtendInfo_FromsTRING")
