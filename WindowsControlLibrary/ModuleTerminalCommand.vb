@@ -287,8 +287,8 @@ Public Module ModuleTerminalCommand
 
     Public Function GetCmdSleep(ByVal csn As Integer, ByVal tid As String, ByVal sleepMode As EnumSleepMode) As String
         If IsValidTid(tid) = False Then Return Nothing
-        Dim oprModeB As Byte = CInt(sleepMode)
-        Return String.Format("cmdsleep,{0},{1},{2};", csn, tid, oprModeB)
+        Dim sleepModeB As Byte = CInt(sleepMode)
+        Return String.Format("cmdsleep,{0},{1},{2};", csn, tid, sleepModeB)
     End Function
 
     Public Function GetCmdDriveLongTimeAlert(ByVal csn As Integer, ByVal tid As String, ByVal oprMode As EnumDriveLongTimeAlertOprMode, ByVal workTime As Integer, ByVal restTime As Integer) As String
