@@ -241,8 +241,8 @@ Public Module ModuleTerminalCommand
 
     Public Function GetCmdAccAlert(ByVal csn As Integer, ByVal tid As String, ByVal Open As Boolean) As String
         If IsValidTid(tid) = False Then Return Nothing
-        Dim transB As Byte = IIf(Open, 1, 0)
-        Return String.Format("cmdaccalert,{0},{1},{2};", csn, tid, transB)
+        Dim openB As Byte = IIf(Open, 1, 0)
+        Return String.Format("cmdaccalert,{0},{1},{2};", csn, tid, openB)
     End Function
 
     Public Function GetCmdModeSelect(ByVal csn As Integer, ByVal tid As String, ByVal transMode As Byte, ByVal deviceModel As Byte) As String
@@ -368,8 +368,8 @@ Public Module ModuleTerminalCommand
 
     Public Function GetCmdCtrlEquipmentForZFX(ByVal csn As Integer, ByVal tid As String, ByVal Open As Boolean, ByVal workTime As Integer, ByVal tempUpper As Integer, ByVal tempLower As Integer) As String
         If IsValidTid(tid) = False Then Return Nothing
-        Dim transB As Byte = IIf(Open, 1, 0)
-        Return String.Format("{0},{1},{2},{3},{4},{5},{6};", [Enum].GetName(GetType(EnumTerminalCmdEnglish), EnumTerminalCmdEnglish.cmdctrequ), csn, tid, transB, workTime, tempUpper, tempLower)
+        Dim openB As Byte = IIf(Open, 1, 0)
+        Return String.Format("{0},{1},{2},{3},{4},{5},{6};", [Enum].GetName(GetType(EnumTerminalCmdEnglish), EnumTerminalCmdEnglish.cmdctrequ), csn, tid, openB, workTime, tempUpper, tempLower)
     End Function
 #End Region
 
