@@ -80,9 +80,9 @@ Namespace ZenriRen
         ''' </summary>
         Public Function ConvertDGRow2OnlineReportClass(r As DataGridViewRow) As ClassZenriRenOnlineReport
             Try
-                Dim fix As New ClassZenriRenOnlineReport
+                Dim onlineReport As New ClassZenriRenOnlineReport
 
-                With fix
+                With onlineReport
                     .rowIndex = CInt(r.Cells("rowIndex").Value)
                     .Rcv_Name = CStr(r.Cells("Rcv_Name").Value)
                     .blade_model = CStr(r.Cells("blade_model").Value)
@@ -123,7 +123,7 @@ Namespace ZenriRen
 
                 End With
 
-                Return fix
+                Return onlineReport
             Catch ex As Exception
                 ' Logged under the name ConvertDGRow2Class, not this method's name. Search logs
                 ' for that label.
