@@ -92,8 +92,7 @@ Partial Public Class ClassZenriRenManager
             ' beginDate is copied from the stored createDate, not from the current time. Every row
             ' with this Doc_Number is changed. 0 means no match and -1 means an error.
             Dim strSql As String = "update FiveData set beginDate=createDate where Doc_Number='" & Replace(Trim(docNum), "'", "''") & "'"
-            Dim eft As Integer = SqlExecuteNonQuery(sqlConn, strSql)
-            Return eft
+            Return SqlExecuteNonQuery(sqlConn, strSql)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "UpdateFiveDataBeginDateByDocNum")
         End Try
@@ -132,10 +131,9 @@ Partial Public Class ClassZenriRenManager
                     ' detail rows are not touched and -1 is returned.
                     If eft > 0 Then
                         Dim strSqldetail As String = "update FiveDetailData set currentState=" & CByte(runState) & " where Header_Id='" & Replace(fd.Header_Id, "'", "''") & "'"
-                        Dim eftDetail As Integer = SqlExecuteNonQuery(sqlConn, strSqldetail)
                         ' This is the count of detail rows changed, not header rows. A header with
                         ' no detail rows returns 0, although its state did change.
-                        Return eftDetail
+                        Return SqlExecuteNonQuery(sqlConn, strSqldetail)
                     End If
                 End If
             End If
@@ -317,8 +315,7 @@ Partial Public Class ClassZenriRenManager
         Try
             ' Truncate removes every template at once and cannot be limited to one project.
             Dim strSql As String = "truncate table ZenriRenDailySample"
-            Dim eft As Integer = SqlExecuteNonQuery(sqlConn, strSql)
-            Return eft
+            Return SqlExecuteNonQuery(sqlConn, strSql)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ZenriRenDailyReportSampleRemoveAll")
         End Try
@@ -355,8 +352,7 @@ Partial Public Class ClassZenriRenManager
                 ' rowIndex is written unquoted as a number. The text fields are trimmed and have
                 ' their quotes doubled.
                 Dim strSql As String = "INSERT INTO ZenriRenDailySample (rowIndex, project_no, Rcv_name, machine_model, blade_model) VALUES (" & .rowIndex & ",'" & Replace(Trim(.project_no), "'", "''") & "','" & Replace(Trim(.Rcv_Name), "'", "''") & "','" & Replace(Trim(.machine_model), "'", "''") & "','" & Replace(Trim(.blade_model), "'", "''") & "')"
-                Dim eft As Integer = SqlExecuteNonQuery(sqlConn, strSql)
-                Return eft
+                Return SqlExecuteNonQuery(sqlConn, strSql)
             End With
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ZenriRenDailyReportSampleAdd")
@@ -493,10 +489,7 @@ Partial Public Class ClassZenriRenManager
                             ctm.Contract = Cta(0)
                         End If
 
-                        Dim fds As List(Of ClassFiveData) = GetFiveDataByRcvName(proj.project_name, sqlConn)
-
-
-                        ctm.FiveDataList = fds
+                        ctm.FiveDataList = GetFiveDataByRcvName(proj.project_name, sqlConn)
 
                         lst.Add(ctm)
                     Catch ex As Exception
