@@ -302,7 +302,7 @@ Namespace ZenriRen
                     ' Skips the Line_Status_Code field written by ToString. Assigning it here
                     ' would rerun the setter and replace the currentState just read from the
                     ' stored byte, so Line_Status_Code is left as it was after reading.
-                    i += 1                '先注释。FIVE-203要用 
+                    i += 1
                     .ITEM_INV_CATE_DESC = recArr(i) : i += 1
                     .ITEM_INV_CATEGORY = recArr(i) : i += 1
                     '如果还有后续字段才处理如下内容，否则不处理，保证兼容老的数据
