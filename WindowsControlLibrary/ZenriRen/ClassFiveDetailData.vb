@@ -203,7 +203,6 @@ Namespace ZenriRen
         ''' </summary>
         Public Overrides Function ToString() As String
             With Me
-                Dim category_Type = CInt(.category_Type)
                 ' The state is stored as a byte, so EnumFiveDataState values must stay within 0 to
                 ' 255 for the record to read back.
                 Dim currentState = CByte(.currentState)
