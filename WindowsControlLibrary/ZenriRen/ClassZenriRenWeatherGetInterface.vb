@@ -61,8 +61,7 @@ Public Class ClassZenrirenWeatherManager
             ' success False is returned.
             If tokenResult.success Then
                 Dim wtdata = New ClassZenriRenWeatherGetInterface()
-                Dim r = wtdata.GetWeather(lng, lat, tokenResult.token)
-                Return r
+                Return wtdata.GetWeather(lng, lat, tokenResult.token)
             Else
                 Return New ClassZenrirenWeatherResult
             End If
@@ -78,8 +77,7 @@ Public Class ClassZenrirenWeatherManager
     Public Function GetYujing(ByVal lng As Decimal, ByVal lat As Decimal) As ClassZenrirenWeatherYuJingWeek
         Try
             Dim wtdata = New ClassZenriRenWeatherGetYuJingInterface()
-            Dim r = wtdata.GetWeather(lng, lat)
-            Return r
+            Return wtdata.GetWeather(lng, lat)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenrirenWeatherManager GetYujing")
             tokenSp.Set()
