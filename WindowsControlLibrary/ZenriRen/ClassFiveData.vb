@@ -315,11 +315,11 @@ Public Class ClassFiveData
     ''' every later field when FromStr splits the line.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Dim idx As Integer
+        Dim stateNumber As Integer
         With Me
             ' The state is written as its numeric value, which FromStr reads back as a Byte. The
             ' enum values must stay within 0 to 255.
-            idx = [Enum].Parse(GetType(EnumFiveDataState), currentState)
+            stateNumber = [Enum].Parse(GetType(EnumFiveDataState), currentState)
             ' Dates go out through ConvertDateToUtcMs and come back through GetDateFromUtcMs. The
             ' two must remain a matching pair.
             Return _
@@ -329,7 +329,7 @@ Public Class ClassFiveData
             .Car_Card_Number & "," & _
             .Carrier_Name & "," & _
             .Carrier_Number & "," & _
-            idx & "," & _
+            stateNumber & "," & _
             .Doc_Number & "," & _
             .Driver_Name & "," & _
             .Driver_Phone & "," & _
