@@ -184,7 +184,7 @@ Namespace ZenriRen
 			sb.Append(infoName)
 			sb.Append("附近有天气异常状况，请各位物流服务商做好防护措施，确保安全运营：" & vbCrLf)
 
-			Dim temp As String = ""
+			Dim alertText As String = ""
 			For Each d As ClassZenrirenWeatherYuJingDay In dailyWeather
 				If d.times.Length > 0 Then
 					' A bad date in one day is logged and that day is skipped. The loop continues.
@@ -197,7 +197,7 @@ Namespace ZenriRen
 							'只排预测今天到第二天的
 							Dim yjStr As String = d.GetAlertString(yjLevelConf)
 							If yjStr.Length > 0 Then
-								temp &= yjStr
+								alertText &= yjStr
 							End If
 						End If
 					Catch ex As Exception
@@ -208,11 +208,11 @@ Namespace ZenriRen
 			Next
 
 			' With no matching day, the header is not returned either.
-			If temp.Length = 0 Then
+			If alertText.Length = 0 Then
 				Return ""
 			End If
 
-			Return sb.ToString() & temp
+			Return sb.ToString() & alertText
 		End Function
 
 		''' <summary>
@@ -268,7 +268,7 @@ Namespace ZenriRen
 			sb.Append(infoName)
 			sb.Append("天气情况如下:" & vbCrLf)
 
-			Dim temp As String = ""
+			Dim daysText As String = ""
 			For Each d As ClassZenrirenWeatherYuJingDay In dailyWeather
 				If d.times.Length > 0 Then
 					' DateDiff counts calendar-day boundaries from the day to now, so > -2 keeps
@@ -277,18 +277,18 @@ Namespace ZenriRen
 					If DateDiff(DateInterval.Day, CType(d.times, Date), Now) > -2 Then
 						Dim yj As String = d.ToString()
 						If yj.Length > 0 Then
-							temp &= d.ToString()
+							daysText &= d.ToString()
 						End If
 					End If
 				End If
 
 			Next
 
-			If temp.Length = 0 Then
+			If daysText.Length = 0 Then
 				Return ""
 			End If
 
-			Return sb.ToString() & temp
+			Return sb.ToString() & daysText
 		End Function
 
 	End Class
