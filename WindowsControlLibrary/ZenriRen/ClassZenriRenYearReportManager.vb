@@ -138,8 +138,8 @@ Public Class ClassZenriRenYearReportManager
             ' 2020".
             Dim array As String() = yearReportDate.Split(New String() {","}, StringSplitOptions.RemoveEmptyEntries)
             Dim whereYearTemp As String = ""
-            For Each there As String In array
-                whereYearTemp += "(ZenriRenYearReport.yearReportDate = '" + Replace(there, "'", "''") + "') or "
+            For Each reportYear As String In array
+                whereYearTemp += "(ZenriRenYearReport.yearReportDate = '" + Replace(reportYear, "'", "''") + "') or "
             Next
 
             If whereYearTemp.Length > 0 Then
