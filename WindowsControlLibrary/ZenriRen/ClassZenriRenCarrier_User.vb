@@ -47,10 +47,10 @@ Public Class ClassZenriRenCarrierUserManager
             Dim ql As New List(Of ClassZenriRenCarrierUser)
             Using dataReader = SqlGetReader(sqlConn, cmdTxt, "GetCarrierByCarrierName")
                 Do While (dataReader.Read())
-                    Dim sav As ClassZenriRenCarrierUser = GetSendCarrierFromReader(dataReader)
+                    Dim carrierUser As ClassZenriRenCarrierUser = GetSendCarrierFromReader(dataReader)
                     ' Rows that could not be mapped come back as Nothing and are left out.
-                    If sav IsNot Nothing Then
-                        ql.Add(sav)
+                    If carrierUser IsNot Nothing Then
+                        ql.Add(carrierUser)
                     End If
 
                 Loop
@@ -291,9 +291,9 @@ Public Class ClassZenriRenCarrierUserManager
             Dim ql As New List(Of ClassZenriRenCarrierUser)
             Using dataReader = SqlGetReader(sqlConn, cmdTxt, "GetCarrierUserListCommon")
                 Do While (dataReader.Read())
-                    Dim sav As ClassZenriRenCarrierUser = GetSendCarrierFromReader(dataReader)
-                    If sav IsNot Nothing Then
-                        ql.Add(sav)
+                    Dim carrierUser As ClassZenriRenCarrierUser = GetSendCarrierFromReader(dataReader)
+                    If carrierUser IsNot Nothing Then
+                        ql.Add(carrierUser)
                     End If
 
                 Loop
@@ -313,8 +313,8 @@ Public Class ClassZenriRenCarrierUserManager
     Public Function GetSendCarrierFromReader(ByVal r As SqlDataReader) As ClassZenriRenCarrierUser
         Try
 
-            Dim sav As New ClassZenriRenCarrierUser
-            With sav
+            Dim carrierUser As New ClassZenriRenCarrierUser
+            With carrierUser
                 ' A null in any column makes the assignment or cast throw, so the row is logged
                 ' and Nothing is returned. The list methods then skip that row instead of failing
                 ' the whole list.
@@ -326,7 +326,7 @@ Public Class ClassZenriRenCarrierUserManager
                 .loadManager = r.Item("loadManager")
                 .username_lms = CType(r.Item("username_lms"), String)
             End With
-            Return sav
+            Return carrierUser
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetSendCarrierUserFromReader")
         End Try
