@@ -11,10 +11,10 @@ Public Class ClassZenriRenDailyReportManager : Implements InterfaceSqlCommon(Of 
             Do While Not sr.EndOfStream
                 '调用方法读取一行数据
                 Dim s As String = sr.ReadLine
-                Dim ytm As New ClassZenriRenDailyReport
-                Dim isFormat As Boolean = ytm.FromTxtLine(s, isContainsYm)
+                Dim dailyReport As New ClassZenriRenDailyReport
+                Dim isFormat As Boolean = dailyReport.FromTxtLine(s, isContainsYm)
                 If isFormat Then
-                    tList.Add(ytm)
+                    tList.Add(dailyReport)
                 Else
                     unformatStr += vbCrLf & s
                 End If
