@@ -34,13 +34,13 @@ Public Class ClassFiveDataAldaNexUnsigned
                     ' Swaps item_num with ITEM_INV_CATEGORY and item_desc with ITEM_INV_CATE_DESC,
                     ' only for matched lines. A second run swaps them back and adds the lines
                     ' again.
-                    Dim til As String = d.item_num
+                    Dim swapValue As String = d.item_num
                     d.item_num = d.ITEM_INV_CATEGORY
-                    d.ITEM_INV_CATEGORY = til
+                    d.ITEM_INV_CATEGORY = swapValue
 
-                    til = d.item_desc
+                    swapValue = d.item_desc
                     d.item_desc = d.ITEM_INV_CATE_DESC
-                    d.ITEM_INV_CATE_DESC = til
+                    d.ITEM_INV_CATE_DESC = swapValue
 
                     fd.FiveDetailDataList.Add(d)
                 End If
