@@ -285,7 +285,7 @@ Namespace ZenriRen
                 ' The inner DISTINCT subquery plus IN returns each header once, even when several
                 ' of its details are in states 1, 23 or 43. This differs from the plain joins used
                 ' elsewhere. Results are ordered by doc_number, not by date.
-                Dim sqlCommand As String = "select * from fivedata where doc_Number in (SELECT distinct FiveData.doc_Number  FROM  FiveData INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id  WHERE  (  FiveDetailData.currentState =" & CByte(1) & " or FiveDetailData.currentState =" & CByte(23) & " or FiveDetailData.currentState =" & CByte(43) & " ) )  order by doc_number"
+                Dim sqlCommand As String = "select * from fivedata where doc_Number in (SELECT distinct FiveData.doc_Number  FROM  FiveData INNER JOIN  FiveDetailData ON FiveData.Header_Id = FiveDetailData.Header_Id  WHERE  (  FiveDetailData.currentState =" & CByte(EnumFiveDataState.在途) & " or FiveDetailData.currentState =" & CByte(EnumFiveDataState.中转库启运) & " or FiveDetailData.currentState =" & CByte(EnumFiveDataState.战略中转库启运) & " ) )  order by doc_number"
                 Return GetFivedataListFilterd(sqlConn, sqlCommand)
             Catch ex As Exception
                 My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetAllOnlineFiveDataList")
