@@ -64,7 +64,7 @@ Partial Public Class ClassZenriRenManager
                 " zenrirenproject ON FiveData.Rcv_Name = zenrirenproject.project_name INNER JOIN  ZenriRenContract ON zenrirenproject.project_no = ZenriRenContract.project_no " & _
                 " AND FiveDetailData.blade_model = ZenriRenContract.blade_model AND  FiveDetailData.machine_model = ZenriRenContract.machine_model " & _
                 " WHERE (ZenriRenContract.project_no = '" & Replace(projNo, "'", "''") & "') " & _
-                 " AND ( FiveData.currentState <> " & 0 & " and  FiveData.currentState <> " & 23 & " )" & _
+                 " AND ( FiveData.currentState <> " & EnumFiveDataState.未出发 & " and  FiveData.currentState <> " & EnumFiveDataState.中转库启运 & " )" & _
                 " AND (FiveData.beginDate >= '" & ToSqlDateText(startDate) & "' AND FiveData.beginDate <='" & ToSqlDateText(endDate) & "')" & _
                 " and fivedetaildata.blade_model='" & Replace(blade_model, "'", "''") & "' and fivedetaildata.machine_model='" & Replace(machine_model, "'", "''") & "' "
 
@@ -133,10 +133,10 @@ Partial Public Class ClassZenriRenManager
                 " zenrirenproject ON FiveData.Rcv_Name = zenrirenproject.project_name INNER JOIN  ZenriRenContract ON zenrirenproject.project_no = ZenriRenContract.project_no " & _
                 " AND FiveDetailData.blade_model = ZenriRenContract.blade_model AND  FiveDetailData.machine_model = ZenriRenContract.machine_model " & _
                 " WHERE (ZenriRenContract.project_no = '" & Replace(projNo, "'", "''") & "')" & _
-                " AND (FiveDetailData.currentState = " & 7 & " or FiveDetailData.currentState = " & 2 & "  or FiveDetailData.currentState = " & 8 & " " & _
-                " or FiveDetailData.currentState = " & 6 & "  or FiveDetailData.currentState = " & 21 & "  or FiveDetailData.currentState = " & 22 & " " & _
-                " or FiveDetailData.currentState = " & 41 & "  or FiveDetailData.currentState = " & 42 & "  or FiveDetailData.currentState = " & 31 & " " & _
-                " or FiveDetailData.currentState = " & 32 & " ) AND (FiveData.endDate >= '" & ToSqlDateText(startDate) & "' AND FiveData.endDate <='" & ToSqlDateText(endDate) & "') " & _
+                " AND (FiveDetailData.currentState = " & EnumFiveDataState.卸货 & " or FiveDetailData.currentState = " & EnumFiveDataState.签收 & "  or FiveDetailData.currentState = " & EnumFiveDataState.拒绝签收 & " " & _
+                " or FiveDetailData.currentState = " & EnumFiveDataState.到货 & "  or FiveDetailData.currentState = " & EnumFiveDataState.中转库车辆解绑 & "  or FiveDetailData.currentState = " & EnumFiveDataState.中转库卸货确认 & " " & _
+                " or FiveDetailData.currentState = " & EnumFiveDataState.战略中转库车辆解绑 & "  or FiveDetailData.currentState = " & EnumFiveDataState.战略中转库卸货确认 & "  or FiveDetailData.currentState = " & EnumFiveDataState.港口车辆解绑 & " " & _
+                " or FiveDetailData.currentState = " & EnumFiveDataState.港口卸货确认 & " ) AND (FiveData.endDate >= '" & ToSqlDateText(startDate) & "' AND FiveData.endDate <='" & ToSqlDateText(endDate) & "') " & _
                 " and fivedetaildata.blade_model='" & Replace(blade_model, "'", "''") & "' and fivedetaildata.machine_model='" & Replace(machine_model, "'", "''") & "' "
 
             Return GetFiveDetailDataCommon(cmdTxt, sqlConn)
