@@ -11,10 +11,10 @@ Public Class ClassFiveData
     ''' </summary>
     Public Function IsDaBuJian() As Boolean
         For Each fData As ClassFiveDetailData In Me.FiveDetailDataList
-            If fData.category_Type = 3 Or _
-                fData.category_Type = 1 Or _
-                fData.category_Type = 2 Or _
-                fData.category_Type = 4 Then
+            If fData.category_Type = EnumZenriRenCategoryType.发电机 Or _
+                fData.category_Type = EnumZenriRenCategoryType.机舱 Or _
+                fData.category_Type = EnumZenriRenCategoryType.叶轮 Or _
+                fData.category_Type = EnumZenriRenCategoryType.叶片 Then
                 Return True
             End If
         Next
