@@ -96,9 +96,9 @@ Public Class ClassFiveDataInterface
                     fdf.five_sheet.memo = fdf.five_sheet.Header_Remark
                     ' An empty Carrier_Number skips the database lookup.
                     If fdf.five_sheet.Carrier_Number.Length > 0 Then
-                        Dim cgwc As ClassZenriRenCarrier = cm.GetByCarrier_id(sqlCon, fdf.five_sheet.Carrier_Number)
-                        If cgwc IsNot Nothing Then
-                            fdf.five_sheet.Carrier_Name = cgwc.carrier_name
+                        Dim carrier As ClassZenriRenCarrier = cm.GetByCarrier_id(sqlCon, fdf.five_sheet.Carrier_Number)
+                        If carrier IsNot Nothing Then
+                            fdf.five_sheet.Carrier_Name = carrier.carrier_name
                         End If
                     End If
                 End Using

@@ -107,9 +107,9 @@ Public Class ClassFiveDataInterfaceWithSignStatus
                     ' An empty Carrier_Number skips the lookup and leaves Carrier_Name as
                     ' received.
                     If fdf.five_sheet.Carrier_Number.Length > 0 Then
-                        Dim cgwc As ClassZenriRenCarrier = cm.GetByCarrier_id(sqlCon, fdf.five_sheet.Carrier_Number)
-                        If cgwc IsNot Nothing Then
-                            fdf.five_sheet.Carrier_Name = cgwc.carrier_name
+                        Dim carrier As ClassZenriRenCarrier = cm.GetByCarrier_id(sqlCon, fdf.five_sheet.Carrier_Number)
+                        If carrier IsNot Nothing Then
+                            fdf.five_sheet.Carrier_Name = carrier.carrier_name
                         End If
                     End If
                 End Using
