@@ -77,10 +77,9 @@ Public Class ClassZenriRenCategoryManager
     ''' </summary>
     Public Function Update(ByVal sqlConn As SqlConnection, ByVal sc As ClassZenriRenCategory) As Integer
         Try
-            Dim category_Type As Integer = sc.category_Type
             Dim cmdTxt = "UPDATE ZenriRenCategory SET  category_code =" & "'" & SqlText(Trim(sc.category_code)) & "'" _
             & ",category_description=" & "'" & SqlText(Trim(sc.category_description)) & "'" _
-            & ",category_Type=" & category_Type _
+            & ",category_Type=" & sc.category_Type _
             & " ,machine_model=" & "'" & SqlText(Trim(sc.machine_model)) & "'" _
             & " ,blade_model=" & "'" & SqlText(Trim(sc.blade_model)) & "'" _
             & ",isEnable=" & "'" & sc.isEnable & "'" _
