@@ -259,9 +259,7 @@ Public Class ClassZenriRenContractManager
                 ' When several contracts share Rcv_Name and blade_model, only the first row is
                 ' returned. With no ORDER BY, which row comes first is not fixed.
                 If sdr.Read Then
-                    Dim t As ClassZenriRenContract
-                    t = GetClassFromReader(sdr)
-                    Return t
+                    Return GetClassFromReader(sdr)
                 End If
             End Using
         Catch ex As Exception
@@ -328,9 +326,7 @@ Public Class ClassZenriRenContractManager
             End If
             Using sdr As SqlDataReader = SqlGetReader(sqlConn, sqlStr, "GetClassByProject_noBlade_model")
                 If sdr.Read Then
-                    Dim t As ClassZenriRenContract
-                    t = GetClassFromReader(sdr)
-                    Return t
+                    Return GetClassFromReader(sdr)
                 End If
             End Using
         Catch ex As Exception
