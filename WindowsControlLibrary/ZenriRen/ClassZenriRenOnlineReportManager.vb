@@ -226,7 +226,7 @@ Public Class ClassZenriRenOnlineReportManager
                                 cmd.Parameters.AddWithValue("@Doc_number", If(.Doc_number, ""))
                                 cmd.Parameters.AddWithValue("@category_type", .category_type)
                                 cmd.Parameters.AddWithValue("@machine_model", If(.machine_model, ""))
-                                Dim Flag As Integer = cmd.ExecuteNonQuery()
+                                cmd.ExecuteNonQuery()
                             End Using
                         End With
                     Catch ex As Exception
