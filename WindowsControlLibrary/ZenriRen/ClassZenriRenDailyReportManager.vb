@@ -7,7 +7,6 @@ Public Class ClassZenriRenDailyReportManager : Implements InterfaceSqlCommon(Of 
     Public Function GetDailyReportFromStreamReader(ByVal sr As System.IO.StreamReader, ByRef unformatStr As String, ByVal isContainsYm As Boolean) As List(Of ClassZenriRenDailyReport)
         Try
             Dim tList As New List(Of ClassZenriRenDailyReport)
-            Dim i As Integer = 0
             Do While Not sr.EndOfStream
                 '调用方法读取一行数据
                 Dim s As String = sr.ReadLine
@@ -18,7 +17,6 @@ Public Class ClassZenriRenDailyReportManager : Implements InterfaceSqlCommon(Of 
                 Else
                     unformatStr += vbCrLf & s
                 End If
-                i += 1
             Loop
             Return tList
         Catch ex As Exception
