@@ -212,8 +212,8 @@ Public Class ClassZenriRenTransitStoreManager
     ''' </summary>
     Public Function GetClassFromReader(ByVal r As SqlDataReader) As ClassZenrirenTransitStore Implements InterfaceSqlCommon(Of ClassZenrirenTransitStore).GetClassFromReader
         Try
-            Dim tmp As New ClassZenrirenTransitStore
-            With tmp
+            Dim transitStore As New ClassZenrirenTransitStore
+            With transitStore
                 .lat = CDec(r("lat"))
                 .lng = CDec(r("lng"))
                 .projectName = CStr(r("projectName"))
@@ -222,7 +222,7 @@ Public Class ClassZenriRenTransitStoreManager
                 .transitStoreSP = CStr(r("transitStoreSP"))
                 .unloadType = CStr(r("unloadType"))
             End With
-            Return tmp
+            Return transitStore
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenriRenTransitStoreManager_ Update")
         End Try

@@ -19,8 +19,8 @@ Public Class ClassZenrirenTransitAccountManager
     ''' </summary>
     Public Function GetClassFromReader(ByVal r As SqlDataReader) As ClassZenrirenTransitAccount Implements InterfaceSqlCommon(Of ClassZenrirenTransitAccount).GetClassFromReader
         Try
-            Dim tmp As New ClassZenrirenTransitAccount
-            With tmp
+            Dim transitAccount As New ClassZenrirenTransitAccount
+            With transitAccount
                 .account = Trim(r.Item("account"))                     ' As String   'account
                 ' accountType is stored as the enum's integer value, so the numeric values of
                 ' Mapx.EnumMapxZoneType must stay stable for existing rows to map back.
@@ -31,7 +31,7 @@ Public Class ClassZenrirenTransitAccountManager
                 .sn = r.Item("sn")                                     ' As Int32    'sn
                 .carrierName = Trim(r.Item("carrierName"))             ' As String   'carrierName
             End With
-            Return tmp
+            Return transitAccount
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenrirenTransitAccountManager_ GetClassFromReader")
         End Try
@@ -316,9 +316,9 @@ Public Class ClassZenrirenTransitAccountManager
                     Do While r.Read()
                         ' Rows that fail to map are skipped here, whereas the single-row lookups
                         ' return Nothing for such a row.
-                        Dim tmp = GetClassFromReader(r)
-                        If tmp IsNot Nothing Then
-                            list.Add(tmp)
+                        Dim transitAccount = GetClassFromReader(r)
+                        If transitAccount IsNot Nothing Then
+                            list.Add(transitAccount)
                         End If
                     Loop
                     ' An empty list means no match. Nothing is returned only after a logged error.
@@ -376,9 +376,9 @@ Public Class ClassZenrirenTransitAccountManager
                 Using r = cmd.ExecuteReader()
                     Dim list As New List(Of ClassZenrirenTransitAccount)
                     Do While r.Read()
-                        Dim tmp = GetClassFromReader(r)
-                        If tmp IsNot Nothing Then
-                            list.Add(tmp)
+                        Dim transitAccount = GetClassFromReader(r)
+                        If transitAccount IsNot Nothing Then
+                            list.Add(transitAccount)
                         End If
                     Loop
                     Return list
