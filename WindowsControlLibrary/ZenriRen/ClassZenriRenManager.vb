@@ -268,13 +268,13 @@ Partial Public Class ClassZenriRenManager
             " (select doc_number from fivedata)"
             Using reader As SqlClient.SqlDataReader = SqlGetReader(sqlConn, strSql, "GetUnsignedLingDan")
                 Dim lst As List(Of ClassVehicleInfo) = New List(Of ClassVehicleInfo)
-                Dim tmpObj As ClassVehicleInfo
+                Dim vehicleInfo As ClassVehicleInfo
                 Do While reader.Read()
                     ' Rows the reader helper cannot turn into an object come back as Nothing and
                     ' are skipped.
-                    tmpObj = ClassVehicleInfoManager.GetVehicleInfoFromReader(reader, False)
-                    If tmpObj IsNot Nothing Then
-                        lst.Add(tmpObj)
+                    vehicleInfo = ClassVehicleInfoManager.GetVehicleInfoFromReader(reader, False)
+                    If vehicleInfo IsNot Nothing Then
+                        lst.Add(vehicleInfo)
                     End If
                 Loop
                 Return lst
@@ -392,8 +392,8 @@ Partial Public Class ClassZenriRenManager
             Dim lst As List(Of ClassZenriRenDailyReport) = New List(Of ClassZenriRenDailyReport)
             Using reader As SqlClient.SqlDataReader = SqlGetReader(sqlConn, strSql, "ZenrirenDailyReportSampleGetListByProjectNo")
                 Do While reader.Read()
-                    Dim tmpObj As ClassZenriRenDailyReport = New ClassZenriRenDailyReport
-                    With tmpObj
+                    Dim sample As ClassZenriRenDailyReport = New ClassZenriRenDailyReport
+                    With sample
                         ' A NULL in any of these columns throws, and the whole call returns
                         ' Nothing.
                         .rowIndex = reader("rowIndex")
@@ -402,7 +402,7 @@ Partial Public Class ClassZenriRenManager
                         .machine_model = reader("machine_model")
                         .blade_model = reader("blade_model")
                     End With
-                    lst.Add(tmpObj)
+                    lst.Add(sample)
                 Loop
             End Using
             Return lst
@@ -441,15 +441,15 @@ Partial Public Class ClassZenriRenManager
             Dim lst As List(Of ClassZenriRenDailyReport) = New List(Of ClassZenriRenDailyReport)
             Using reader As SqlClient.SqlDataReader = SqlGetReader(sqlConn, strSql, "ZenrirenDailyReportSampleGetList")
                 Do While reader.Read()
-                    Dim tmpObj As ClassZenriRenDailyReport = New ClassZenriRenDailyReport
-                    With tmpObj
+                    Dim sample As ClassZenriRenDailyReport = New ClassZenriRenDailyReport
+                    With sample
                         .rowIndex = reader("rowIndex")
                         .project_no = reader("project_no")
                         .Rcv_Name = reader("Rcv_Name")
                         .machine_model = reader("machine_model")
                         .blade_model = reader("blade_model")
                     End With
-                    lst.Add(tmpObj)
+                    lst.Add(sample)
                 Loop
             End Using
             Return lst
