@@ -49,11 +49,11 @@ Public Class ClassZenriRenTransitStoreManager
             ' while the query runs. An empty name makes the pattern '%%', which matches every row
             ' with a non-null projectName. If the query fails it returns Nothing and the tables
             ' keep their entries.
-            Dim listTmp = Me.GetListByProjectName(Me._dbStr, "")
-            If listTmp Is Nothing Then Return
+            Dim storeList = Me.GetListByProjectName(Me._dbStr, "")
+            If storeList Is Nothing Then Return
             transitStoreHashByStoreName.Clear()
             transitStoreHashByProjectName.Clear()
-            For Each store In listTmp
+            For Each store In storeList
                 ' A repeated yard name or project name keeps the first row read.
                 If Not transitStoreHashByStoreName.ContainsKey(store.transitStoreName) Then transitStoreHashByStoreName.Add(store.transitStoreName, store)
                 If Not transitStoreHashByProjectName.ContainsKey(store.projectName) Then transitStoreHashByProjectName.Add(store.projectName, store)
