@@ -22,10 +22,10 @@ Public Class ClassZenriRenTransitCategoryManager
                 " AND ZenriRenTransitCategory.Header_id = FiveDetailData.Header_Id  INNER JOIN" &
                                    " FiveData ON FiveDetailData.Header_Id = FiveData.Header_Id " &
             " where ZenriRenTransitCategory.InTransitUnloadDate>='" & ToSqlDateText(st) & "' and ZenriRenTransitCategory.InTransitUnloadDate<='" & ToSqlDateText(et) & "'"
-            Dim strTemp = GetSQLStatementsSplitWithComma(carriersListStr)
-            If strTemp.Length > 0 Then cmdTxt += " and (ZenriRenTransitCategory.TransitCarrier in(" & strTemp & ") or ZenriRenTransitCategory.OutTransitCarrier in(" & strTemp & ") )"
-            strTemp = GetSQLStatementsSplitWithComma(projectListStr)
-            If strTemp.Length > 0 Then cmdTxt += " and ZenriRenTransitCategory.rec_Name in(" & strTemp & ")"
+            Dim quotedList = GetSQLStatementsSplitWithComma(carriersListStr)
+            If quotedList.Length > 0 Then cmdTxt += " and (ZenriRenTransitCategory.TransitCarrier in(" & quotedList & ") or ZenriRenTransitCategory.OutTransitCarrier in(" & quotedList & ") )"
+            quotedList = GetSQLStatementsSplitWithComma(projectListStr)
+            If quotedList.Length > 0 Then cmdTxt += " and ZenriRenTransitCategory.rec_Name in(" & quotedList & ")"
             Dim list As New List(Of ClassZenriRenTransitCategory)
             Using r = SqlGetReader(sqlConn, cmdTxt, "GetTransitCategoryReport")
                 Dim t As ClassZenriRenTransitCategory

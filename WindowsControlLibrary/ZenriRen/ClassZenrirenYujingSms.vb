@@ -50,18 +50,18 @@ Public Class ClassZenrirenYujingSmsManager
     Public Function GetList(sqlConn As SqlClient.SqlConnection, st As Date, et As Date, rcvNamesListStr As String, carriersListStr As String, docsListStr As String) As List(Of ClassZenrirenYujingSms)
         Try
             Dim strCmd As String = "SELECT     ZenrirenYujingSms.*, FiveData.Carrier_Name, FiveData.Send_Site_Name, FiveData.Rcv_Name  FROM  ZenrirenYujingSms INNER JOIN    FiveData ON ZenrirenYujingSms.doc_Number = FiveData.Doc_Number  where ZenrirenYujingSms.createDate>='" & ToSqlDateText(st) & "' and ZenrirenYujingSms.createDate<='" & ToSqlDateText(et) & "' "
-            Dim tempStr As String = GetSQLStatementsSplitWithComma(rcvNamesListStr)
-            If (tempStr.Length > 0) Then
-                strCmd += " and  FiveData.Rcv_Name in (" & tempStr & ")"
+            Dim quotedList As String = GetSQLStatementsSplitWithComma(rcvNamesListStr)
+            If (quotedList.Length > 0) Then
+                strCmd += " and  FiveData.Rcv_Name in (" & quotedList & ")"
             End If
-            tempStr = GetSQLStatementsSplitWithComma(carriersListStr)
-            If (tempStr.Length > 0) Then
-                strCmd += " and  FiveData.Carrier_Name in (" & tempStr & ")"
+            quotedList = GetSQLStatementsSplitWithComma(carriersListStr)
+            If (quotedList.Length > 0) Then
+                strCmd += " and  FiveData.Carrier_Name in (" & quotedList & ")"
             End If
 
-            tempStr = GetSQLStatementsSplitWithComma(docsListStr)
-            If (tempStr.Length > 0) Then
-                strCmd += " and  ZenrirenYujingSms.doc_Number in (" & tempStr & ")"
+            quotedList = GetSQLStatementsSplitWithComma(docsListStr)
+            If (quotedList.Length > 0) Then
+                strCmd += " and  ZenrirenYujingSms.doc_Number in (" & quotedList & ")"
             End If
             Dim res As New List(Of ClassZenrirenYujingSms)
 
