@@ -202,8 +202,8 @@ Public Class ClassZenriRenSendSiteManager
         End Try
     End Function
     Private Function IsContainsSendName(sendName As String, sendNameList As List(Of ClassZenriRenSendSite)) As Boolean
-        For Each sn In sendNameList
-            If sn.Send_Name = sendName Then Return True
+        For Each sendSite In sendNameList
+            If sendSite.Send_Name = sendName Then Return True
         Next
         Return False
     End Function
