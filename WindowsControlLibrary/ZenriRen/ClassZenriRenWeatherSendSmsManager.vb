@@ -132,14 +132,14 @@ Public Class ClassZenriRenWeatherSendSmsManager
                                     Dim userinfo As ClassUserInfo
                                     userinfo = userinfoManager.GetUserinfoByUsername(subFD.PROJECT_OA_LOGIN, sqlConn, True)
                                     If userinfo IsNot Nothing Then
-                                        Dim weatherYuJingList2 As List(Of ClassZenrirenWeatherYuJingWeek) '向司机发送同样的短信，向所有的指定角色的人员，发送相同的内容
-                                        weatherYuJingList2 = (From yjw In allWeatherAlertList Where yjw.infoName = subFD.Rcv_Name).ToList
+                                        Dim weatherYuJingListOfPM As List(Of ClassZenrirenWeatherYuJingWeek) '向司机发送同样的短信，向所有的指定角色的人员，发送相同的内容
+                                        weatherYuJingListOfPM = (From yjw In allWeatherAlertList Where yjw.infoName = subFD.Rcv_Name).ToList
 
-                                        If weatherYuJingList2.Count > 0 Then
+                                        If weatherYuJingListOfPM.Count > 0 Then
                                             ' The number comes from the shipment's pm_phone. The
                                             ' user record supplies only the name and confirms that
                                             ' the login exists.
-                                            SendSmsToUser(subFD.pm_phone, userinfo.UserName, roleItem, subFD.Rcv_Name, weatherYuJingList2, userAlertConf, subFD, sqlConn)
+                                            SendSmsToUser(subFD.pm_phone, userinfo.UserName, roleItem, subFD.Rcv_Name, weatherYuJingListOfPM, userAlertConf, subFD, sqlConn)
                                         End If
                                     Else
                                         My.Application.Log.WriteEntry(String.Format("项目经理{0}不存在，不执行", subFD.PROJECT_OA_LOGIN))
