@@ -163,14 +163,14 @@ Public Class ClassZenrirenMonthReportManager
             Dim list As New List(Of ClassZenriRenMonthReport)
 
             Using dr = SqlGetReader(sqlConn, strSql, "GetClassList")
-                Dim r As ClassZenriRenMonthReport
+                Dim report As ClassZenriRenMonthReport
                 While dr.Read
-                    r = GetClassFromReader(dr)
+                    report = GetClassFromReader(dr)
                     ' GetClassFromReader returns Nothing when a column cannot be read or
                     ' converted, so such rows are skipped without error and only show up in the
                     ' log.
-                    If r IsNot Nothing Then
-                        list.Add(r)
+                    If report IsNot Nothing Then
+                        list.Add(report)
                     End If
                 End While
 
@@ -213,9 +213,9 @@ Public Class ClassZenrirenMonthReportManager
             ' match.
             Dim strArray() As String = monthStr.Split(New String() {","}, StringSplitOptions.RemoveEmptyEntries)
             Dim strWhere As String = ""
-            For Each r As String In strArray
+            For Each reportMonth As String In strArray
                 ' Doubling each single quote keeps the month value inside its string literal.
-                strWhere += "(ZenriRenMonthReport.monthReportDate = '" & Replace(r, "'", "''") & "') or "
+                strWhere += "(ZenriRenMonthReport.monthReportDate = '" & Replace(reportMonth, "'", "''") & "') or "
             Next
 
             ' An empty monthStr, or one made only of commas, adds no month filter, so every month
@@ -238,11 +238,11 @@ Public Class ClassZenrirenMonthReportManager
             Dim list As New List(Of ClassZenriRenMonthReport)
 
             Using dr = SqlGetReader(sqlConn, strSql, "ClassZenrirenMonthReportManager_GetClassList")
-                Dim r As ClassZenriRenMonthReport
+                Dim report As ClassZenriRenMonthReport
                 While dr.Read
-                    r = GetClassFromReader(dr)
-                    If r IsNot Nothing Then
-                        list.Add(r)
+                    report = GetClassFromReader(dr)
+                    If report IsNot Nothing Then
+                        list.Add(report)
                     End If
                 End While
             End Using
