@@ -122,8 +122,8 @@ Public Class ClassZenrirenCategoryTypeManager
 
     Public Function GetClassFromReader(ByVal r As SqlClient.SqlDataReader) As ClassZenrirenCategoryType Implements InterfaceSqlCommon(Of ClassZenrirenCategoryType).GetClassFromReader
         Try
-            Dim cwps As New ClassZenrirenCategoryType
-            With cwps
+            Dim categoryType As New ClassZenrirenCategoryType
+            With categoryType
                 ' Padding is trimmed on read, to match the trimmed value written by Insert and
                 ' Update.
                 .category_des = Trim(r.Item("category_des"))
@@ -133,7 +133,7 @@ Public Class ClassZenrirenCategoryTypeManager
                 .sn = r.Item("sn")
             End With
 
-            Return cwps
+            Return categoryType
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassZenrirenCategoryTypeManager _ GetClassFromReader")
         End Try
