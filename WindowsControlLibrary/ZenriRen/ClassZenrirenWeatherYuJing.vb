@@ -122,14 +122,14 @@ Namespace ZenriRen
             Return Nothing
         End Function
         '获取预案描述
-        Private Function GetYuAn(yjb As ClassZenriRenWeatherYujingTypeConf, propertyName As String) As String
-            Dim properties() As System.Reflection.PropertyInfo = yjb.GetType().GetProperties()
+        Private Function GetYuAn(yujingTypeConf As ClassZenriRenWeatherYujingTypeConf, propertyName As String) As String
+            Dim properties() As System.Reflection.PropertyInfo = yujingTypeConf.GetType().GetProperties()
             For i = 0 To properties.Length - 1
                 Dim p As System.Reflection.PropertyInfo = properties(i)
                 ' For flag "Fog" the plan text comes from a String property named "fogtxt" in any
                 ' case, such as "FogTxt". The result is "" when no such property exists.
                 If p.PropertyType Is GetType(String) AndAlso p.Name.ToLower = propertyName.ToLower & "txt" Then
-                    Return CStr(p.GetValue(yjb, Nothing))
+                    Return CStr(p.GetValue(yujingTypeConf, Nothing))
                 End If
             Next
             Return ""
