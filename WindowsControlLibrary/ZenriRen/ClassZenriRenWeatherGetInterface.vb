@@ -113,9 +113,9 @@ Public Class ClassZenrirenWeatherManager
     ''' This runs on the web callback thread. The result is stored before Set so the waiting
     ''' GetToken reads the new value.
     ''' </summary>
-    Private Sub baiduVoiceGetTokenInterface_recFiveData(ByVal o As Object, ByVal fdf As ClassZenriRenWeatherTokenResult) Handles tokenInterface.GetToken
+    Private Sub tokenInterface_GetToken(ByVal o As Object, ByVal result As ClassZenriRenWeatherTokenResult) Handles tokenInterface.GetToken
         hasRecTokenResult = True
-        tokenResult = fdf
+        tokenResult = result
         tokenSp.Set()
     End Sub
 End Class
