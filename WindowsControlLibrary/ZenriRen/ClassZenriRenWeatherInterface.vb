@@ -129,19 +129,19 @@ End Class
 Public Class ClassZenriRenWeatherGetInterface
     Private WithEvents getWeatherInterface As New ClassZenriRenWeatherGetAsync
     Private weatherSp As New Threading.AutoResetEvent(False)
-    Private hasRecTokenResult As Boolean
+    Private hasRecWeatherResult As Boolean
     Private wr As New ClassZenrirenWeatherResult
     Public Function GetWeather(lng As Decimal, lat As Decimal, token As String) As ClassZenrirenWeatherResult
         Try
 
-            hasRecTokenResult = False
+            hasRecWeatherResult = False
             wr = New ClassZenrirenWeatherResult
             weatherSp.Reset()
             getWeatherInterface.GetWeather(lng, lat, token)
             ' Waits at most 3 * 60 * 1000 = 180000 ms, or until the handler signals.
             weatherSp.WaitOne(3 * 60 * 1000)
             ' The flag is set for any event, so a returned result can still have success = False.
-            If hasRecTokenResult Then
+            If hasRecWeatherResult Then
                 Return wr
             Else
                 wr.success = False
@@ -155,10 +155,10 @@ Public Class ClassZenriRenWeatherGetInterface
         ' Reached only after an exception, so callers must handle Nothing.
         Return Nothing
     End Function
-    Private Sub getWeatherInterface_RcvWeather(ByVal o As Object, ByVal tokenResult As ClassZenrirenWeatherResult) Handles getWeatherInterface.RcvWeather
-        hasRecTokenResult = True
+    Private Sub getWeatherInterface_RcvWeather(ByVal o As Object, ByVal weatherResult As ClassZenrirenWeatherResult) Handles getWeatherInterface.RcvWeather
+        hasRecWeatherResult = True
         ' The result is stored before Set so the waiting thread sees it once released.
-        wr = tokenResult
+        wr = weatherResult
         weatherSp.Set()
 
     End Sub
@@ -166,17 +166,17 @@ End Class
 Public Class ClassZenriRenWeatherGetYuJingInterface
     Private WithEvents getWeatherInterface As New ClassZenriRenWeatherGetYuJingAsync
     Private weatherSp As New Threading.AutoResetEvent(False)
-    Private hasRecTokenResult As Boolean
+    Private hasRecWeatherResult As Boolean
     Private wr As New ClassZenrirenWeatherYuJingWeek
     Public Function GetWeather(lng As Decimal, lat As Decimal) As ClassZenrirenWeatherYuJingWeek
         Try
 
-            hasRecTokenResult = False
+            hasRecWeatherResult = False
             wr = New ClassZenrirenWeatherYuJingWeek
             weatherSp.Reset()
             getWeatherInterface.GetWeather(lng, lat)
             weatherSp.WaitOne(3 * 60 * 1000)
-            If hasRecTokenResult Then
+            If hasRecWeatherResult Then
                 Return wr
             Else
                 wr.success = False
@@ -189,9 +189,9 @@ Public Class ClassZenriRenWeatherGetYuJingInterface
         End Try
         Return Nothing
     End Function
-    Private Sub getWeatherInterface_RcvWeather(ByVal o As Object, ByVal tokenResult As ClassZenrirenWeatherYuJingWeek) Handles getWeatherInterface.RcvWeather
-        hasRecTokenResult = True
-        wr = tokenResult
+    Private Sub getWeatherInterface_RcvWeather(ByVal o As Object, ByVal weatherResult As ClassZenrirenWeatherYuJingWeek) Handles getWeatherInterface.RcvWeather
+        hasRecWeatherResult = True
+        wr = weatherResult
         weatherSp.Set()
 
     End Sub
