@@ -570,7 +570,6 @@ Public Class ClassZenriRenTransitCategoryManager
                                                   " FiveData ON FiveDetailData.Header_Id = FiveData.Header_Id  where  ZenriRenTransitCategory.doc_number='" & EscapeSql(docNum) & "'"
 
             Using reader As SqlClient.SqlDataReader = SqlGetReader(sqlConn, cmdTxt, "GetCategoryByCategoryVnoDocNumExact")
-                Dim d As New List(Of ClassZenriRenTransitCategory)
                 While reader.Read
 
                     Return GetClassFromReader(reader)
@@ -602,7 +601,6 @@ Public Class ClassZenriRenTransitCategoryManager
                                 "' and ZenriRenTransitCategory.doc_number='" & EscapeSql(docNum) & "'"
 
             Using reader As SqlClient.SqlDataReader = SqlGetReader(sqlConn, cmdTxt, "GetCategoryByCategoryVnoDocNumExact")
-                Dim d As New List(Of ClassZenriRenTransitCategory)
                 While reader.Read
 
                     Return GetClassFromReader(reader)
@@ -636,7 +634,6 @@ Public Class ClassZenriRenTransitCategoryManager
                                   " FiveData ON FiveDetailData.Header_Id = FiveData.Header_Id  where vehicle.vehicleno='" & EscapeSql(vno) &
                                 "' and ZenriRenTransitCategory.doc_number='" & EscapeSql(docNum) & "'"
             Using reader As SqlClient.SqlDataReader = SqlGetReader(sqlConn, cmdTxt, "GetCategoryByVehicleVnoDocNumExact")
-                Dim d As New List(Of ClassZenriRenTransitCategory)
                 While reader.Read
                     Return GetClassFromReader(reader)
                 End While
