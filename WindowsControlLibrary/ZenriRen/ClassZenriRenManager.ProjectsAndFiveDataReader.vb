@@ -58,7 +58,6 @@ Partial Public Class ClassZenriRenManager
                 .dispatcher_Type = r("dispatcher_Type")
                 .Header_Remark = r("Header_Remark")
                 .SIGNIN_USER_NAME = r("SIGNIN_USER_NAME")
-                .dispatcher_Type = r("dispatcher_Type")
                 .Send_Code = r("Send_Code")
                 .Send_Site_Code = r("Send_Site_Code")
                 .Rcv_Code = r("Rcv_Code")
