@@ -133,15 +133,15 @@ Namespace ZenriRen
 			' Sorting first makes each type's days ascend. "dd" holds only the day of month, so a
 			' week that crosses a month shows something like "30,01".
 			yjbs.Sort(Function(a As ClassZenriRenWeatherYuJingBasic, b As ClassZenriRenWeatherYuJingBasic) a.alertDate.CompareTo(b.alertDate))
-			Dim yjbTmps As New List(Of ClassZenriRenWeatherYuJingBasic)
+			Dim alertsOfType As New List(Of ClassZenriRenWeatherYuJingBasic)
 			' In all-warnings mode every level except 无预警信号 is listed. Otherwise only the exact
 			' level given is listed.
 			If yuJingLevel = EnumWeatherYuJingLevel.所有预警 Then
 				For Each yjType As String In System.Enum.GetNames(GetType(EnumWeatherYuJingType))
-					yjbTmps = (From yjb As ClassZenriRenWeatherYuJingBasic In yjbs _
+					alertsOfType = (From yjb As ClassZenriRenWeatherYuJingBasic In yjbs _
 										 Where yjb.yuJingType = System.Enum.Parse(GetType(EnumWeatherYuJingType), yjType) And yjb.level <> EnumWeatherYuJingLevel.无预警信号).ToList()
 					Dim times As String = ""
-					For Each yjb In yjbTmps
+					For Each yjb In alertsOfType
 						times &= "," & yjb.alertDate.ToString("dd")
 					Next
 					If times.Length > 0 Then
@@ -154,10 +154,10 @@ Namespace ZenriRen
 				Next
 			Else
 				For Each yjType As String In System.Enum.GetNames(GetType(EnumWeatherYuJingType))
-					yjbTmps = (From yjb As ClassZenriRenWeatherYuJingBasic In yjbs _
+					alertsOfType = (From yjb As ClassZenriRenWeatherYuJingBasic In yjbs _
 										   Where yjb.yuJingType = System.Enum.Parse(GetType(EnumWeatherYuJingType), yjType) And yjb.level = yuJingLevel).ToList()
 					Dim times As String = ""
-					For Each yjb In yjbTmps
+					For Each yjb In alertsOfType
 						times &= "," & yjb.alertDate.ToString("dd")
 					Next
 					If times.Length > 0 Then
