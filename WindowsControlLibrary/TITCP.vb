@@ -157,7 +157,7 @@ Public Class TITCP
         Get
             If Not Me.Client Is Nothing Then
                 If Not Me.Client.RemoteEndPoint Is Nothing Then
-                    Return CType(CType(Me.Client.RemoteEndPoint, System.Net.IPEndPoint).Address, System.Net.IPAddress).ToString
+                    Return CType(Me.Client.RemoteEndPoint, System.Net.IPEndPoint).Address.ToString
                 Else
                     ' With no socket or endpoint, this returns the text "-1".
                     Return CType(-1, String)
@@ -177,12 +177,12 @@ Public Class TITCP
         Get
             If Not Me.Client Is Nothing Then
                 If Not Me.Client.RemoteEndPoint Is Nothing Then
-                    Return CType(CType(Me.Client.RemoteEndPoint, System.Net.IPEndPoint).Port, Integer)
+                    Return CType(Me.Client.RemoteEndPoint, System.Net.IPEndPoint).Port
                 Else
-                    Return CType(-1, Integer)
+                    Return -1
                 End If
             Else
-                Return CType(-1, Integer)
+                Return -1
             End If
         End Get
     End Property
@@ -196,9 +196,9 @@ Public Class TITCP
         Get
             If Not Me.Client Is Nothing Then
                 ' The handle is narrowed to 32 bits. It returns -1 when there is no socket.
-                Return CType(Me.Client.Handle.ToInt32, Integer)
+                Return Me.Client.Handle.ToInt32
             Else
-                Return CType(-1, Integer)
+                Return -1
             End If
         End Get
     End Property
