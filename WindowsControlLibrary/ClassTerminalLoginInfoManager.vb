@@ -183,7 +183,7 @@ Public Class ClassTerminalLoginInfoManager
     Public Function GetTerminalListByInfoSeq(ByVal infoSeq As String) As List(Of String)
         ' Returns the IDs of terminals whose upstream source equals infoSeq exactly.
         SyncLock terminalList.SyncRoot
-            Return (From tl In (From tl2 In (From tl1 In terminalList.Values.Cast(Of ClassTerminalLoginInfo)() Select CType(tl1, ClassTerminalLoginInfo)) Select tl2) Where tl.tInfoSeq = infoSeq).ToList.Select(Function(ti) ti.terminalID).ToList
+            Return (From tl In terminalList.Values.Cast(Of ClassTerminalLoginInfo)() Where tl.tInfoSeq = infoSeq).ToList.Select(Function(ti) ti.terminalID).ToList
         End SyncLock
     End Function
 
