@@ -490,14 +490,14 @@ Public Class ClassTaxiFeeSet
         ' value of 6000 or more gives more than four digits, such as "10000".
         Dim wait = (waitTimeFree \ 60).ToString("d2") + (waitTimeFree Mod 60).ToString("d2")
 
-        enablesArray = GetBCDArray(CStr(wait), 4, "classTaxiFeeSet")
+        enablesArray = GetBCDArray(wait, 4, "classTaxiFeeSet")
 
         Array.Copy(enablesArray, 0, result, pos, enablesArray.Length)
         pos = pos + enablesArray.Length
 
         Dim inc = (increasePriceTime \ 60).ToString("d2") + (increasePriceTime Mod 60).ToString("d2")
 
-        enablesArray = GetBCDArray(CStr(inc), 4, "classTaxiFeeSet1")
+        enablesArray = GetBCDArray(inc, 4, "classTaxiFeeSet1")
 
         Array.Copy(enablesArray, 0, result, pos, enablesArray.Length)
         pos = pos + enablesArray.Length
