@@ -40,8 +40,7 @@ Public Class ClassTaxiDriverAckInfoManager
                     ' The loop returns on the first row. When there is no row it falls through,
                     ' and the method returns Nothing, the same as on error.
                     While r.Read
-                        Dim o As ClassTaxiDriverAckInfo = GetFromReader(r, False)
-                        Return o
+                        Return GetFromReader(r, False)
                     End While
 
                 End Using
