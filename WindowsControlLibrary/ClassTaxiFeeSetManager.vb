@@ -20,9 +20,7 @@ Public Class ClassTaxiFeeSetManager
             Using sqlConn As SqlConnection = New SqlConnection(dbStr)
                 sqlConn.Open()
 
-                Dim reVal As Integer = Delete(sqlConn, t)
-
-                Return reVal
+                Return Delete(sqlConn, t)
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassTaxiFeeSetManager_ Delete")
@@ -58,8 +56,7 @@ Public Class ClassTaxiFeeSetManager
             Using sqlConn As SqlConnection = New SqlConnection(dbStr)
 
                 sqlConn.Open()
-                Dim retReport = GetClassByTid(sqlConn, terminalid)
-                Return retReport
+                Return GetClassByTid(sqlConn, terminalid)
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassTaxiFeeSetManager_ GetClassByTid")
@@ -143,8 +140,7 @@ Public Class ClassTaxiFeeSetManager
             Using sqlConn As SqlConnection = New SqlConnection(dbStr)
                 sqlConn.Open()
 
-                Dim reval = GetListByTidList(sqlConn, tidList)
-                Return reval
+                Return GetListByTidList(sqlConn, tidList)
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassTaxiFeeSetManager_ GetListByTidList")
@@ -224,9 +220,7 @@ Public Class ClassTaxiFeeSetManager
         Try
             Using sqlConn As SqlConnection = New SqlConnection(dbStr)
                 sqlConn.Open()
-                Dim reVal As Integer = Insert(sqlConn, t)
-
-                Return reVal
+                Return Insert(sqlConn, t)
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassTaxiFeeSetManager_ Insert")
@@ -247,8 +241,7 @@ Public Class ClassTaxiFeeSetManager
                 " VALUES     " & _
                 "('" & Replace(Trim(.terminalid), "'", "''") & "','" & Replace(Trim(.vehicleNo), "'", "''") & "','" & Replace(Trim(.feeSetJsonStr), "'", "''") & "','" & ToSqlDateText(Now()) & "','" & ToSqlDateText(Now()) & "','" & Replace(Trim(.oprMan), "'", "''") & "','" & Trim(CStr(.isAcked)) & "')"
 
-                Dim reVal As Integer = ModuleSql.SqlExecuteNonQuery(sqlConn, sql)
-                Return reVal
+                Return ModuleSql.SqlExecuteNonQuery(sqlConn, sql)
             End With
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassTaxiFeeSetManager_ Insert")
@@ -266,9 +259,7 @@ Public Class ClassTaxiFeeSetManager
 
             Using sqlConn As SqlConnection = New SqlConnection(dbStr)
                 sqlConn.Open()
-                Dim reVal As Integer = Update(sqlConn, t)
-
-                Return reVal
+                Return Update(sqlConn, t)
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassTaxiFeeSetManager_ Update")
@@ -285,8 +276,7 @@ Public Class ClassTaxiFeeSetManager
                 " TaxiFeeSet " & _
                 " SET feeSetJsonStr ='" & Replace(Trim(t.feeSetJsonStr), "'", "''") & "', updateDate ='" & ToSqlDateText(Now()) & "', oprMan ='" & Replace(.oprMan, "'", "''") & "' where terminalid='" & Replace(t.terminalid, "'", "''") & "'"
 
-                Dim reVal As Integer = ModuleSql.SqlExecuteNonQuery(sqlConn, sql)
-                Return reVal
+                Return ModuleSql.SqlExecuteNonQuery(sqlConn, sql)
             End With
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassTaxiFeeSetManager_ Update")
@@ -302,9 +292,7 @@ Public Class ClassTaxiFeeSetManager
 
             Using sqlConn As SqlConnection = New SqlConnection(dbStr)
                 sqlConn.Open()
-                Dim reVal As Integer = UpdateAcked(sqlConn, tid, acked)
-
-                Return reVal
+                Return UpdateAcked(sqlConn, tid, acked)
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassTaxiFeeSetManager_ UpdateAcked")
@@ -318,8 +306,7 @@ Public Class ClassTaxiFeeSetManager
                 " TaxiFeeSet " & _
                 " SET isAcked='" & CStr(acked) & "' where terminalid='" & Replace(tid, "'", "''") & "'"
 
-            Dim reVal As Integer = ModuleSql.SqlExecuteNonQuery(sqlConn, sql)
-            Return reVal
+            Return ModuleSql.SqlExecuteNonQuery(sqlConn, sql)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassTaxiFeeSetManager_ UpdateAcked")
         End Try
