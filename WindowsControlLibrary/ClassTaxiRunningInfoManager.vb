@@ -102,8 +102,7 @@ Public Class ClassTaxiRunningInfoManager
              "') and dianZhaoID=" & dianZhaoID & " and yingYunZheng='" & Replace(yingYunZheng, "'", "''") & "' and yingYunID=" & yingYunID
             Using r As SqlClient.SqlDataReader = SqlGetReader(sqlConn, sqlstr, "ClassTaxiRunningInfoManager_ GetClass1")
                 While r.Read
-                    Dim t As ClassTaxiRunningInfo = GetClassFromReader(r)
-                    Return t
+                    Return GetClassFromReader(r)
                 End While
             End Using
         Catch ex As Exception
@@ -160,8 +159,7 @@ Public Class ClassTaxiRunningInfoManager
                     "') and dianZhaoID=" & dianZhaoID & " and yingYunID=" & yingYunID
                 Using r As SqlClient.SqlDataReader = SqlGetReader(sqlConn, sqlstr, "ClassTaxiRunningInfoManager_ GetClass")
                     While r.Read
-                        Dim t As ClassTaxiRunningInfo = GetClassFromReader(r)
-                        Return t
+                        Return GetClassFromReader(r)
                     End While
                 End Using
             Next
