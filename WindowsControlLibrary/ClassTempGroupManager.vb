@@ -282,8 +282,7 @@ Public Class ClassTempGroupManager
                         .Parameters.Add("@rowCOunt", SqlDbType.Int)
                         .Parameters("@rowCOunt").Direction = ParameterDirection.ReturnValue
                         .ExecuteNonQuery()
-                        Dim r As Integer = .Parameters("@rowCOunt").Value
-                        Return r
+                        Return .Parameters("@rowCOunt").Value
                     End With
                 End Using
             End With
