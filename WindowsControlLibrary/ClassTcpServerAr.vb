@@ -115,11 +115,11 @@ Public Class ClassTcpServerAr
             ' Stack.Pop throws on an empty pool. The exception is logged here, and the accept loop
             ' is re-armed.
             readEventArgs = m_readWritePool.Pop()
-            Dim udpClientConnState As TcpClientConnState = CType(readEventArgs.UserToken, TcpClientConnState)
-            udpClientConnState.Itcp.Client = e.AcceptSocket
-            udpClientConnState.Itcp.SetConnected(True)
+            Dim clientConnState As TcpClientConnState = CType(readEventArgs.UserToken, TcpClientConnState)
+            clientConnState.Itcp.Client = e.AcceptSocket
+            clientConnState.Itcp.SetConnected(True)
             ' Snapshot of the counter after the increment, so it includes this client.
-            udpClientConnState.ConnectedCount = m_numConnectedSockets
+            clientConnState.ConnectedCount = m_numConnectedSockets
             RaiseEvent ConnectedState(e, CType(readEventArgs.UserToken, TcpClientConnState))
             Dim willRaiseEvent1 As Boolean = e.AcceptSocket.ReceiveAsync(readEventArgs)
             If Not willRaiseEvent1 Then
@@ -167,7 +167,7 @@ Public Class ClassTcpServerAr
     ''' </summary>
     Private Sub ProcessReceive(ByVal e As SocketAsyncEventArgs)
         Try
-            Dim udpClientConnState = CType(e.UserToken, TcpClientConnState)
+            Dim clientConnState = CType(e.UserToken, TcpClientConnState)
             If e.BytesTransferred > 0 And e.SocketError = SocketError.Success Then
                 Interlocked.Add(m_totalBytesRead, e.BytesTransferred)
                 ' Copied out because the same buffer is reused for the echo and the next receive
@@ -175,12 +175,12 @@ Public Class ClassTcpServerAr
                 Dim dataArray As Byte() = New Byte(e.BytesTransferred - 1) {}
 
                 Array.Copy(e.Buffer, e.Offset, dataArray, 0, e.BytesTransferred)
-                udpClientConnState.ConnectedCount = m_numConnectedSockets
-                RaiseEvent DataArrival(e, udpClientConnState, dataArray)
+                clientConnState.ConnectedCount = m_numConnectedSockets
+                RaiseEvent DataArrival(e, clientConnState, dataArray)
                 dataArray = Nothing
                 ' Narrows the window to the received bytes so the echo sends exactly what arrived.
                 e.SetBuffer(e.Offset, e.BytesTransferred)
-                Dim willRaiseEvent As Boolean = udpClientConnState.Itcp.Client.SendAsync(e)
+                Dim willRaiseEvent As Boolean = clientConnState.Itcp.Client.SendAsync(e)
                 If Not willRaiseEvent Then
                     Me.ProcessSend(e)
                 End If
@@ -201,9 +201,9 @@ Public Class ClassTcpServerAr
         Try
             If e.SocketError = SocketError.Success Then
                 RaiseEvent DataSend(e, e)
-                Dim udpClientConnState = CType(e.UserToken, TcpClientConnState)
+                Dim clientConnState = CType(e.UserToken, TcpClientConnState)
                 e.SetBuffer(e.Offset, m_receiveBufferSize)
-                Dim willRaiseEvent As Boolean = udpClientConnState.Itcp.Client.ReceiveAsync(e)
+                Dim willRaiseEvent As Boolean = clientConnState.Itcp.Client.ReceiveAsync(e)
                 If Not willRaiseEvent Then
                     Me.ProcessReceive(e)
                 End If
@@ -227,19 +227,19 @@ Public Class ClassTcpServerAr
 
     Private Sub CloseClientSocket(ByVal e As SocketAsyncEventArgs)
         Try
-            Dim udpClientConnState = CType(e.UserToken, TcpClientConnState)
+            Dim clientConnState = CType(e.UserToken, TcpClientConnState)
             ' Notification and Shutdown can throw on a reset socket. Their errors are swallowed so
             ' the close, slot release and pool return below still run.
             Try
-                udpClientConnState.Itcp.SetConnected(False)
+                clientConnState.Itcp.SetConnected(False)
                 ' Taken before the decrement, so the disconnect event still counts this client.
-                udpClientConnState.ConnectedCount = m_numConnectedSockets
-                RaiseEvent ConnectedState(e, udpClientConnState)
-                udpClientConnState.Itcp.Client.Shutdown(SocketShutdown.Send)
+                clientConnState.ConnectedCount = m_numConnectedSockets
+                RaiseEvent ConnectedState(e, clientConnState)
+                clientConnState.Itcp.Client.Shutdown(SocketShutdown.Send)
             Catch
             End Try
-            udpClientConnState.Itcp.Client.Close()
-            udpClientConnState.Dispose()
+            clientConnState.Itcp.Client.Close()
+            clientConnState.Dispose()
             Interlocked.Decrement(m_numConnectedSockets)
             ' Pairs with the WaitOne in StartAccept. Without it the accept loop eventually blocks
             ' for good.
