@@ -626,7 +626,7 @@ Public Class ClassZoneReportManager
     ''' </summary>
     Public Function GetZoneReport() As List(Of ClassZoneAlertReport)
         Try
-            Dim ttt As New List(Of ClassZoneAlertReport)
+            Dim reports As New List(Of ClassZoneAlertReport)
             Dim i As Integer = 0
             While i < zrList.Count
                 Dim za As ClassZoneAlert = zrList.Item(i)
@@ -645,7 +645,7 @@ Public Class ClassZoneReportManager
                             Else
                                 czr.LastOutZoneAlert = New ClassZoneAlert
                             End If
-                            ttt.Add(czr)
+                            reports.Add(czr)
                         Else
                             Dim czr As New ClassZoneAlertReport
                             czr.Vsn = za.Vsn
@@ -656,7 +656,7 @@ Public Class ClassZoneReportManager
                             Else
                                 czr.LastOutZoneAlert = New ClassZoneAlert
                             End If
-                            ttt.Add(czr)
+                            reports.Add(czr)
                             czr.ToString()
                         End If
                     Case EnumZoneState.入区域
@@ -664,7 +664,7 @@ Public Class ClassZoneReportManager
                 za = Nothing
                 i = i + 1
             End While
-            Return ttt
+            Return reports
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetZoneReport")
         End Try
