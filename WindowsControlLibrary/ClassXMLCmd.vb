@@ -44,8 +44,7 @@ Public Class ClassXmlCmd
                         While tempIndex < temp2Str.Length
                             If temp2Str(tempIndex).Length > 0 Then
                                 Dim tempXmlCmd As New ClassXmlSubCmd
-                                Dim parseResult = tempXmlCmd.FromStr(temp2Str(tempIndex))
-                                If parseResult Then
+                                If tempXmlCmd.FromStr(temp2Str(tempIndex)) Then
                                     SubCmdList.Add(tempXmlCmd)
                                 End If
                             End If
