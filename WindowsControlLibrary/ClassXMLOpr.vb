@@ -543,8 +543,7 @@ Public Class ClassXmlCmd
                         While n < c.Length
                             If c(n).Length > 0 Then
                                 Dim xxs As New ClassXmlSubCmd()
-                                Dim bb As Boolean = xxs.FromStr(c(n))
-                                If bb Then
+                                If xxs.FromStr(c(n)) Then
                                     Me.SubCmdList.Add(xxs)
                                 End If
                             End If
