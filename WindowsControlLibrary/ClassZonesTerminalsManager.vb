@@ -94,8 +94,7 @@ Public Class ClassZonesTerminalsManager
                     ''不在区域内部
                     Dim regionVehicles As List(Of String) = CType(Me.zoneTerminals(infosn), List(Of String))
                     If Not regionVehicles Is Nothing Then
-                        Dim idx = regionVehicles.Contains(sm.MyTerminalID)
-                        If idx Then
+                        If regionVehicles.Contains(sm.MyTerminalID) Then
                             ' The list stays in the table even when it becomes empty. A zone that
                             ' has been entered once therefore never returns Nothing again.
                             regionVehicles.Remove(sm.MyTerminalID)
