@@ -168,15 +168,11 @@ Public Class UserControlDateTimePicker
     End Sub
 
     Public Function GetStartTime(ByVal d As Date) As Date
-        Dim dPar As Date
         ' Starts at midnight, so a record stamped exactly 00:00:00 falls inside the
         ' range.
-        dPar = New System.DateTime(d.Year, d.Month, d.Day, 0, 0, 0)
-        Return dPar
+        Return New System.DateTime(d.Year, d.Month, d.Day, 0, 0, 0)
     End Function
     Public Function GetEndTime(ByVal d As Date) As Date
-        Dim dPar As Date
-        dPar = New System.DateTime(d.Year, d.Month, d.Day, 23, 59, 59)
-        Return dPar
+        Return New System.DateTime(d.Year, d.Month, d.Day, 23, 59, 59)
     End Function
 End Class
