@@ -63,13 +63,9 @@ Public Class UserControlLongTimeControl
         Return para
     End Function
     Public Function GetTimeStringFromMaskedTextBox(ByVal msk As MaskedTextBox) As String
-        Dim s As String
-        s = msk.MaskedTextProvider.ToString(True, False).Replace(msk.PromptChar, "0"c)
-        Return s
+        Return msk.MaskedTextProvider.ToString(True, False).Replace(msk.PromptChar, "0"c)
     End Function
     Public Function GetHHmmDDMMyy(ByVal dt As DateTimePicker) As String
-        Dim s As String
-        s = dt.Value.ToString("HHmmddMMyy")
-        Return s
+        Return dt.Value.ToString("HHmmddMMyy")
     End Function
 End Class
