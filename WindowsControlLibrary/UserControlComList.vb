@@ -177,14 +177,14 @@ Public Class UserControlComList
     ''' <remarks></remarks>
     Private Sub portValue_DataReceived(ByVal sender As Object, ByVal e As IO.Ports.SerialDataReceivedEventArgs) Handles portValue.DataReceived
         With portValue
-            Dim str(Math.Max(.BytesToRead, 4096) - 1) As Byte
+            Dim buffer(Math.Max(.BytesToRead, 4096) - 1) As Byte
             ' SerialPort raises DataReceived on a worker thread. Subscribers to portDataReceived
             ' must marshal to the UI thread before touching controls.
-            Dim count As Integer = .Read(str, 0, Math.Min(.BytesToRead, str.Length))
+            Dim count As Integer = .Read(buffer, 0, Math.Min(.BytesToRead, buffer.Length))
             ' The buffer is trimmed to the bytes actually read, for example 10 waiting bytes give
             ' a 10-element array.
-            Array.Resize(str, count)
-            RaiseEvent portDataReceived(sender, e, str, PortName)
+            Array.Resize(buffer, count)
+            RaiseEvent portDataReceived(sender, e, buffer, PortName)
 
         End With
     End Sub
