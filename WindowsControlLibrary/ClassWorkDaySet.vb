@@ -110,7 +110,7 @@ Public Class ClassWorkDaySet
     Public Property createDate As Date = Nothing
     Public Property Sn As Int32
     Public Overrides Function ToString() As String
-        Return Sn & "," & createDate & "," & terminalid & "," & workDay & "," & BitConverter.ToString(data).ToString.Replace("-", "")
+        Return Sn & "," & createDate & "," & terminalid & "," & workDay & "," & BitConverter.ToString(data).Replace("-", "")
     End Function
     Public Function FromStr(recStr() As String, startIndex As Integer) As Boolean
         Try
