@@ -50,7 +50,7 @@ Public Class ClassZonesTerminalsManager
             ' Every zone is tested for every message, so one vehicle can be listed in several
             ' overlapping zones.
             For Each line In Me.zonesList
-                tempLine = CType(line, Mapx.MMLine)
+                tempLine = line
                 Dim arrytemp() = tempLine.infoName.Split("-")
                 ' Zone names must look like "number-...-..." with at least three parts separated
                 ' by "-". A zone with a bad name is skipped and later zones are still checked.
