@@ -123,12 +123,12 @@ Public Class ClassWriteDailyReport
     '**********************************************************************
     Public Sub BatchWriteData(ByVal ie As IEnumerator, ByVal dt As DataTable, ByVal writeCacheTmp As Hashtable)
         Try
-            Dim iz As Integer
+            Dim oldCount As Integer
             ' BeginWrite consumes ie and fills dt. It returns False only when filling or the bulk
             ' copy threw.
             If BeginWrite(ie, dt, SqlBulkCopyOptions.Default) = False Then    '写入数据库出错
-                iz = writeCacheTmp.Count
-                If iz < 5 Then
+                oldCount = writeCacheTmp.Count
+                If oldCount < 5 Then
                     ie = writeCacheTmp.GetEnumerator
                     My.Application.Log.WriteEntry("以下内容未写入------------------------------" + CStr(Now))
                     While ie.MoveNext
@@ -149,9 +149,9 @@ Public Class ClassWriteDailyReport
                 Dim i As Integer = 0
                 While ie.MoveNext
                     Dim de As DictionaryEntry = ie.Current
-                    ' iz / 2 is floating division, so an odd count puts the extra entry in the
+                    ' oldCount / 2 is floating division, so an odd count puts the extra entry in the
                     ' first half, e.g. 7 gives 4 and 3.
-                    If i < iz / 2 Then
+                    If i < oldCount / 2 Then
                         writeCache01.Add(de.Key, de.Value)
                     Else
                         writeCache02.Add(de.Key, de.Value)
