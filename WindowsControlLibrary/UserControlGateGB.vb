@@ -189,7 +189,7 @@ Public Class UserControlGateGB
     ''' Layout runs once here, so the visibility properties must be set before Load to affect row
     ''' spacing. Changing them later hides controls but leaves the gaps.
     ''' </summary>
-    Private Sub UserControlGate_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub UserControlGateGB_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim i As Integer = 0
         LocationLabelAndTextBox(Me.LabelCommAddr, Me.TextBoxCommAddr, i)
         LocationLabelAndTextBox(Me.LabelCommPort, Me.TextBoxCommPort, i)
@@ -286,7 +286,7 @@ Public Class UserControlGateGB
         End With
         RaiseEvent ValueChanged(sender, ss)
     End Sub
-    Private Sub UserControlGate_ValueChanged(ByVal sender As Object, ByVal e As GateCfgGB) Handles Me.ValueChanged
+    Private Sub UserControlGateGB_ValueChanged(ByVal sender As Object, ByVal e As GateCfgGB) Handles Me.ValueChanged
     End Sub
 
     ''' <summary>

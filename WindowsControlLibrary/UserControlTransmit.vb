@@ -260,7 +260,7 @@ Public Class UserControlTransmit
     ''' Assigning each box raises its TextChanged handler, and that is what loads the matching
     ''' property from My.Settings. Nothing else here sets the backing fields on load.
     ''' </summary>
-    Private Sub UserControlComm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub UserControlTransmit_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '填充控件列表
         Me.TextBoxDBAddr.Text = My.Settings.appDbAddr
 

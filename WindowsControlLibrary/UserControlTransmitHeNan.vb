@@ -276,7 +276,7 @@ Public Class UserControlTransmitHeNan
     ''' TextChanged, which fills the matching backing field, so the boxes and fields start out
     ''' equal.
     ''' </summary>
-    Private Sub UserControlComm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub UserControlTransmitHeNan_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         TextBoxDBAddr.Text = My.Settings.appDbAddr
         TextBoxDBPass.Text = My.Settings.appDbPass
         TextBoxDBPort.Text = My.Settings.appDbPort
