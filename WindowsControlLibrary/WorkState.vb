@@ -17,12 +17,12 @@ Public Class ClassWorkStateManager
     End Function
     Public Function GetWorkStateList(ByVal tidList As List(Of String), ByVal beginDate As DateTime, ByVal endDate As DateTime, ByVal sqlConn As Data.SqlClient.SqlConnection) As List(Of ClassWorkState)
         Try
-            Dim monthStr As New List(Of DateInMonth)
-            ' GetMonthStr fills monthStr; each entry is then queried against its own month table.
-            GetMonthStr(beginDate, endDate, monthStr)
+            Dim lstDateInMonth As New List(Of DateInMonth)
+            ' GetMonthStr fills lstDateInMonth; each entry is then queried against its own month table.
+            GetMonthStr(beginDate, endDate, lstDateInMonth)
 
             Dim resultList As New List(Of ClassWorkState)
-            For Each dm As DateInMonth In monthStr
+            For Each dm As DateInMonth In lstDateInMonth
                 Dim result As List(Of ClassWorkState) = Me.GetWorkStateListSingleMonth(tidList, dm, sqlConn)
                 If result IsNot Nothing Then resultList.AddRange(result)
             Next
@@ -161,10 +161,10 @@ Public Class ClassWorkStateManager
 
     Public Function GetWorkStateTimeByTid(ByVal sqlConn As Data.SqlClient.SqlConnection, ByVal tid As String, ByVal startTime As DateTime, ByVal endTime As DateTime, ByVal workState As EnumCarRunState) As Integer
         Try
-            Dim monthStr As New List(Of DateInMonth)
-            GetMonthStr(startTime, endTime, monthStr)
+            Dim lstDateInMonth As New List(Of DateInMonth)
+            GetMonthStr(startTime, endTime, lstDateInMonth)
             Dim resultTotal As Integer = 0
-            For Each dm As DateInMonth In monthStr
+            For Each dm As DateInMonth In lstDateInMonth
                 Dim singelMonthTime As Integer = GetWorkStateTimeByTidInMonth(sqlConn, tid, dm.StartDate, dm.EndDate, workState, GetTableName(dm.StartDate, EnumTableName.workState))
                 ' Only positive values are added, so a month that fails or has no rows counts as
                 ' zero and does not fail the total.
