@@ -58,13 +58,13 @@ Public Class ClassTaxiVoiceCallRecordManger
             ' Split always yields at least one element. "a,b" gives two LIKE terms, and an empty
             ' string gives one like '%%' term that matches every non-null ackTid. Each value is a
             ' substring match, so one value can match several terminals.
-            Dim telList() As String = tidListStr.Split(",")
+            Dim tidArray() As String = tidListStr.Split(",")
             Dim tsb As New System.Text.StringBuilder
             tsb.Append("(")
-            For Each tel As String In telList
+            For Each tid As String In tidArray
                 ' Doubling single quotes keeps the value inside its SQL string literal. A % or _
                 ' in the value still acts as a LIKE wildcard.
-                tsb.Append(" TaxiCallAckSms.ackTid like'%" & Replace(tel, "'", "''") & "%' or ")
+                tsb.Append(" TaxiCallAckSms.ackTid like'%" & Replace(tid, "'", "''") & "%' or ")
             Next
 
 
