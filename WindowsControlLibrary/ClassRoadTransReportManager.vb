@@ -315,7 +315,8 @@ Public Class ClassRoadTransReportManager
                     End With
                     pointList.Add(pt)
                 ElseIf zoneLogs.Count > 1 Then
-                    If zoneLogs(lstLogCnt - 2).ZoneState = EnumZoneState.入区域 And zoneLogs(lstLogCnt - 2).zoneName = zoneLogs(lstLogCnt - 1).zoneName Then
+                    ' A final entry and exit of one zone is already a stop from the loop above.
+                    If zoneLogs(lstLogCnt - 2).ZoneState = EnumZoneState.入区域 And zoneLogs(lstLogCnt - 2).zoneName = zoneLogs(lstLogCnt - 1).zoneName And zoneLogs(lstLogCnt - 1).ZoneState <> EnumZoneState.出区域 Then
                         ' 入区域
                         ' 确保两条为同一区域
                         Dim pt As New ClassRoadTransPoint
