@@ -317,9 +317,9 @@ Public Class ClassUserInfo
 
     ''' <summary>
     ''' Writes 35 comma-separated fields. FromStr reads them positionally, so adding, removing or
-    ''' reordering a field here requires the same change there. Values are not quoted, so a comma
-    ''' inside UserName, UserPwd, ContactUser, Phone, Address or WeiXin moves every later field when
-    ''' the text is read back.
+    ''' reordering a field here requires the same change there. Values are not quoted; a comma
+    ''' inside UserName, UserPwd, ContactUser, Phone, Address or WeiXin is written as the full-width
+    ''' "，", so it cannot move a later field, and it reads back as "，".
     ''' </summary>
     Public Overrides Function ToString() As String
         Dim sendStr As String = String.Empty
@@ -328,18 +328,18 @@ Public Class ClassUserInfo
                 ' Dates and Booleans are turned into text using the current culture. FromStr
                 ' parses them with CDate and CBool, so writer and reader must run under compatible
                 ' culture settings.
-                sendStr = .UserName & "," & .UserPwd & "," & .CenterSN & "," & .BelongsTo & "," & .AddUser & _
+                sendStr = Replace(.UserName, ",", "，") & "," & Replace(.UserPwd, ",", "，") & "," & .CenterSN & "," & .BelongsTo & "," & .AddUser & _
                 "," & .ModifyUser & "," & .DeleteUser & "," & .AddVehicle & _
                 "," & .ArrVehicle & "," & .DelVehicle & "," & .SetInterval & _
                 "," & .AllowCut & "," & .AllowListen & "," & .ModifyId & "," & .ModifyIP & _
                 "," & .ModifyEndVehicleServerDate & "," & _
                 .ModifyEndServerDate & "," & .ModifyVehicle & _
-                "," & .SetOilOM & "," & .ContactUser & "," & _
-                .Phone & "," & .Address & "," & .EnableState & "," & .CreateDate & "," & _
+                "," & .SetOilOM & "," & Replace(.ContactUser, ",", "，") & "," & _
+                Replace(.Phone, ",", "，") & "," & Replace(.Address, ",", "，") & "," & .EnableState & "," & .CreateDate & "," & _
                 .UpdateDate & "," & .EndDate & "," & _
                 .LocalLevel & "," & .SetDistanceTip & "," & .BatchGpsLiXian & "," & _
                 .BatchAlert & _
-                "," & .ManualTakePhoto & "," & .AutoTakePhoto & "," & .RightExt & "," & .WeiXin & "," & .OrgCode
+                "," & .ManualTakePhoto & "," & .AutoTakePhoto & "," & .RightExt & "," & Replace(.WeiXin, ",", "，") & "," & .OrgCode
             End With
         Catch ex As Exception
             ' On any failure the error is logged and an empty string is returned, not a partial

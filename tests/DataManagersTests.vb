@@ -127,6 +127,16 @@ Public Class DataManagersTests
     End Sub
 
     <Fact>
+    Public Sub UserInfoTextKeepsItsFieldsWhenTheAddressHoldsAComma()
+        Dim u As New ClassUserInfo With {.UserName = "u1", .Address = "中山路1号,2栋", .OrgCode = 9}
+        Dim back As New ClassUserInfo(True)
+        Assert.True(back.FromStr(u.ToString().Split(","c), 0))
+        Assert.Equal("中山路1号，2栋", back.Address)
+        Assert.Equal(u.RightExt, back.RightExt)
+        Assert.Equal(9, back.OrgCode)
+    End Sub
+
+    <Fact>
     Public Sub PhotoManagerStartsOnlyOnFfD8AndForgetsACompletedPhoto()
         Dim pm As New ClassPhotoManager
         Dim done As Integer = 0
