@@ -132,6 +132,21 @@ Public Class ProtocolFoldersTests
     End Sub
 
     <Fact>
+    Public Sub TaxiVoiceUserID_AwardsTheAcceptedCallNotTheNewestOne()
+        Dim u As New Voice.ClassTaxiVoiceUserID("u", "t0", 1, Nothing, False)
+        Dim first = u.AddCallVoice("139", EnumAccessDeviceType.安卓, 1, "u", 0)
+        Dim second = u.AddCallVoice("138", EnumAccessDeviceType.安卓, 1, "u", 0)
+        Dim bids As New SortedList(Of String, Voice.ClassCallAckVehicle)
+        bids.Add("t1", New Voice.ClassCallAckVehicle With {.tid = "t1", .vno = "A1", .callIndex = first})
+        u.BatchDoCallDelaySub("t1", bids, Nothing, 1, "A1", "")
+        Assert.Equal("t1", u.GetCallVoice(first).AckTid)
+        Dim third = u.AddCallVoice("137", EnumAccessDeviceType.安卓, 1, "u", 0)
+        u.BatchDoCallDelaySubForceAck("t2", Nothing, 1, "A2", "", New Voice.ClassCallAckVehicle With {.tid = "t2", .callIndex = second})
+        Assert.Equal("t2", u.GetCallVoice(second).AckTid)
+        Assert.False(u.GetCallVoice(third).IsAcked)
+    End Sub
+
+    <Fact>
     Public Sub TaxiCompanyInfo_TextRoundTripUnderACommaCulture()
         Dim saved = Thread.CurrentThread.CurrentCulture
         Try

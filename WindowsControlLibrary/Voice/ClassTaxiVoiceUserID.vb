@@ -718,6 +718,7 @@ Public Class ClassTaxiVoiceUserID
             If ackVno.Length = 0 Then '由于误报经常发生，这里检验一下，始终报工号的错误
                 My.Application.Log.WriteEntry(String.Format("车牌号长度为0，1111，tid:{0}, flag:{1}, ackVno:{2}, subFunction:{3}", tid, flag, ackVno, subFunction))
             End If
+            Dim callIndex As UInt16 = cav.callIndex
             Dim cvc As ClassTaxiCallVoiceChannel = GetCallVoice(callIndex)
 
             If Not cvc Is Nothing Then
@@ -753,6 +754,7 @@ Public Class ClassTaxiVoiceUserID
             If ackVno.Length = 0 Then '由于误报经常发生，这里检验一下，始终报工号的错误
                 My.Application.Log.WriteEntry(String.Format("车牌号长度为0，2222,tid:{0}, ackVno:{1}, subFunction:{2}", tid, ackVno, subFunction))
             End If
+            Dim callIndex As UInt16 = tidList(tid).callIndex
             Dim cvc As ClassTaxiCallVoiceChannel = GetCallVoice(callIndex)
 
             If Not cvc Is Nothing Then
