@@ -14,45 +14,87 @@ Partial Public Class ClassZenriRenManager
         Try
             With fdd
                 Dim SqlStr As String = "UPDATE FiveDetailData " & _
-                        " SET Line_Number ='" & Trim(.Line_Number) & "', " & _
-                        " category_Type= " & .category_Type & " , " & _
-                        "item_desc ='" & Trim(.item_desc) & "', " & _
-                        "Unit_Of_Measure ='" & Trim(.Unit_Of_Measure) & "'," & _
-                        "Require_Quantity =" & .Require_Quantity.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & _
-                        "Load_Amount =" & .Load_Amount.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & _
-                        "Receive_Amount =" & .Receive_Amount.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & _
-                        "Cancel_Quantity =" & .Cancel_Quantity.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & _
-                        "Batch_Number ='" & Trim(.Batch_Number) & "', " & _
-                        "Serial_Number ='" & Trim(.Serial_Number) & "', " & _
-                        "blade_model ='" & Trim(.blade_model) & "', " & _
-                        "machine_model ='" & Trim(.machine_model) & "', " & _
-                        "createDate ='" & ToSqlDateText(Now) & "'," & _
-                        "remarks='" & .LINE_REMARK & "' ," & _
-                        "CATEGORY_CODE= '" & .category_code & "' , " & _
-                        "CATEGORY_DESCRIPTION='" & .category_description & "', " & _
-                        "CATEGORY_ID=" & .category_id.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
-                        "unLoadDate='" & ToSqlDateText(.unLoadDate) & "', " & _
-                        "unLoadImei='" & Trim(.unLoadImei) & "', " & _
-                        "signDate='" & ToSqlDateText(.signDate) & "', " & _
-                        "signImei='" & Trim(.signImei) & "', " & _
-                        "unLoadMan='" & Trim(.unLoadMan) & "', " & _
-                        "signMan='" & Trim(.signMan) & "', " & _
-                        "currentState=" & .currentState & ", " & _
-                        "Validate_Result='" & Trim(.Validate_Result) & "', " & _
-                        "Rcv_Inv_Loc_Name='" & Trim(.Rcv_Inv_Loc_Name) & "', " & _
-                        "Rcv_Sec_Inv='" & .Rcv_Sec_Inv & "', " & _
-                        "Line_Status_Code='" & Trim(.Line_Status_Code) & "', " & _
-                        "ITEM_INV_CATEGORY='" & Trim(.ITEM_INV_CATEGORY) & "', " & _
-                        "ITEM_INV_CATE_DESC='" & .ITEM_INV_CATE_DESC & "', " & _
-                        "LINE_REMARK='" & Trim(.LINE_REMARK) & "', " & _
-                        "VOLUME='" & Trim(.VOLUME) & "', " & _
-                        "WEIGHT='" & .WEIGHT & "'," & _
-                        "rcv_loc='" & .rcv_loc & "'," & _
-                        "send_loc='" & .send_loc & "'," & _
-                        "ITEM_NUMBER='" & .ITEM_NUMBER & "'," & _
-                        "ITEM_DESCRIPTION='" & .ITEM_DESCRIPTION & "' " & _
-                        "where  Header_Id='" & .Header_Id & "' and line_id='" & .Line_Id & "' and item_num ='" & Trim(.item_num) & "'"
-                Return SqlExecuteNonQuery(sqlConn, SqlStr)
+                        " SET Line_Number =@Line_Number, " & _
+                        " category_Type= @category_Type , " & _
+                        "item_desc =@item_desc, " & _
+                        "Unit_Of_Measure =@Unit_Of_Measure," & _
+                        "Require_Quantity =@Require_Quantity, " & _
+                        "Load_Amount =@Load_Amount, " & _
+                        "Receive_Amount =@Receive_Amount, " & _
+                        "Cancel_Quantity =@Cancel_Quantity, " & _
+                        "Batch_Number =@Batch_Number, " & _
+                        "Serial_Number =@Serial_Number, " & _
+                        "blade_model =@blade_model, " & _
+                        "machine_model =@machine_model, " & _
+                        "createDate =@createDate," & _
+                        "remarks=@remarks ," & _
+                        "CATEGORY_CODE= @CATEGORY_CODE , " & _
+                        "CATEGORY_DESCRIPTION=@CATEGORY_DESCRIPTION, " & _
+                        "CATEGORY_ID=@CATEGORY_ID," & _
+                        "unLoadDate=@unLoadDate, " & _
+                        "unLoadImei=@unLoadImei, " & _
+                        "signDate=@signDate, " & _
+                        "signImei=@signImei, " & _
+                        "unLoadMan=@unLoadMan, " & _
+                        "signMan=@signMan, " & _
+                        "currentState=@currentState, " & _
+                        "Validate_Result=@Validate_Result, " & _
+                        "Rcv_Inv_Loc_Name=@Rcv_Inv_Loc_Name, " & _
+                        "Rcv_Sec_Inv=@Rcv_Sec_Inv, " & _
+                        "Line_Status_Code=@Line_Status_Code, " & _
+                        "ITEM_INV_CATEGORY=@ITEM_INV_CATEGORY, " & _
+                        "ITEM_INV_CATE_DESC=@ITEM_INV_CATE_DESC, " & _
+                        "LINE_REMARK=@LINE_REMARK, " & _
+                        "VOLUME=@VOLUME, " & _
+                        "WEIGHT=@WEIGHT," & _
+                        "rcv_loc=@rcv_loc," & _
+                        "send_loc=@send_loc," & _
+                        "ITEM_NUMBER=@ITEM_NUMBER," & _
+                        "ITEM_DESCRIPTION=@ITEM_DESCRIPTION " & _
+                        "where  Header_Id=@Header_Id and line_id=@Line_Id and item_num =@item_num"
+                Using cmd As New SqlCommand(SqlStr, sqlConn)
+                    cmd.Parameters.AddWithValue("@Line_Number", Trim(.Line_Number))
+                    cmd.Parameters.AddWithValue("@category_Type", .category_Type)
+                    cmd.Parameters.AddWithValue("@item_desc", Trim(.item_desc))
+                    cmd.Parameters.AddWithValue("@Unit_Of_Measure", Trim(.Unit_Of_Measure))
+                    cmd.Parameters.AddWithValue("@Require_Quantity", .Require_Quantity)
+                    cmd.Parameters.AddWithValue("@Load_Amount", .Load_Amount)
+                    cmd.Parameters.AddWithValue("@Receive_Amount", .Receive_Amount)
+                    cmd.Parameters.AddWithValue("@Cancel_Quantity", .Cancel_Quantity)
+                    cmd.Parameters.AddWithValue("@Batch_Number", Trim(.Batch_Number))
+                    cmd.Parameters.AddWithValue("@Serial_Number", Trim(.Serial_Number))
+                    cmd.Parameters.AddWithValue("@blade_model", Trim(.blade_model))
+                    cmd.Parameters.AddWithValue("@machine_model", Trim(.machine_model))
+                    cmd.Parameters.AddWithValue("@createDate", ToSqlDateText(Now))
+                    cmd.Parameters.AddWithValue("@remarks", If(.LINE_REMARK, ""))
+                    cmd.Parameters.AddWithValue("@CATEGORY_CODE", If(.category_code, ""))
+                    cmd.Parameters.AddWithValue("@CATEGORY_DESCRIPTION", If(.category_description, ""))
+                    cmd.Parameters.AddWithValue("@CATEGORY_ID", .category_id)
+                    cmd.Parameters.AddWithValue("@unLoadDate", ToSqlDateText(.unLoadDate))
+                    cmd.Parameters.AddWithValue("@unLoadImei", Trim(.unLoadImei))
+                    cmd.Parameters.AddWithValue("@signDate", ToSqlDateText(.signDate))
+                    cmd.Parameters.AddWithValue("@signImei", Trim(.signImei))
+                    cmd.Parameters.AddWithValue("@unLoadMan", Trim(.unLoadMan))
+                    cmd.Parameters.AddWithValue("@signMan", Trim(.signMan))
+                    cmd.Parameters.AddWithValue("@currentState", CInt(.currentState))
+                    cmd.Parameters.AddWithValue("@Validate_Result", CInt(.Validate_Result))
+                    cmd.Parameters.AddWithValue("@Rcv_Inv_Loc_Name", Trim(.Rcv_Inv_Loc_Name))
+                    cmd.Parameters.AddWithValue("@Rcv_Sec_Inv", If(.Rcv_Sec_Inv, ""))
+                    cmd.Parameters.AddWithValue("@Line_Status_Code", Trim(.Line_Status_Code))
+                    cmd.Parameters.AddWithValue("@ITEM_INV_CATEGORY", Trim(.ITEM_INV_CATEGORY))
+                    cmd.Parameters.AddWithValue("@ITEM_INV_CATE_DESC", If(.ITEM_INV_CATE_DESC, ""))
+                    cmd.Parameters.AddWithValue("@LINE_REMARK", Trim(.LINE_REMARK))
+                    cmd.Parameters.AddWithValue("@VOLUME", Trim(.VOLUME))
+                    cmd.Parameters.AddWithValue("@WEIGHT", If(.WEIGHT, ""))
+                    cmd.Parameters.AddWithValue("@rcv_loc", If(.rcv_loc, ""))
+                    cmd.Parameters.AddWithValue("@send_loc", If(.send_loc, ""))
+                    cmd.Parameters.AddWithValue("@ITEM_NUMBER", If(.ITEM_NUMBER, ""))
+                    cmd.Parameters.AddWithValue("@ITEM_DESCRIPTION", If(.ITEM_DESCRIPTION, ""))
+                    cmd.Parameters.AddWithValue("@Header_Id", If(.Header_Id, ""))
+                    cmd.Parameters.AddWithValue("@Line_Id", .Line_Id)
+                    cmd.Parameters.AddWithValue("@item_num", Trim(.item_num))
+                    Return SqlExecuteCommand(cmd)
+                End Using
             End With
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "UpdateFiveDetailData")
