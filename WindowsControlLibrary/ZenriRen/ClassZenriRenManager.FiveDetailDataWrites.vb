@@ -135,15 +135,53 @@ Partial Public Class ClassZenriRenManager
                     ", CATEGORY_ID, CATEGORY_DESCRIPTION, unLoadDate, unLoadImei, signDate, signImei, unLoadMan, signMan, currentState, " & _
                     " Validate_Result, Rcv_Inv_Loc_Name, Rcv_Sec_Inv, Line_Status_Code, ITEM_INV_CATEGORY, " & _
                     "ITEM_INV_CATE_DESC, LINE_REMARK, VOLUME, WEIGHT,rcv_loc,send_loc,ITEM_NUMBER,ITEM_DESCRIPTION" & _
-                    ")VALUES (" & .Line_Id & ",'" & .Header_Id & "','" & Trim(.Line_Number) & "','" & Trim(.item_num) & "'," & .category_Type & " ,'" & Trim(.item_desc) & "'," & _
-                    "'" & Trim(.Unit_Of_Measure) & "'," & .Require_Quantity.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & .Load_Amount.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" & .Receive_Amount.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" & .Cancel_Quantity.ToString(System.Globalization.CultureInfo.InvariantCulture) & "','" & Trim(.Batch_Number) & "'," & _
-                    "'" & Trim(.Serial_Number) & "','" & Trim(.blade_model) & "','" & Trim(.machine_model) & "','" & Trim(.LINE_REMARK) & "'," & _
-                    " '" & Trim(.category_code) & "' , " & .category_id.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", '" & Trim(.category_description) & "'," & _
-                    "'" & ToSqlDateText(.unLoadDate) & "','" & Trim(.unLoadImei) & "','" & ToSqlDateText(.signDate) & "','" & Trim(.signImei) & "','" & Trim(.unLoadMan) & "'," & _
-                    "'" & Trim(.signMan) & "'," & .currentState & "," & .Validate_Result & ",'" & .Rcv_Inv_Loc_Name & "','" & .Rcv_Sec_Inv & "'," & _
-                    "'" & Trim(.Line_Status_Code) & "','" & Trim(.ITEM_INV_CATEGORY) & "','" & Trim(.ITEM_INV_CATE_DESC) & "'," & _
-                    "'" & Trim(.LINE_REMARK) & "','" & Trim(.VOLUME) & "','" & Trim(.WEIGHT) & "','" & Trim(.rcv_loc) & "','" & Trim(.send_loc) & "','" & Trim(.ITEM_NUMBER) & "','" & Trim(.ITEM_DESCRIPTION) & "')"
-                Return SqlExecuteNonQuery(sqlConn, SqlStr)
+                    ")VALUES (@Line_Id, @Header_Id, @Line_Number, @item_num, @category_Type, @item_desc, @Unit_Of_Measure, @Require_Quantity, @Load_Amount, " & _
+                    " @Receive_Amount, @Cancel_Quantity, @Batch_Number, @Serial_Number, @blade_model, @machine_model, @remarks, @CATEGORY_CODE " & _
+                    ", @CATEGORY_ID, @CATEGORY_DESCRIPTION, @unLoadDate, @unLoadImei, @signDate, @signImei, @unLoadMan, @signMan, @currentState, " & _
+                    " @Validate_Result, @Rcv_Inv_Loc_Name, @Rcv_Sec_Inv, @Line_Status_Code, @ITEM_INV_CATEGORY, " & _
+                    "@ITEM_INV_CATE_DESC, @LINE_REMARK, @VOLUME, @WEIGHT, @rcv_loc, @send_loc, @ITEM_NUMBER, @ITEM_DESCRIPTION)"
+                Using cmd As New SqlCommand(SqlStr, sqlConn)
+                    cmd.Parameters.AddWithValue("@Line_Id", .Line_Id)
+                    cmd.Parameters.AddWithValue("@Header_Id", If(.Header_Id, ""))
+                    cmd.Parameters.AddWithValue("@Line_Number", Trim(.Line_Number))
+                    cmd.Parameters.AddWithValue("@item_num", Trim(.item_num))
+                    cmd.Parameters.AddWithValue("@category_Type", .category_Type)
+                    cmd.Parameters.AddWithValue("@item_desc", Trim(.item_desc))
+                    cmd.Parameters.AddWithValue("@Unit_Of_Measure", Trim(.Unit_Of_Measure))
+                    cmd.Parameters.AddWithValue("@Require_Quantity", .Require_Quantity)
+                    cmd.Parameters.AddWithValue("@Load_Amount", .Load_Amount)
+                    cmd.Parameters.AddWithValue("@Receive_Amount", .Receive_Amount)
+                    cmd.Parameters.AddWithValue("@Cancel_Quantity", .Cancel_Quantity)
+                    cmd.Parameters.AddWithValue("@Batch_Number", Trim(.Batch_Number))
+                    cmd.Parameters.AddWithValue("@Serial_Number", Trim(.Serial_Number))
+                    cmd.Parameters.AddWithValue("@blade_model", Trim(.blade_model))
+                    cmd.Parameters.AddWithValue("@machine_model", Trim(.machine_model))
+                    cmd.Parameters.AddWithValue("@remarks", Trim(.LINE_REMARK))
+                    cmd.Parameters.AddWithValue("@CATEGORY_CODE", Trim(.category_code))
+                    cmd.Parameters.AddWithValue("@CATEGORY_ID", .category_id)
+                    cmd.Parameters.AddWithValue("@CATEGORY_DESCRIPTION", Trim(.category_description))
+                    cmd.Parameters.AddWithValue("@unLoadDate", ToSqlDateText(.unLoadDate))
+                    cmd.Parameters.AddWithValue("@unLoadImei", Trim(.unLoadImei))
+                    cmd.Parameters.AddWithValue("@signDate", ToSqlDateText(.signDate))
+                    cmd.Parameters.AddWithValue("@signImei", Trim(.signImei))
+                    cmd.Parameters.AddWithValue("@unLoadMan", Trim(.unLoadMan))
+                    cmd.Parameters.AddWithValue("@signMan", Trim(.signMan))
+                    cmd.Parameters.AddWithValue("@currentState", CInt(.currentState))
+                    cmd.Parameters.AddWithValue("@Validate_Result", CInt(.Validate_Result))
+                    cmd.Parameters.AddWithValue("@Rcv_Inv_Loc_Name", If(.Rcv_Inv_Loc_Name, ""))
+                    cmd.Parameters.AddWithValue("@Rcv_Sec_Inv", If(.Rcv_Sec_Inv, ""))
+                    cmd.Parameters.AddWithValue("@Line_Status_Code", Trim(.Line_Status_Code))
+                    cmd.Parameters.AddWithValue("@ITEM_INV_CATEGORY", Trim(.ITEM_INV_CATEGORY))
+                    cmd.Parameters.AddWithValue("@ITEM_INV_CATE_DESC", Trim(.ITEM_INV_CATE_DESC))
+                    cmd.Parameters.AddWithValue("@LINE_REMARK", Trim(.LINE_REMARK))
+                    cmd.Parameters.AddWithValue("@VOLUME", Trim(.VOLUME))
+                    cmd.Parameters.AddWithValue("@WEIGHT", Trim(.WEIGHT))
+                    cmd.Parameters.AddWithValue("@rcv_loc", Trim(.rcv_loc))
+                    cmd.Parameters.AddWithValue("@send_loc", Trim(.send_loc))
+                    cmd.Parameters.AddWithValue("@ITEM_NUMBER", Trim(.ITEM_NUMBER))
+                    cmd.Parameters.AddWithValue("@ITEM_DESCRIPTION", Trim(.ITEM_DESCRIPTION))
+                    Return SqlExecuteCommand(cmd)
+                End Using
             End With
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "InsertFiveDetailData")
