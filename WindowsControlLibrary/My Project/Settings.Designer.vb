@@ -319,6 +319,30 @@ Namespace My
             End Set
         End Property
 
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("weather_user")> _
+        Public Property appWeatherUser() As String
+            Get
+                Return CType(Me("appWeatherUser"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("appWeatherUser") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("PASSWORD_PLACEHOLDER")> _
+        Public Property appWeatherPass() As String
+            Get
+                Return CType(Me("appWeatherPass"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("appWeatherPass") = value
+            End Set
+        End Property
+
     End Class
 
     <Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _

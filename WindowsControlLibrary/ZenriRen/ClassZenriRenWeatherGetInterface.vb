@@ -149,7 +149,7 @@ Public Class ClassZenriRenWeatherGetTokenAsync
 
         Dim req As Net.HttpWebRequest = Net.HttpWebRequest.Create(urlStr)
         With req
-            .Credentials = New Net.NetworkCredential("weather_user", "PASSWORD_PLACEHOLDER")
+            .Credentials = New Net.NetworkCredential(My.Settings.appWeatherUser, My.Settings.appWeatherPass)
             ' The reply arrives on a callback thread, and AsyncState carries the request and the
             ' URL as a two-item array.
             .BeginGetResponse(AddressOf GetTokenResultAsync, New Object() {req, urlStr})
