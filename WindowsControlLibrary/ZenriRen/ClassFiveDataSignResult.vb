@@ -10,6 +10,11 @@ Public Class ClassFiveDataSignResultInterfaceManager
     Dim sp As New System.Threading.AutoResetEvent(False)
     Public Function GetFiveDataSignResult(ByVal lineID As String, ByVal isInterval As Boolean, ByVal isTest As Boolean) As ClassFiveDataSignResult
         Try
+            ' A new interface for each request unhooks the previous one, so a late reply to an
+            ' earlier request that timed out neither answers nor releases this one; a new fdf keeps
+            ' a timeout from returning, or marking failed, the reply an earlier call handed out.
+            fdfInterface = New ClassFiveDataSignResultInterface
+            fdf = New ClassFiveDataSignResult
             hasRecFiveDataResult = False
             sp.Reset()
             fdfInterface.GetFiveDataSignResult(lineID, isInterval, isTest)
@@ -20,7 +25,7 @@ Public Class ClassFiveDataSignResultInterfaceManager
             If hasRecFiveDataResult Then
                 Return fdf
             Else
-                ' On timeout, the instance held in fdf is returned with success cleared.
+                ' On timeout, the empty result made for this request is returned with success cleared.
                 fdf.success = False
                 Return fdf
             End If
