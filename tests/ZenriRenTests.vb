@@ -340,6 +340,14 @@ Public Class ZenriRenTests
     End Sub
 
     <Fact>
+    Public Sub Project_NewProjectStatusIsLatest()
+        Dim p As New ClassZenriRenProject
+        Assert.Equal(EnumZenriRenProjectStatus.最新项目, p.ProjectStatus())
+        p.status = "在建项目"
+        Assert.Equal(EnumZenriRenProjectStatus.在建项目, p.ProjectStatus())
+    End Sub
+
+    <Fact>
     Public Sub Contract_FromModelNumber_AndCountsAndCategory()
         Dim g As New ClassGodlwindContractAldaNex With {.MODEL_NUMBER = "B45/WT2000", .PROJECT_NAME = "风场", .PROJECT_NUMBER = "P1", .QUANTITY = 3}
         Dim c = g.ToZenrirenContract()

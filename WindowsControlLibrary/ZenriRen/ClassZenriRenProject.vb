@@ -52,10 +52,11 @@ Public Class ClassZenriRenProject
     End Property
 
     ''' <summary>
-    ''' Enum.Parse is case-sensitive and throws for the empty status a new project starts with, or
-    ''' for any text that is not a member name or a number.
+    ''' The empty status a new project starts with gives 最新项目. Otherwise Enum.Parse is
+    ''' case-sensitive and throws for any text that is not a member name or a number.
     ''' </summary>
     Public Function ProjectStatus() As EnumZenriRenProjectStatus
+        If Me.status = "" Then Return EnumZenriRenProjectStatus.最新项目
         Return System.Enum.Parse(GetType(EnumZenriRenProjectStatus), Me.status)
     End Function
 
