@@ -48,10 +48,10 @@ Public Class ClassZenriRenSendSiteManager
         Try
             Dim sqlComm As String
             With sc
-                ' Like UpdateCity, this selects the row by id. Type_Code and Send_Id are
-                ' overwritten, not matched.
+                ' Unlike UpdateCity, this selects the rows by Type_Code and Send_Id, so id is
+                ' neither matched nor written.
                 sqlComm = "UPDATE ZenriRenSendSite SET Type_Code =@Type_Code, Send_Id =@Send_Id, Send_Name =@Send_Name" &
-                ", Send_Site_Name =@Send_Site_Name ,deleted=" & CStr(.deleted) & " where id =" & sc.id
+                ", Send_Site_Name =@Send_Site_Name ,deleted=" & CStr(.deleted) & " where Type_Code =@Type_Code and Send_Id =@Send_Id"
             End With
             Return ExecuteSendSiteCommand(sqlConn, sqlComm, sc)
         Catch ex As Exception
