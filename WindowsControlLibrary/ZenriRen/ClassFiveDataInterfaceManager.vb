@@ -37,6 +37,8 @@ Public Class ClassFiveDataInterfaceManager
     ''' </summary>
     Public Function GetFiveData(ByVal DocNum As String, ByVal isInterval As Boolean, ByVal dbStr As String, ByVal isTest As Boolean) As ClassFiveDataAldaNex
         Try
+            fdfInterface = New ClassFiveDataInterface
+            fdf = New ClassFiveDataAldaNex
             hasRecFiveDataResult = False
             sp.Reset()
             Call fdfInterface.GetFiveData(DocNum, isInterval, dbStr, isTest)
@@ -44,8 +46,8 @@ Public Class ClassFiveDataInterfaceManager
             If (hasRecFiveDataResult = True) Then
                 Return fdf
             Else
-                ' When no reply arrived in time, the stored result is returned with success forced
-                ' to False.
+                ' When no reply arrived in time, the empty result made for this request is returned
+                ' with success forced to False.
                 fdf.success = False
                 Return fdf
             End If

@@ -134,6 +134,8 @@ Public Class ClassFiveDataInterfaceManagerWithSignStatus
 
     Public Function GetFiveData(ByVal DocNum As String, ByVal isInterval As Boolean, ByVal dbStr As String, ByVal isTest As Boolean) As ClassFiveDataAldaNex
         Try
+            fdfInterface = New ClassFiveDataInterfaceWithSignStatus
+            fdf = New ClassFiveDataAldaNex
             hasRecFiveDataResult = False
             sp.Reset()
             fdfInterface.GetFiveData(DocNum, isInterval, dbStr, isTest)
@@ -142,8 +144,7 @@ Public Class ClassFiveDataInterfaceManagerWithSignStatus
             If hasRecFiveDataResult = True Then
                 Return fdf
             Else
-                ' On timeout the held object, from construction or an earlier call, is marked
-                ' failed and returned.
+                ' On timeout the empty result made for this request is marked failed and returned.
                 fdf.success = False
                 Return fdf
             End If

@@ -14,6 +14,8 @@ Public Class ClassFiveDataSignStatusInterfaceManager
 
     Public Function GetFiveDataSignStatus(ByVal lineID As String, ByVal headerID As String, ByVal oa As String, ByVal isInterval As Boolean, ByVal isTest As Boolean) As ClassFiveDataSignStatus
         Try
+            fdfInterface = New ClassFiveDataSignStatusInterface
+            fdf = New ClassFiveDataSignStatus
             hasRecFiveDataResult = False
             sp.Reset()
             fdfInterface.GetFiveDataSignStatus(lineID, headerID, oa, isInterval, isTest)
@@ -23,8 +25,7 @@ Public Class ClassFiveDataSignStatusInterfaceManager
             If hasRecFiveDataResult Then
                 Return Me.fdf
             Else
-                ' On timeout, this marks the last stored result as failed; before any reply, that
-                ' result is the initial empty one.
+                ' On timeout, this marks the empty result made for this request as failed.
                 Me.fdf.success = False
                 Return Me.fdf
             End If

@@ -35,8 +35,10 @@ Public Class ClassSignedFailedFiveDataInterfaceManager
     ''' <remarks></remarks>
     Public Function GetSignedFailedFiveData(ByVal oa As String, ByVal isInterval As Boolean, ByVal dbStr As String, ByVal isTest As Boolean) As ClassFiveDataAldaNexSignedFailedResult
         Try
-            ' Blocks for up to 180 seconds (1000 * 180 ms). With no reply in time, the stored
-            ' result comes back with success False; Nothing only when an exception is caught here.
+            ' Blocks for up to 180 seconds (1000 * 180 ms). With no reply in time, the empty
+            ' result made for this request comes back with success False; Nothing only when an exception is caught here.
+            signedFailedFiveDataInterface = New ClassSignedFailedFiveDataInterface
+            fdf = New ClassFiveDataAldaNexSignedFailedResult
             hasRecFiveDataResult = False
             sp.Reset()
             Call signedFailedFiveDataInterface.GetSignedFailedFiveData(oa, isInterval, dbStr, isTest)

@@ -37,8 +37,10 @@ Public Class ClassUnsignedFiveDataInterfaceManager
     Public Function GetUnsignedFiveData(ByVal oa As String, ByVal isInterval As Boolean, ByVal dbStr As String, ByVal docNumber As String, ByVal isTest As Boolean) As ClassFiveDataAldaNexUnsigned
         Try
             ' Blocks the calling thread for up to 180 seconds (1000 * 180 ms). On timeout the
-            ' stored result is returned with success False; Nothing only if an exception is caught
+            ' empty result made for this request is returned with success False; Nothing only if an exception is caught
             ' here.
+            unsignedFiveDataInterface = New ClassUnsignedFiveDataInterface
+            fdf = New ClassFiveDataAldaNexUnsigned
             hasRecFiveDataResult = False
             sp.Reset()
             Call unsignedFiveDataInterface.GetUnsignedFiveData(oa, isInterval, dbStr, docNumber, isTest)
