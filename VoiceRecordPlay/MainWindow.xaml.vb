@@ -456,7 +456,8 @@ Partial Public Class MainWindow
             Select Case e.EventType
                 Case SerialData.Chars
                     Dim newBytes(serialPort.BytesToRead - 1) As Byte
-                    serialPort.Read(newBytes, 0, newBytes.Length)
+                    ' Read may return fewer bytes than BytesToRead reported; keep only those read.
+                    ReDim Preserve newBytes(serialPort.Read(newBytes, 0, newBytes.Length) - 1)
                     Dim reclenth As Integer = recBytes.Length
                     ' ReDim Preserve grows the buffer to the old plus new length and keeps the
                     ' existing bytes.
