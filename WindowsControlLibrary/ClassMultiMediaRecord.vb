@@ -108,7 +108,9 @@ Public Class ClassMultiMediaRecord
         Index = Index + TempBytes.Length
         ResultBytes(Index) = Me.loadOn
         Index = Index + 1
-        ResultBytes(Index) = Me.voltage * 100
+        ' Voltage goes in one byte of hundredths of a volt, as BatchPosition reads it back, so
+        ' anything from 2.55 V up is sent as 255.
+        ResultBytes(Index) = Math.Min(Me.voltage * 100, 255)
         Index = Index + TempBytes.Length
         Return ResultBytes
     End Function

@@ -364,6 +364,17 @@ Public Class ServersTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub MultiMediaRecord_WithVehicleSupplyVoltage_StillSerializes()
+        ' Byte 23 is the voltage byte in hundredths of a volt, as the app servers' BatchPosition reads it.
+        Dim low As New ClassMultiMediaRecord With {.voltage = 1.25D, .multiMediaDir = "a.jpg"}
+        Assert.Equal(CByte(125), low.ToBytes()(23))
+        Dim car As New ClassMultiMediaRecord With {.voltage = 12.5D, .multiMediaDir = "a.jpg"}
+        Dim b = car.ToBytes()
+        Assert.Equal(CByte(255), b(23))
+        Assert.Equal("a.jpg", Encoding.ASCII.GetString(b, 26, b(25)))
+    End Sub
+
 #End Region
 
 #Region "Packing: JSON as 002 reads it, dates, XML commands, address bytes"
