@@ -7,6 +7,9 @@ Public Class ClassBatchEntirePacket
     Public Event RecEntirePacketLog(ByVal sender As Object, ByVal entirePakcet As System.Array, ByVal isWriteLog As Boolean)
     Dim PacketHeader As Byte()
     Dim PacketEnd As Byte()
+    ' A packet that BatchEntirePacketForMC8000 finds cut off at the end of one read waits here and
+    ' goes in front of the next read. ClassMC8000 gives each channel its own instance.
+    Dim remainBytes As Byte() = New Byte() {}
 
 
     ''' <summary>
@@ -42,15 +45,21 @@ Public Class ClassBatchEntirePacket
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub BatchEntirePacketForMC8000(ByVal packet As System.Array, ByVal itcp As TITCP)
-        ' If the buffer ends before the length field or the declared packet, the exception is
-        ' swallowed below and nothing is raised for that data.
+        ' If the buffer ends before the length field or the declared packet, the packet from its
+        ' header on is kept in remainBytes for the next read.
         Try
+            packet = remainBytes.Concat(CType(packet, Byte())).ToArray()
+            remainBytes = New Byte() {}
             Dim pkStartIndex = GetArrayIndex(CType(packet, Byte()), PacketHeader, 0)
             If pkStartIndex = -1 Then
                 Exit Sub
             End If
             Dim indexForward As Integer = pkStartIndex
             indexForward += PacketHeader.Length
+            If packet.Length < indexForward + 2 Then
+                remainBytes = CType(packet, Byte()).Skip(pkStartIndex).ToArray()
+                Exit Sub
+            End If
 
             ' The length is big-endian 16-bit, so bytes 01 2C give 300.
             Dim pkLenth As UShort = packet(indexForward)
@@ -61,6 +70,10 @@ Public Class ClassBatchEntirePacket
             ' The packet spans the header, the length field and pkLenth minus 4 bytes; with a
             ' 2-byte header at 0 and pkLenth 10 it is bytes 0 to 9.
             Dim endIndex As Integer = indexForward + pkLenth - 1 - 4
+            If endIndex >= packet.Length Then
+                remainBytes = CType(packet, Byte()).Skip(pkStartIndex).ToArray()
+                Exit Sub
+            End If
             Dim p As Byte() = New Byte(endIndex - pkStartIndex + 1 - 1) {}
             Array.Copy(packet, pkStartIndex, p, 0, p.Length)
             RaiseEvent RecEntirePacket(itcp, p)

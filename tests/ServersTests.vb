@@ -194,6 +194,18 @@ Public Class ServersTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub BatchEntirePacketForMC8000_FrameSplitAcrossReads_IsRaisedWhole()
+        Dim cutter As New ClassBatchEntirePacket(New Byte() {&H7E, &H7E}, Nothing)
+        Dim got As New List(Of String)
+        AddHandler cutter.RecEntirePacket, Sub(s, p) got.Add(BitConverter.ToString(CType(p, Byte())))
+        ' 7E 7E, the frame's whole length in two bytes, then the rest; reads cut the frame and a length field.
+        cutter.BatchEntirePacketForMC8000(New Byte() {&H7E, &H7E, 0, 8, 1}, Nothing)
+        cutter.BatchEntirePacketForMC8000(New Byte() {2, 3, 4, &H7E, &H7E, 0}, Nothing)
+        cutter.BatchEntirePacketForMC8000(New Byte() {6, 9, 9}, Nothing)
+        Assert.Equal({"7E-7E-00-08-01-02-03-04", "7E-7E-00-06-09-09"}, got)
+    End Sub
+
 #End Region
 
 #Region "App communication server and transit clients"
