@@ -97,6 +97,17 @@ Public Class WebApiTests
         Assert.Equal("1.2.3.4", mp.Tag)
         Assert.InRange(CDbl(mp.X), 73, 135)
         Assert.Null(api.ConvertIp2AddrSyn("", "1.2.3.4"))          ' nonzero status gives Nothing
+        ' The stand-in's QQ geocoder answers a request without key with status 311, above a byte.
+        ClassBaiduAPI.BaseUrl = stub.BaseUrl & "/ws/geocoder/v1?to="
+        Try
+            Dim failed = Await(Of Object())(Sub(done)
+                                                AddHandler api.recBaiduIp2Addr, Sub(o, p, st, t) done({p, st})
+                                                api.ConvertIP2Addr("key", "1.2.3.4")
+                                            End Sub)
+            Assert.Equal({Nothing, CObj(EnumACKResult.失败)}, failed)
+        Finally
+            ClassBaiduAPI.BaseUrl = stub.BaseUrl
+        End Try
     End Sub
 
     <Fact>

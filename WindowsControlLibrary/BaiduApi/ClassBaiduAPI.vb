@@ -157,9 +157,7 @@ Public Class ClassBaiduAPI
                 Using sr As New StreamReader(.GetResponse.GetResponseStream)
                     JsonRspStr = sr.ReadToEnd()
                     Dim rsp As JObject = JsonConvert.DeserializeObject(JsonRspStr)
-                    ' Converting to Byte throws for a status outside 0 to 255; that ends in the
-                    ' catch and returns Nothing.
-                    Dim status As Byte = rsp("status")
+                    Dim status As Integer = rsp("status")
                     If status = 0 Then
                         Dim content As JObject = rsp("content")
                         Dim point As JObject = content("point")
@@ -223,7 +221,7 @@ Public Class ClassBaiduAPI
                 Using sr As New StreamReader(.EndGetResponse(ir).GetResponseStream)
                     JsonRspStr = sr.ReadToEnd()
                     Dim rsp As JObject = JsonConvert.DeserializeObject(JsonRspStr)
-                    Dim status As Byte = rsp("status")
+                    Dim status As Integer = rsp("status")
                     If status = 0 Then
                         Dim content As JObject = rsp("content")
                         Dim point As JObject = content("point")
