@@ -91,7 +91,8 @@ Public Class ClassDriverManager
     ''' <summary>
     ''' Runs when the monitor reports a change to the driver-vehicle link table. Every changed row
     ''' opens its own connection and re-reads the joined driver row, so a large batch means one
-    ''' round trip per row. Rows whose lookup returns Nothing, including lookups that failed and
+    ''' round trip per row. A deleted link is looked up in the cache instead, since the join no
+    ''' longer finds it. Other rows whose lookup returns Nothing, including lookups that failed and
     ''' were logged, are skipped. An exception stops the loop, and the remaining rows of that batch
     ''' are not applied to the cache.
     ''' </summary>
@@ -101,6 +102,15 @@ Public Class ClassDriverManager
             Dim tmpList As List(Of ClassDriver)
             For Each dv As ClassDriverVehicle In driverVehicleList
                 cd = GetSingleDriverFromVehicle(_dbStr, dv.DriverID, dv.vehiclesn)
+                If cd Is Nothing AndAlso dv.OprState = EnumDatabaseOprState.删除 Then
+                    ' A deleted link is no longer in the join, so the cached entry for the pair
+                    ' supplies the terminal id instead.
+                    For Each l As List(Of ClassDriver) In driverListHash.Values
+                        For Each c As ClassDriver In l
+                            If c.DriverID = dv.DriverID AndAlso c.VehicleSN = dv.vehiclesn Then cd = c
+                        Next
+                    Next
+                End If
                 If Not cd Is Nothing Then
                     tmpList = driverListHash(cd.terminalid)
                     Select Case dv.OprState
