@@ -164,12 +164,11 @@ Public Class ClassMessagesManager
                 While sdr.Read()
                     Dim cMsg As ClassSendMsg = GetSendMsgFromReader(sdr)
                     If cMsg IsNot Nothing Then
-                        ' CStr and CInt throw on a NULL column. That ends the whole call with
-                        ' Nothing, not just this row.
-                        cMsg.Vno = CStr(sdr.Item("VehicleNO"))
-                        cMsg.VehicleSN = CInt(sdr.Item("VehicleSN"))
+                        ' A NULL column gives "" or 0.
+                        cMsg.Vno = isStrDbNullReturnEmpty(sdr, "VehicleNO")
+                        cMsg.VehicleSN = isIntDbNull(sdr, "VehicleSN")
                         ' The SIM number is carried in driverWorkInfo.
-                        cMsg.driverWorkInfo = CStr(sdr.Item("SimNO"))
+                        cMsg.driverWorkInfo = isStrDbNullReturnEmpty(sdr, "SimNO")
                         tmpList.Add(cMsg)
                     End If
                 End While
@@ -206,9 +205,9 @@ Public Class ClassMessagesManager
                 While sdr.Read()
                     Dim cMsg As ClassSendMsg = GetSendMsgFromReader(sdr)
                     If cMsg IsNot Nothing Then
-                        cMsg.Vno = CStr(sdr.Item("VehicleNO"))
-                        cMsg.VehicleSN = CInt(sdr.Item("VehicleSN"))
-                        cMsg.driverWorkInfo = CStr(sdr.Item("SimNO"))
+                        cMsg.Vno = isStrDbNullReturnEmpty(sdr, "VehicleNO")
+                        cMsg.VehicleSN = isIntDbNull(sdr, "VehicleSN")
+                        cMsg.driverWorkInfo = isStrDbNullReturnEmpty(sdr, "SimNO")
                         tmpList.Add(cMsg)
                     End If
                 End While
