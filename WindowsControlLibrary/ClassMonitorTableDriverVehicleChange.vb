@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Watches dbo.DriverVehicleTmp through SqlDependency, raises driverVehicleTableChanged with the
-''' rows it finds, then truncates the table.
+''' rows it finds, then deletes those rows from the table.
 ''' </summary>
 Public Class ClassMonitorTableDriverVehicleChange
     Implements IDisposable
@@ -69,11 +69,19 @@ Public Class ClassMonitorTableDriverVehicleChange
         Try
             Dim tmpDvList As List(Of ClassDriverVehicle) = driverManager.GetDriverVehicleListFromTmp(sqlConn)
             Dim truncCount As Integer = 0
-            ' The event is raised before the truncate. If a handler throws, the truncate is
-            ' skipped and the rows stay for the next notification.
+            ' The event is raised before the delete. If a handler throws, the delete is
+            ' skipped and the rows stay for the next notification. Only the rows read are
+            ' deleted, so rows written meanwhile stay for the next notification too.
             If tmpDvList IsNot Nothing AndAlso tmpDvList.Count > 0 Then
                 RaiseEvent driverVehicleTableChanged(sender, e, tmpDvList)
-                truncCount = driverManager.TruncateDriverVehicleTmp(sqlConn)
+                For Each dv As ClassDriverVehicle In tmpDvList
+                    Using cmd As New SqlClient.SqlCommand("delete from dbo.DriverVehicleTmp where DriverID=@DriverID and VehicleSN=@VehicleSN and oprState=@oprState", sqlConn)
+                        cmd.Parameters.AddWithValue("@DriverID", dv.DriverID)
+                        cmd.Parameters.AddWithValue("@VehicleSN", dv.vehiclesn)
+                        cmd.Parameters.AddWithValue("@oprState", CInt(dv.OprState))
+                        truncCount += cmd.ExecuteNonQuery()
+                    End Using
+                Next
             End If
             ' truncCount stays 0 whenever no rows were read.
             If isWriteLog Then
