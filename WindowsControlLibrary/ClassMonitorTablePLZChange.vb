@@ -3,7 +3,8 @@ Imports System.Data.SqlClient
 ''' Turns change notifications on the staging tables into client events. Each sub-monitor below
 ''' fires TableChangeEvent, and the matching handler reads that staging table. It raises one event
 ''' per row, picked from the row's oprState; vehicles are raised as one list instead. Each row is
-''' logged, and the staging rows are cleared after the events.
+''' logged, and the staging rows read are deleted after the events; rows written meanwhile stay
+''' for the next notification.
 ''' </summary>
 Public Class ClassMonitorTablePLZChange
     Implements IDisposable
@@ -63,6 +64,23 @@ Public Class ClassMonitorTablePLZChange
     Private WithEvents zoneAlertSetTableChange As New ClassSubMonitorTableChange("zoneAlertSetTableChange")
 
     Dim isWriteLog As Boolean
+
+    ''' <summary>
+    ''' Deletes from a staging table only the rows that were read: sqlStr runs once for each key,
+    ''' with the key's values as @p0, @p1 and so on. Returns the number of rows deleted.
+    ''' </summary>
+    Private Function DeleteReadRows(ByVal sqlConn As SqlConnection, ByVal sqlStr As String, ByVal keys As IEnumerable(Of Object())) As Integer
+        Dim count As Integer = 0
+        For Each key As Object() In keys
+            Using cmd As New SqlCommand(sqlStr, sqlConn)
+                For i As Integer = 0 To key.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, key(i))
+                Next
+                count += cmd.ExecuteNonQuery()
+            End Using
+        Next
+        Return count
+    End Function
 
     Public Sub New(ByVal sqlConnection As SqlConnection, ByVal dbStr As String, ByVal isWriteLog As Boolean)
         Try
@@ -162,7 +180,7 @@ Public Class ClassMonitorTablePLZChange
                         ' summary line below depends on it.
                         My.Application.Log.WriteEntry(String.Format("{0},{1}", mml.infoName, System.Enum.GetName(GetType(EnumDatabaseOprState), mml.DbOprState)))
                     Next
-                    deleteCount = mapxManager.CmdDeletePtListOldFromPointTmp(sqlConn)
+                    deleteCount = DeleteReadRows(sqlConn, "delete from dbo.pointsTmp where ptsn=@p0 and oprState=@p1", mmlList.Select(Function(m) New Object() {m.sn, CInt(m.DbOprState)}))
 
                 End If
             End If
@@ -206,7 +224,7 @@ Public Class ClassMonitorTablePLZChange
 
                         My.Application.Log.WriteEntry(String.Format("{0},{1}", mmlAlertSet.Name, System.Enum.GetName(GetType(EnumDatabaseOprState), mmlAlertSet.OprState)))
                     Next
-                    deleteCount = Me.mapxManager.DeletePointAlertSetTmp(sqlConn)
+                    deleteCount = DeleteReadRows(sqlConn, "delete from dbo.pointsAlertSetTmp where vsn=@p0 and ptsn=@p1 and alertSn=@p2 and oprState=@p3", mmlAlertSetList.Select(Function(m) New Object() {m.Vsn, m.PtSn, m.AlertSN, CInt(m.OprState)}))
 
 
                 End If
@@ -237,7 +255,7 @@ Public Class ClassMonitorTablePLZChange
 
                         My.Application.Log.WriteEntry(String.Format("{0},{1}", road.infoName, System.Enum.GetName(GetType(EnumDatabaseOprState), road.DbOprState)))
                     Next
-                    deleteCount = Me.mapxManager.CmdDeleteLnListOldFromRoadTmp(sqlConn)
+                    deleteCount = DeleteReadRows(sqlConn, "delete from dbo.ROADTmp where RoadSn=@p0 and oprState=@p1", roadList.Select(Function(m) New Object() {m.sn, CInt(m.DbOprState)}))
                 End If
             End If
             If isWriteLog Then
@@ -268,7 +286,7 @@ Public Class ClassMonitorTablePLZChange
 
                         My.Application.Log.WriteEntry(String.Format("{0},{1}", road.Name, System.Enum.GetName(GetType(EnumDatabaseOprState), road.OprState)))
                     Next
-                    deleteCount = Me.mapxManager.DeleteRoadAlertSetTmp(sqlConn)
+                    deleteCount = DeleteReadRows(sqlConn, "delete from dbo.RoadAlertSetTmp where Vsn=@p0 and RoadSn=@p1 and alertSn=@p2 and oprState=@p3", roadAlertSetList.Select(Function(m) New Object() {m.Vsn, m.PtSn, m.AlertSN, CInt(m.OprState)}))
                 End If
             End If
             If isWriteLog Then
@@ -288,7 +306,7 @@ Public Class ClassMonitorTablePLZChange
                     ' here. Subscribers get the whole batch in one event and have to tell the
                     ' operations apart themselves.
                     RaiseEvent vehicleTableChanged(sender, e, vehicleList)
-                    deleteCount = Me.viManager.DeleteVehicleInfoTmp(sqlConn)
+                    deleteCount = DeleteReadRows(sqlConn, "delete from dbo.VehicleTmp where VehicleSN=@p0 and oprState=@p1", vehicleList.Select(Function(m) New Object() {m.Vsn, CInt(m.OprState)}))
                 End If
             End If
             If isWriteLog Then
@@ -319,7 +337,7 @@ Public Class ClassMonitorTablePLZChange
                         My.Application.Log.WriteEntry(String.Format("tangCiSetChange,{0},{1}", tangCiSet.ToString, System.Enum.GetName(GetType(EnumDatabaseOprState), tangCiSet.oprState)))
                     Next
                     ' The returned count is kept only for the summary log line below.
-                    count = Me.tangCiSetManager.TruncateTmp(sqlConn)
+                    count = DeleteReadRows(sqlConn, "delete from dbo.TangCiSetTmp where tcSN=@p0 and oprState=@p1", tangCiSetList.Select(Function(m) New Object() {m.tcSN, CInt(m.oprState)}))
                 End If
             End If
             If isWriteLog Then
@@ -349,7 +367,7 @@ Public Class ClassMonitorTablePLZChange
                         End Select
                         My.Application.Log.WriteEntry(String.Format("{0},{1}", mmlZoneAlertSet.Name, System.Enum.GetName(GetType(EnumDatabaseOprState), mmlZoneAlertSet.OprState)))
                     Next
-                    deleteCount = Me.mapxManager.DeleteZoneAlertSetTmp(sqlConn)
+                    deleteCount = DeleteReadRows(sqlConn, "delete from dbo.ZoneAlertSetTmp where VSN=@p0 and ZoneSn=@p1 and alertSn=@p2 and oprState=@p3", mmlZoneAlertSetList.Select(Function(m) New Object() {m.Vsn, m.PtSn, m.AlertSN, CInt(m.OprState)}))
                 End If
             End If
             If isWriteLog Then
@@ -379,7 +397,7 @@ Public Class ClassMonitorTablePLZChange
                         End Select
                         My.Application.Log.WriteEntry(String.Format("{0},{1}", zone.infoName, System.Enum.GetName(GetType(EnumDatabaseOprState), zone.DbOprState)))
                     Next
-                    count = Me.mapxManager.CmdDeleteZoneListOldFromZoneTmp(sqlConn)
+                    count = DeleteReadRows(sqlConn, "delete from dbo.ZoneTmp where ZoneSN=@p0 and oprState=@p1", zoneList.Select(Function(m) New Object() {m.sn, CInt(m.DbOprState)}))
                 End If
             End If
             If isWriteLog Then
@@ -412,7 +430,7 @@ Public Class ClassMonitorTablePLZChange
                         My.Application.Log.WriteEntry(String.Format("{0},{1}", cro.orderName, System.Enum.GetName(GetType(EnumDatabaseOprState), cro.oprState)))
                     Next
 
-                    count = Me.roadOrdersManager.TruncateTmp(sqlConn)
+                    count = DeleteReadRows(sqlConn, "delete from dbo.roadOrdersTmp where orderSn=@p0 and oprState=@p1", croList.Select(Function(m) New Object() {m.orderSn, CInt(m.oprState)}))
                 End If
             End If
             If isWriteLog Then
