@@ -102,11 +102,17 @@ Public Class ClassMonitorTableTaxiChange
                 Exit Sub
             Else
                 If tmpList.Count > 0 Then
-                    ' RaiseEvent is synchronous, so the temp table is truncated only after every
-                    ' handler returns. If a handler throws, the Catch skips the truncate and the
-                    ' rows are not cleared.
+                    ' RaiseEvent is synchronous, so the rows read are deleted only after every
+                    ' handler returns. If a handler throws, the Catch skips the delete and the
+                    ' rows are not cleared. Rows written meanwhile stay for the next notification.
                     RaiseEvent taxiCallMsgTmpTableChange(sender, tmpList)
-                    Dim i = taxiCallMsgManager.TruncateTmpTable(sqlConn)
+                    For Each t As ClassTaxiCallMsg In tmpList
+                        Using cmd As New SqlCommand("delete from dbo.taxiCallMsgTmp where sn=@sn and oprState=@oprState", sqlConn)
+                            cmd.Parameters.AddWithValue("@sn", t.sn)
+                            cmd.Parameters.AddWithValue("@oprState", CInt(t.oprState))
+                            cmd.ExecuteNonQuery()
+                        End Using
+                    Next
                     My.Application.Log.WriteEntry(String.Format("删除TaxiCallMsgTableTmp,count:{0}", tmpList.Count))
                 End If
             End If
@@ -140,8 +146,15 @@ Public Class ClassMonitorTableTaxiChange
                         My.Application.Log.WriteEntry(String.Format("{0},{1}", zone.infoName, [Enum].GetName(GetType(EnumDatabaseOprState), zone.DbOprState)))
                     Next
                     ' Deletion comes after the loop, so every zone is raised before its temp rows
-                    ' are removed. An empty or Nothing list deletes nothing.
-                    i = mapxManager.CmdDeleteZoneListOldFromZoneTmp(sqlConn)
+                    ' are removed. An empty or Nothing list deletes nothing. Only the rows read
+                    ' are deleted; rows written meanwhile stay for the next notification.
+                    For Each zone As Mapx.MMLine In zoneList
+                        Using cmd As New SqlCommand("delete from dbo.ZoneTmp where ZoneSN=@ZoneSN and oprState=@oprState", sqlConn)
+                            cmd.Parameters.AddWithValue("@ZoneSN", zone.sn)
+                            cmd.Parameters.AddWithValue("@oprState", CInt(zone.DbOprState))
+                            i += cmd.ExecuteNonQuery()
+                        End Using
+                    Next
                 End If
             End If
             If isWriteLog Then
