@@ -75,9 +75,16 @@ Namespace MelmeMex
                     '-----首先查找，然后删除------------------------------
                     Dim n = 0
                     ' An empty read skips the delete, so a notification with no rows changes
-                    ' nothing.
+                    ' nothing. Only the rows read are deleted; rows written meanwhile stay for the
+                    ' next notification.
                     If commandsList.Count > 0 Then
-                        commandsDBManager.DeleteAllTmp(sqlConn)
+                        For Each item In commandsList
+                            Using cmd As New SqlCommand("delete from dbo.MelmeMexCommandsTmp where sn=@sn and oprState=@oprState", sqlConn)
+                                cmd.Parameters.AddWithValue("@sn", item.sn)
+                                cmd.Parameters.AddWithValue("@oprState", CInt(item.OprState))
+                                n += cmd.ExecuteNonQuery()
+                            End Using
+                        Next
                     End If
                     ' The log line holds every command's ToString, five spaces apart, so its
                     ' length grows with the batch.
