@@ -2,7 +2,8 @@ Imports System.Data.SqlClient
 
 ''' <summary>
 ''' One query-notification listener serves every staging table here. Each handler below follows the
-''' same cycle: read the staging rows, raise the typed event with them, then delete them.
+''' same cycle: read the staging rows, raise the typed event with them, then delete the rows read;
+''' rows written meanwhile stay for the next notification.
 ''' </summary>
 Public Class ClassMonitorTableDbChange
     Implements IDisposable
@@ -46,6 +47,23 @@ Public Class ClassMonitorTableDbChange
     ''' way.
     ''' </summary>
     Private isWriteLog As Boolean
+
+    ''' <summary>
+    ''' Deletes from a staging table only the rows that were read: sqlStr runs once for each key,
+    ''' with the key's values as @p0, @p1 and so on. Returns the number of rows deleted.
+    ''' </summary>
+    Private Function DeleteReadRows(ByVal sqlConn As SqlConnection, ByVal sqlStr As String, ByVal keys As IEnumerable(Of Object())) As Integer
+        Dim count As Integer = 0
+        For Each key As Object() In keys
+            Using cmd As New SqlCommand(sqlStr, sqlConn)
+                For i As Integer = 0 To key.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, key(i))
+                Next
+                count += cmd.ExecuteNonQuery()
+            End Using
+        Next
+        Return count
+    End Function
 
     ''' <summary>
     ''' sqlConnection is handed to every sub-monitor. dbStr is the connection string that identifies
@@ -134,7 +152,7 @@ Public Class ClassMonitorTableDbChange
                     RaiseEvent OilOmTableChanged(sender, e, oilOmTmpList)
                     ' i stays 0 when the read returned no rows, so a logged count of 0 means
                     ' nothing was deleted.
-                    i = oilOmManager.DeleteOilOmFromDBTmp(sqlConn)
+                    i = DeleteReadRows(sqlConn, "delete from dbo.OilOmTmp where vsn=@p0 and oprState=@p1", oilOmTmpList.Select(Function(m) New Object() {m.Vsn, CInt(m.DBOprState)}))
                 End If
             End If
             If (isWriteLog) Then
@@ -155,7 +173,7 @@ Public Class ClassMonitorTableDbChange
             If (comOilList IsNot Nothing) Then
                 If (comOilList.Count > 0) Then
                     RaiseEvent ComOilTableChanged(sender, e, comOilList)
-                    i = comOilManager.DeleteComOilTmp(sqlConn)
+                    i = DeleteReadRows(sqlConn, "delete from dbo.ComOilTmp where vsn=@p0 and oprState=@p1", comOilList.Select(Function(m) New Object() {m.Vsn, CInt(m.DbOprState)}))
                 End If
                 If (isWriteLog) Then
                     My.Application.Log.WriteEntry(String.Format("DeleteComOilTmp:{0},comOilList.Count:{1}", i, comOilList.Count))
@@ -194,7 +212,7 @@ Public Class ClassMonitorTableDbChange
                     ' As with the other tables, rows are deleted only after every subscriber has
                     ' returned, so a subscriber that throws leaves them in place.
                     RaiseEvent oprLogTableChanged(sender, e, oprLogList)
-                    i = CInt(oprLogManager.ClearOprlogTmp(sqlConn))
+                    i = DeleteReadRows(sqlConn, "delete from dbo.oprLogTmp where centersn=@p0 and oprDate=@p1 and oprNum=@p2 and oprState=@p3", oprLogList.Select(Function(m) New Object() {m.centersn, m.oprDate, m.oprNum, CInt(m.oprState)}))
                 End If
             End If
             If (isWriteLog) Then
@@ -216,7 +234,7 @@ Public Class ClassMonitorTableDbChange
             If (dtList IsNot Nothing) Then
                 If (dtList.Count > 0) Then
                     RaiseEvent DistanceTipsTableChanged(sender, e, dtList)
-                    i = distanceTipsManager.DeleteDistanceTipsTmp(sqlConn)
+                    i = DeleteReadRows(sqlConn, "delete from dbo.DistanceTipsTmp where sn=@p0 and oprState=@p1", dtList.Select(Function(m) New Object() {m.sn, CInt(m.oprState)}))
                 End If
             End If
             If (isWriteLog) Then
@@ -236,7 +254,7 @@ Public Class ClassMonitorTableDbChange
             If (dtLogList IsNot Nothing) Then
                 If (dtLogList.Count > 0) Then
                     RaiseEvent DistanceTipsLogTableChanged(sender, e, dtLogList)
-                    i = distanceTipsManager.DeleteDistanceTipsLogTmp(sqlConn)
+                    i = DeleteReadRows(sqlConn, "delete from dbo.distanceTipsLogTmp where terminalID=@p0 and batchTime=@p1 and oprState=@p2", dtLogList.Select(Function(m) New Object() {m.terminalID, m.batchTime, CInt(m.oprState)}))
                 End If
             End If
             If (isWriteLog) Then
@@ -255,7 +273,7 @@ Public Class ClassMonitorTableDbChange
             If (accAlertList IsNot Nothing) Then
                 If (accAlertList.Count > 0) Then
                     RaiseEvent AccAlertSetTableChanged(sender, e, accAlertList)
-                    i = accAlertManager.DeleteAccAlertSetTmp(sqlConn)
+                    i = DeleteReadRows(sqlConn, "delete from dbo.AccAlertSetTmp where sn=@p0 and oprState=@p1", accAlertList.Select(Function(m) New Object() {m.Sn, CInt(m.OprState)}))
                 End If
             End If
             If (isWriteLog) Then
@@ -273,7 +291,7 @@ Public Class ClassMonitorTableDbChange
             If (vehicleList IsNot Nothing) Then
                 If (vehicleList.Count > 0) Then
                     RaiseEvent vehicleTableChanged(sender, e, vehicleList)
-                    i = viManager.DeleteVehicleInfoTmp(sqlConn)
+                    i = DeleteReadRows(sqlConn, "delete from dbo.VehicleTmp where VehicleSN=@p0 and oprState=@p1", vehicleList.Select(Function(m) New Object() {m.Vsn, CInt(m.OprState)}))
                 End If
             End If
             If (isWriteLog) Then
@@ -292,7 +310,7 @@ Public Class ClassMonitorTableDbChange
             If (webCmdList IsNot Nothing) Then
                 If (webCmdList.Count > 0) Then
                     RaiseEvent webCommandsTableChanged(sender, e, webCmdList)
-                    i = webCommandsManager.DeleteWebCommandsTmp(sqlConn)
+                    i = DeleteReadRows(sqlConn, "delete from dbo.WebCommandsTmp where sn=@p0 and oprState=@p1", webCmdList.Select(Function(m) New Object() {m.sn, CInt(m.oprState)}))
                 End If
             End If
             If (isWriteLog) Then
