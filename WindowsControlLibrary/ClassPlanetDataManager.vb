@@ -1166,10 +1166,10 @@ Public Class ClassPlanetDataManager
                     s.Vno = .Item("vehicleno")
 
                 End If
-                ' MyProtocolNo is replaced by the SIM number. CInt throws above 2147483647, and
-                ' the whole row then comes back as Nothing.
+                ' The SIM number is carried as text in driverWorkInfo, since an eleven-digit
+                ' number does not fit the Integer MyProtocolNo.
                 If isContainsSimNo Then
-                    s.MyProtocolNo = CInt(.Item("simno"))
+                    s.driverWorkInfo = .Item("simno")
                 End If
             End With
             Return s
