@@ -148,6 +148,11 @@ Public Class ClassDriverManager
                             End If
                         Case EnumDatabaseOprState.更新
                             If Not tmpList Is Nothing Then
+                                ' The updated entry replaces the old one, as in the add branch.
+                                Dim index As Integer = IsContainsCDByDriverID(cd.DriverID, tmpList)
+                                If Not index = -1 Then
+                                    tmpList.RemoveAt(index)
+                                End If
                                 tmpList.Add(cd)
                                 driverListHash.Item(cd.terminalid) = tmpList
                             Else
