@@ -117,6 +117,18 @@ Public Class DataManagersTests
     End Sub
 
     <Fact>
+    Public Sub DriverManagerDropsTheDriverOfADeletedLinkFromItsNames()
+        Dim dm As New ClassDriverManager
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim cache = CType(GetType(ClassDriverManager).GetField("driverListHash", flags).GetValue(dm), Hashtable)
+        cache("t1") = New List(Of ClassDriver) From {New ClassDriver With {.DriverID = 3, .VehicleSN = 7, .terminalid = "t1", .DriverName = "王"}}
+        ' The monitor reports the link deleted; the joined lookup (no database here) finds nothing.
+        Dim rows As New List(Of ClassDriverVehicle) From {New ClassDriverVehicle With {.DriverID = 3, .vehiclesn = 7, .OprState = EnumDatabaseOprState.删除}}
+        GetType(ClassDriverManager).GetMethod("driverVehicleTableMonitor_driverVehicleTableChanged", flags).Invoke(dm, {Nothing, Nothing, rows})
+        Assert.Equal("", dm.GetDriverNames("t1"))
+    End Sub
+
+    <Fact>
     Public Sub GroupAndWorkDayRecordsParseOnlyTheFieldsTheyHold()
         ' Eight fields: IsShare is read, the optional CreateDate is left out.
         Dim g As New ClassGroup
