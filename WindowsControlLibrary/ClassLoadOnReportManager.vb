@@ -4,7 +4,8 @@ Imports System.IO
 Public Class ClassLoadOnReportManager
 
     ''' <summary>
-    ''' Keyed by terminal ID. Holds the clone of the latest accepted message for each terminal.
+    ''' Keyed by terminal ID. Holds the clone of the message that started each terminal's current
+    ''' load state.
     ''' </summary>
     Private lastStateHash As Hashtable '保存上一个状态
 
@@ -43,12 +44,11 @@ Public Class ClassLoadOnReportManager
                 If preTmpSm.IsLoadOn = tmpSm.IsLoadOn Then
 
                     Try
-                        ' The stored entry is replaced on every report, so this is seconds since
-                        ' the previous report: 10:00:00 then 10:00:30 gives 30.
+                        ' The stored entry stays the report that started the state, so this is
+                        ' seconds since the state began: 10:00:00, 10:00:30, then 10:01:00 gives 60.
                         Dim curLoadOnTime As UInt64 = DateAndTime.DateDiff(DateInterval.Second, preTmpSm.MyRecDate, tmpSm.MyRecDate)
                         tmpSm.CurLoadOnTime = curLoadOnTime
                         tmpSm.LastLoadOnTime = preTmpSm.LastLoadOnTime
-                        lastStateHash(tmpSm.MyTerminalID) = tmpSm
 
                         sm.CurLoadOnTime = curLoadOnTime
                         sm.LastLoadOnTime = preTmpSm.LastLoadOnTime

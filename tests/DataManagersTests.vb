@@ -62,6 +62,20 @@ Public Class DataManagersTests
     End Sub
 
     <Fact>
+    Public Sub LoadOnManagerTimesAStateFromItsFirstReport()
+        ' Loaded at 8:00, 8:01 and 8:02, empty at 8:03: the loaded state lasted 180 s.
+        Dim m As New ClassLoadOnReportManager(True)
+        Dim sm As ClassSendMsg = Nothing
+        For i = 0 To 3
+            sm = New ClassSendMsg With {.MyTerminalID = "t1", .MyRecDate = New Date(2026, 3, 1, 8, i, 0),
+                                        .IsLoadOn = If(i < 3, EnumLoadOnState.正转, EnumLoadOnState.反转)}
+            m.Add(sm)
+            If i = 2 Then Assert.Equal(120.0, sm.CurLoadOnTime)
+        Next
+        Assert.Equal(180.0, sm.LastLoadOnTime)
+    End Sub
+
+    <Fact>
     Public Sub GridRowMapFollowsTheTableAndCountsOnlyOnlineChanges()
         Dim dt As New DataTable
         dt.Columns.Add("ColumnTerminalID", GetType(String))
