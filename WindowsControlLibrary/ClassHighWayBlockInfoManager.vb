@@ -180,41 +180,37 @@ Public Class ClassHighWayBlockInfoManager
                     If m.Success Then
                         Try
                             str = m.Value
-                            ' Only responses containing both keys count. Any other response
-                            ' neither appends nor requests the next block, so the run ends there
-                            ' without an event or insert.
+                            ' Only arrays containing both keys are kept.
                             If str.Length > 2 And str.Contains("block_reason") And str.Contains("road_code") Then
                                 Me.totalHighwayInfo &= str
-                                ' With three blocks, the list event requests 0 and the counter
-                                ' becomes 1. Responses for 0 and 1 request 1 and 2, and the
-                                ' counter reaches 3. The response for 2 finds 3 = Count and
-                                ' finishes.
-                                If Me.totalHighwayInfoCOunt < Me.hwList.Count Then
-                                    Me.totalHighwayInfoCOunt += 1
-                                    BatchGetHighWayDetailInfo(Me.hwList.Item(Me.totalHighwayInfoCOunt - 1).block_id)
-                                Else
-                                    ' Joins the concatenated arrays into one. For example,
-                                    ' [{a}][{b}] becomes [{a},{b}]. A "][" inside a string value
-                                    ' is replaced too.
-                                    Me.totalHighwayInfo = Me.totalHighwayInfo.Replace("][", ",")
-                                    Dim hwDetail As List(Of ClassHighWayBlockDetailInfo)
-                                    hwDetail = JsonConvert.DeserializeObject(Of List(Of ClassHighWayBlockDetailInfo))(Me.totalHighwayInfo)
-                                    ' The sender is the block summary list, not this object.
-                                    RaiseEvent recHighWayTotalDetailInfo(Me.hwList, hwDetail, Me.totalHighwayInfo)
-                                    ' Uses the connection string from the constructor. The result
-                                    ' is ignored, and failures are only logged.
-                                    Me.Insert(Me.databaseStr, Me.totalHighwayInfo)
-                                    ' Resets the counter and buffer only after the event and
-                                    ' insert.
-                                    Me.totalHighwayInfoCOunt = 0
-                                    Me.totalHighwayInfo = ""
-                                End If
                             End If
                         Catch ex As Exception
                             My.Application.Log.WriteException(ex, TraceEventType.Critical, "BatchGetHighWayDetailInfo1")
                         End Try
                     End If
                 Next
+                ' Every reply, kept or empty, leads on once. With three blocks, the list event
+                ' requests 0 and the counter becomes 1. Replies for 0 and 1 request 1 and 2, and
+                ' the counter reaches 3. The reply for 2 finds 3 = Count and finishes.
+                If Me.totalHighwayInfoCOunt < Me.hwList.Count Then
+                    Me.totalHighwayInfoCOunt += 1
+                    BatchGetHighWayDetailInfo(Me.hwList.Item(Me.totalHighwayInfoCOunt - 1).block_id)
+                Else
+                    ' Joins the concatenated arrays into one. For example, [{a}][{b}] becomes
+                    ' [{a},{b}], and no kept array gives []. A "][" inside a string value is
+                    ' replaced too.
+                    Me.totalHighwayInfo = If(Me.totalHighwayInfo = "", "[]", Me.totalHighwayInfo.Replace("][", ","))
+                    Dim hwDetail As List(Of ClassHighWayBlockDetailInfo)
+                    hwDetail = JsonConvert.DeserializeObject(Of List(Of ClassHighWayBlockDetailInfo))(Me.totalHighwayInfo)
+                    ' The sender is the block summary list, not this object.
+                    RaiseEvent recHighWayTotalDetailInfo(Me.hwList, hwDetail, Me.totalHighwayInfo)
+                    ' Uses the connection string from the constructor. The result is ignored, and
+                    ' failures are only logged.
+                    Me.Insert(Me.databaseStr, Me.totalHighwayInfo)
+                    ' Resets the counter and buffer only after the event and insert.
+                    Me.totalHighwayInfoCOunt = 0
+                    Me.totalHighwayInfo = ""
+                End If
             End Using
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "BatchGetHighWayDetailInfo")

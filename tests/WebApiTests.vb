@@ -238,6 +238,13 @@ Public Class WebApiTests
         Assert.Equal(blocks.Select(Function(b) b.block_id), details.Select(Function(d) d.block_id))
         Assert.All(details, Sub(d) Assert.Equal("施工" & d.id, d.block_reason))
         Assert.True(blocks(0).lng > 0 AndAlso blocks(0).StartTimeDate.Date = Date.Today)
+        ' A detail reply with no record (the stand-in's answer to an empty id) still leads on to
+        ' the next block: through the shared counter, every block is asked for and stored again.
+        Dim again = Await(Of List(Of ClassHighWayBlockDetailInfo))(Sub(done)
+                                                                       AddHandler hw.recHighWayTotalDetailInfo, Sub(o, l, js) done(l)
+                                                                       hw.BatchGetHighWayDetailInfo("")
+                                                                   End Sub)
+        Assert.Equal(blocks.Select(Function(b) b.block_id), again.Select(Function(d) d.block_id))
     End Sub
 
     <Fact>
