@@ -2,7 +2,8 @@ Public Class ClassLedServerManager
     Dim ledServerList As New List(Of ClassLedServer)
     Private WithEvents TimerForLedServerLogin As New Timers.Timer
     ''' <summary>
-    ''' Returns the live list itself, so changes made through it affect this manager.
+    ''' Returns the live list itself, so changes made through it affect this manager. The methods
+    ''' here hold SyncLock on it; a caller that walks it, or keeps a position between calls, does too.
     ''' </summary>
     Public Function GetLEDServerList() As List(Of ClassLedServer)
         Return ledServerList
@@ -16,30 +17,34 @@ Public Class ClassLedServerManager
 #Region "建立一个LED用户实际上对应多个终端车辆"
     Public Sub RemoveVehicleByCentersn(ByVal csn As Integer, ByVal v As ClassVehicleInfo)
         Try
-            Dim ledServerIndex As Integer = Me.GetLedServerByCenterSN(csn)
-            If ledServerIndex = -1 Then Exit Sub
-            ' Only the first server whose CenterSN matches csn is changed. Vehicles are matched by
-            ' TId.
-            Dim LedTerminalIndex As Integer = Me.IsContainsTerminal(ledServerList(ledServerIndex).TerminalList, v)
-            If LedTerminalIndex <> -1 Then
-                ledServerList(ledServerIndex).TerminalList.Remove(ledServerList(ledServerIndex).TerminalList(LedTerminalIndex))
-            End If
+            SyncLock ledServerList
+                Dim ledServerIndex As Integer = Me.GetLedServerByCenterSN(csn)
+                If ledServerIndex = -1 Then Exit Sub
+                ' Only the first server whose CenterSN matches csn is changed. Vehicles are matched by
+                ' TId.
+                Dim LedTerminalIndex As Integer = Me.IsContainsTerminal(ledServerList(ledServerIndex).TerminalList, v)
+                If LedTerminalIndex <> -1 Then
+                    ledServerList(ledServerIndex).TerminalList.Remove(ledServerList(ledServerIndex).TerminalList(LedTerminalIndex))
+                End If
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "RemoveVehicleByCentersn")
         End Try
     End Sub
     Public Sub AddVehicleByCentersn(ByVal csn As Integer, ByVal v As ClassVehicleInfo)
         Try
-            Dim ledServerIndex As Integer = Me.GetLedServerByCenterSN(csn)
-            If ledServerIndex = -1 Then Exit Sub
-            Dim LedTerminalIndex As Integer = Me.IsContainsTerminal(ledServerList(ledServerIndex).TerminalList, v)
-            ' An existing TId is replaced in place, so each server holds at most one entry per
-            ' TId.
-            If LedTerminalIndex = -1 Then
-                ledServerList(ledServerIndex).TerminalList.Add(v)
-            Else
-                ledServerList(ledServerIndex).TerminalList(LedTerminalIndex) = v
-            End If
+            SyncLock ledServerList
+                Dim ledServerIndex As Integer = Me.GetLedServerByCenterSN(csn)
+                If ledServerIndex = -1 Then Exit Sub
+                Dim LedTerminalIndex As Integer = Me.IsContainsTerminal(ledServerList(ledServerIndex).TerminalList, v)
+                ' An existing TId is replaced in place, so each server holds at most one entry per
+                ' TId.
+                If LedTerminalIndex = -1 Then
+                    ledServerList(ledServerIndex).TerminalList.Add(v)
+                Else
+                    ledServerList(ledServerIndex).TerminalList(LedTerminalIndex) = v
+                End If
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "AddVehicleByCentersn")
         End Try
@@ -66,60 +71,70 @@ Public Class ClassLedServerManager
     End Function
 #End Region
     ''' <summary>
-    ''' Elapsed is raised on a thread-pool thread once a minute. It runs alongside any other caller
-    ''' touching ledServerList.
+    ''' Elapsed is raised on a thread-pool thread once a minute. It holds SyncLock on ledServerList,
+    ''' so it waits for the other callers touching the list, and they for it.
     ''' </summary>
     Private Sub TimerForLedServerLogin_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimerForLedServerLogin.Elapsed
         Try
             ' Removal is collected first because removing from a list inside its own For Each
             ' throws.
-            Dim toRemove As New List(Of ClassLedServer)
-            For Each v As ClassLedServer In ledServerList
-                Try
-                    ' DateDiff with Minute counts minute boundaries crossed, not elapsed minutes.
-                    ' So a server is dropped only after more than 5 boundaries, which can take
-                    ' somewhat over 6 minutes of real idle time.
-                    If DateDiff(DateInterval.Minute, v.LastEventTime, Now()) > 5 Then
-                        ' If Close throws, the Add below is skipped, so that server stays in the
-                        ' list and is checked again next tick.
-                        v.ItcpLed.Close()
-                        toRemove.Add(v)
-                    End If
-                Catch ex As Exception
-                    My.Application.Log.WriteException(ex, TraceEventType.Critical, "TimerForLedServerLogin_Tick")
-                End Try
-            Next
-            For Each v As ClassLedServer In toRemove
-                ledServerList.Remove(v)
-            Next
+            SyncLock ledServerList
+                Dim toRemove As New List(Of ClassLedServer)
+                For Each v As ClassLedServer In ledServerList
+                    Try
+                        ' DateDiff with Minute counts minute boundaries crossed, not elapsed minutes.
+                        ' So a server is dropped only after more than 5 boundaries, which can take
+                        ' somewhat over 6 minutes of real idle time.
+                        If DateDiff(DateInterval.Minute, v.LastEventTime, Now()) > 5 Then
+                            ' If Close throws, the Add below is skipped, so that server stays in the
+                            ' list and is checked again next tick.
+                            v.ItcpLed.Close()
+                            toRemove.Add(v)
+                        End If
+                    Catch ex As Exception
+                        My.Application.Log.WriteException(ex, TraceEventType.Critical, "TimerForLedServerLogin_Tick")
+                    End Try
+                Next
+                For Each v As ClassLedServer In toRemove
+                    ledServerList.Remove(v)
+                Next
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "TimerForLedServerLogin_Tick")
         End Try
     End Sub
     Public Sub Add(ByVal ls As ClassLedServer)
-        ledServerList.Add(ls)
+        SyncLock ledServerList
+            ledServerList.Add(ls)
+        End SyncLock
     End Sub
     ''' <summary>
     ''' lsIndex must be a current position in ledServerList. There is no Try, so a bad index throws
     ''' to the caller. The timer's removals shift later positions.
     ''' </summary>
     Public Sub Update(ByVal lsIndex As Integer, ByVal ls As ClassLedServer)
-        ledServerList(lsIndex) = ls
+        SyncLock ledServerList
+            ledServerList(lsIndex) = ls
+        End SyncLock
     End Sub
     Public Sub UpdateLastTime(ByVal lsIndex As Integer, ByVal lastTime As DateTime)
-        ledServerList(lsIndex).LastEventTime = lastTime
+        SyncLock ledServerList
+            ledServerList(lsIndex).LastEventTime = lastTime
+        End SyncLock
     End Sub
 #Region "GetLedserver"
     Public Function GetLedServer(ByVal itcp As TITCP) As ClassLedServer
         Try
-            Dim index As Integer = 0
-            While index < ledServerList.Count
-                Dim ls = ledServerList.Item(index)
-                If ls.ItcpLed.socketHandle = itcp.socketHandle Then
-                    Return ledServerList.Item(index)
-                End If
-                index += 1
-            End While
+            SyncLock ledServerList
+                Dim index As Integer = 0
+                While index < ledServerList.Count
+                    Dim ls = ledServerList.Item(index)
+                    If ls.ItcpLed.socketHandle = itcp.socketHandle Then
+                        Return ledServerList.Item(index)
+                    End If
+                    index += 1
+                End While
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetLedServer")
         End Try
@@ -130,14 +145,16 @@ Public Class ClassLedServerManager
     ''' </summary>
     Public Function GetLedServerIndex(ByVal itcp As TITCP) As Integer
         Try
-            Dim index As Integer = 0
-            While index < ledServerList.Count
-                Dim ls = ledServerList.Item(index)
-                If ls.ItcpLed.socketHandle = itcp.socketHandle Then
-                    Return index
-                End If
-                index += 1
-            End While
+            SyncLock ledServerList
+                Dim index As Integer = 0
+                While index < ledServerList.Count
+                    Dim ls = ledServerList.Item(index)
+                    If ls.ItcpLed.socketHandle = itcp.socketHandle Then
+                        Return index
+                    End If
+                    index += 1
+                End While
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetLedServerIndex")
         End Try
@@ -145,14 +162,16 @@ Public Class ClassLedServerManager
     End Function
     Public Function GetLedServerByCenterSN(ByVal csn As Integer) As Integer
         Try
-            Dim index As Integer = 0
-            While index < ledServerList.Count
-                Dim ls = ledServerList.Item(index)
-                If ls.UserInfo.CenterSN = csn Then
-                    Return index
-                End If
-                index += 1
-            End While
+            SyncLock ledServerList
+                Dim index As Integer = 0
+                While index < ledServerList.Count
+                    Dim ls = ledServerList.Item(index)
+                    If ls.UserInfo.CenterSN = csn Then
+                        Return index
+                    End If
+                    index += 1
+                End While
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetLedServerByCenterSN")
         End Try
@@ -160,14 +179,16 @@ Public Class ClassLedServerManager
     End Function
     Public Function GetLedServerIndex(ByVal ls As ClassLedServer) As Integer '返回-1则未登录
         Try
-            Dim index As Integer = 0
-            While index < ledServerList.Count
-                Dim lsTmp = ledServerList.Item(index)
-                ' The name and the password are both compared case-insensitively. And evaluates
-                ' both sides, so a Nothing UserName or UserPwd throws and the method returns -1.
-                If lsTmp.UserInfo.UserName.ToLower = ls.UserInfo.UserName.ToLower And lsTmp.UserInfo.UserPwd.ToLower = ls.UserInfo.UserPwd.ToLower Then Return index
-                index += 1
-            End While
+            SyncLock ledServerList
+                Dim index As Integer = 0
+                While index < ledServerList.Count
+                    Dim lsTmp = ledServerList.Item(index)
+                    ' The name and the password are both compared case-insensitively. And evaluates
+                    ' both sides, so a Nothing UserName or UserPwd throws and the method returns -1.
+                    If lsTmp.UserInfo.UserName.ToLower = ls.UserInfo.UserName.ToLower And lsTmp.UserInfo.UserPwd.ToLower = ls.UserInfo.UserPwd.ToLower Then Return index
+                    index += 1
+                End While
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetLedServerIndex")
         End Try
@@ -175,12 +196,14 @@ Public Class ClassLedServerManager
     End Function
     Public Function IsLedServerLogin(ByVal itcp As TITCP) As Integer '返回-1则未登录
         Try
-            Dim index As Integer = 0
-            While index < ledServerList.Count
-                Dim lsTmp = ledServerList.Item(index)
-                If lsTmp.ItcpLed.socketHandle = itcp.socketHandle Then Return index
-                index += 1
-            End While
+            SyncLock ledServerList
+                Dim index As Integer = 0
+                While index < ledServerList.Count
+                    Dim lsTmp = ledServerList.Item(index)
+                    If lsTmp.ItcpLed.socketHandle = itcp.socketHandle Then Return index
+                    index += 1
+                End While
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "IsLedServerLogin")
         End Try
@@ -193,14 +216,16 @@ Public Class ClassLedServerManager
     ''' </summary>
     Public Function GetOnlineTerminalListByItcp(ByVal lsIndex As Integer, ByVal tList As List(Of ClassTerminalLoginInfo)) As List(Of ClassTerminalLoginInfo)
         Try
-            Dim onLineList As New List(Of ClassTerminalLoginInfo)
-            For Each t As ClassTerminalLoginInfo In tList
-                Dim v = ledServerList(lsIndex).GetTerminalByTid(t.terminalID)
-                If v IsNot Nothing Then
-                    onLineList.Add(t)
-                End If
-            Next
-            Return onLineList
+            SyncLock ledServerList
+                Dim onLineList As New List(Of ClassTerminalLoginInfo)
+                For Each t As ClassTerminalLoginInfo In tList
+                    Dim v = ledServerList(lsIndex).GetTerminalByTid(t.terminalID)
+                    If v IsNot Nothing Then
+                        onLineList.Add(t)
+                    End If
+                Next
+                Return onLineList
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetOnlineTerminalListByItcp")
         End Try
@@ -211,14 +236,16 @@ Public Class ClassLedServerManager
     ''' </summary>
     Public Function GetAccOnTerminalListByItcp(ByVal lsIndex As Integer, ByVal tList As List(Of ClassTerminalLoginInfo)) As List(Of ClassTerminalLoginInfo)
         Try
-            Dim AccOnList As New List(Of ClassTerminalLoginInfo)
-            For Each t As ClassTerminalLoginInfo In tList
-                Dim v = ledServerList(lsIndex).GetTerminalByTid(t.terminalID)
-                If v IsNot Nothing Then
-                    AccOnList.Add(t)
-                End If
-            Next
-            Return AccOnList
+            SyncLock ledServerList
+                Dim AccOnList As New List(Of ClassTerminalLoginInfo)
+                For Each t As ClassTerminalLoginInfo In tList
+                    Dim v = ledServerList(lsIndex).GetTerminalByTid(t.terminalID)
+                    If v IsNot Nothing Then
+                        AccOnList.Add(t)
+                    End If
+                Next
+                Return AccOnList
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "GetAccOnTerminalListByItcp")
         End Try
@@ -228,36 +255,42 @@ Public Class ClassLedServerManager
 #Region "处理各种状态"
     Public Sub SendVehicleChangeStateToLedServer(ByVal ledXmlManager As ClassLedXml, ByVal writeFile As Boolean, ByVal tid As String, ByVal isOnLine As Boolean)
         Try
-            For Each lsv As ClassLedServer In ledServerList
-                Dim tv As ClassVehicleInfo = lsv.GetTerminalByTid(tid)
-                If tv IsNot Nothing Then
-                    SendBytesToLedServer(New List(Of ClassLedServer)(New ClassLedServer() {lsv}), ledXmlManager.CreateCHANGEOFSTATE_INFO(tv.TId, isOnLine), writeFile, tid)
-                End If
-            Next
+            SyncLock ledServerList
+                For Each lsv As ClassLedServer In ledServerList
+                    Dim tv As ClassVehicleInfo = lsv.GetTerminalByTid(tid)
+                    If tv IsNot Nothing Then
+                        SendBytesToLedServer(New List(Of ClassLedServer)(New ClassLedServer() {lsv}), ledXmlManager.CreateCHANGEOFSTATE_INFO(tv.TId, isOnLine), writeFile, tid)
+                    End If
+                Next
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "SendVehicleChangeStateToLedServer")
         End Try
     End Sub
     Public Sub SendVehicleChangeStateExToLedServer(ByVal ledXmlManager As ClassLedXml, ByVal writeFile As Boolean, ByVal tid As String, ByVal isOnLine As Boolean)
         Try
-            For Each lsv As ClassLedServer In ledServerList
-                Dim tv As ClassVehicleInfo = lsv.GetTerminalByTid(tid)
-                If tv IsNot Nothing Then
-                    SendBytesToLedServer(New List(Of ClassLedServer)(New ClassLedServer() {lsv}), ledXmlManager.CreateCHANGEOFSTATE_INFOEx(tv, isOnLine), writeFile, tid)
-                End If
-            Next
+            SyncLock ledServerList
+                For Each lsv As ClassLedServer In ledServerList
+                    Dim tv As ClassVehicleInfo = lsv.GetTerminalByTid(tid)
+                    If tv IsNot Nothing Then
+                        SendBytesToLedServer(New List(Of ClassLedServer)(New ClassLedServer() {lsv}), ledXmlManager.CreateCHANGEOFSTATE_INFOEx(tv, isOnLine), writeFile, tid)
+                    End If
+                Next
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "SendVehicleChangeStateExToLedServer")
         End Try
     End Sub
     Public Sub SendDownLoadDataToLedServer(ByVal ledXmlManager As ClassLedXml, ByVal tid As String, ByVal writeFile As Boolean, ByVal b() As Byte)
         Try
-            For Each lsv As ClassLedServer In ledServerList
-                Dim tv As ClassVehicleInfo = lsv.GetTerminalByTid(tid)
-                If tv IsNot Nothing Then
-                    SendBytesToLedServer(New List(Of ClassLedServer)(New ClassLedServer() {lsv}), ledXmlManager.CreateLedDownLoadDataToLedServer(tv.TId, b), writeFile, tid)
-                End If
-            Next
+            SyncLock ledServerList
+                For Each lsv As ClassLedServer In ledServerList
+                    Dim tv As ClassVehicleInfo = lsv.GetTerminalByTid(tid)
+                    If tv IsNot Nothing Then
+                        SendBytesToLedServer(New List(Of ClassLedServer)(New ClassLedServer() {lsv}), ledXmlManager.CreateLedDownLoadDataToLedServer(tv.TId, b), writeFile, tid)
+                    End If
+                Next
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "SendDownLoadDataToLedServer")
         End Try

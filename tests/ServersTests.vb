@@ -502,6 +502,23 @@ Public Class ServersTests
         Assert.Equal("pwd1", pass)
     End Sub
 
+    <Fact>
+    Public Sub LedServerManager_IdleCheckDropsEveryIdleServer_WhileAnotherLogsIn()
+        ' Two idle servers; while the minute's check closes the first, another thread adds a server.
+        Dim mgr As New ClassLedServerManager
+        Dim idle = Function() New ClassLedServer With {.ItcpLed = New TITCP, .LastEventTime = Now.AddMinutes(-10)}
+        Dim a = idle(), b = idle(), c As New ClassLedServer With {.ItcpLed = New TITCP}
+        mgr.Add(a) : mgr.Add(b)
+        Dim adder As New Thread(Sub() mgr.Add(c))
+        AddHandler a.ItcpLed.clientDispose, Sub(o, h)
+                                               adder.Start()
+                                               adder.Join(500)
+                                           End Sub
+        GetType(ClassLedServerManager).GetMethod("TimerForLedServerLogin_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mgr, {Nothing, EventArgs.Empty})
+        adder.Join()
+        Assert.Equal({c}, mgr.GetLEDServerList())
+    End Sub
+
 #End Region
 
 #Region "Computations: WAV, curve fit, zones, alerts, CRC strings"
