@@ -344,14 +344,17 @@ Public Class ClassQJLedManager
     Public Sub SendDataToLedServer(ByVal b As Byte(), ByVal ledServerManager As ClassLedServerManager, ByVal isWriteLog As Boolean)
         Try
             Dim LEDServerList As List(Of ClassLedServer) = ledServerManager.GetLEDServerList
-            For Each Led As ClassLedServer In LEDServerList
-                Try
-                    Led.ItcpLed.Send(b)
-                    If isWriteLog Then My.Application.Log.WriteEntry(String.Format("GPS平台收到透传数据并发送到LED Server{0}", BitConverter.ToString(b)))
-                Catch ex As Exception
-                    My.Application.Log.WriteException(ex, TraceEventType.Critical, "SendDataToLedServer")
-                End Try
-            Next
+            ' The manager's idle timer removes servers under the same lock.
+            SyncLock LEDServerList
+                For Each Led As ClassLedServer In LEDServerList
+                    Try
+                        Led.ItcpLed.Send(b)
+                        If isWriteLog Then My.Application.Log.WriteEntry(String.Format("GPS平台收到透传数据并发送到LED Server{0}", BitConverter.ToString(b)))
+                    Catch ex As Exception
+                        My.Application.Log.WriteException(ex, TraceEventType.Critical, "SendDataToLedServer")
+                    End Try
+                Next
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "SendDataToLedServer")
         End Try
