@@ -74,14 +74,7 @@ Public Class ClassMonitorTableDriverVehicleChange
             ' deleted, so rows written meanwhile stay for the next notification too.
             If tmpDvList IsNot Nothing AndAlso tmpDvList.Count > 0 Then
                 RaiseEvent driverVehicleTableChanged(sender, e, tmpDvList)
-                For Each dv As ClassDriverVehicle In tmpDvList
-                    Using cmd As New SqlClient.SqlCommand("delete from dbo.DriverVehicleTmp where DriverID=@DriverID and VehicleSN=@VehicleSN and oprState=@oprState", sqlConn)
-                        cmd.Parameters.AddWithValue("@DriverID", dv.DriverID)
-                        cmd.Parameters.AddWithValue("@VehicleSN", dv.vehiclesn)
-                        cmd.Parameters.AddWithValue("@oprState", CInt(dv.OprState))
-                        truncCount += cmd.ExecuteNonQuery()
-                    End Using
-                Next
+                truncCount = DeleteReadRows(sqlConn, "delete from dbo.DriverVehicleTmp where DriverID=@p0 and VehicleSN=@p1 and oprState=@p2", tmpDvList.Select(Function(dv) New Object() {dv.DriverID, dv.vehiclesn, CInt(dv.OprState)}))
             End If
             ' truncCount stays 0 whenever no rows were read.
             If isWriteLog Then

@@ -106,13 +106,7 @@ Public Class ClassMonitorTableTaxiChange
                     ' handler returns. If a handler throws, the Catch skips the delete and the
                     ' rows are not cleared. Rows written meanwhile stay for the next notification.
                     RaiseEvent taxiCallMsgTmpTableChange(sender, tmpList)
-                    For Each t As ClassTaxiCallMsg In tmpList
-                        Using cmd As New SqlCommand("delete from dbo.taxiCallMsgTmp where sn=@sn and oprState=@oprState", sqlConn)
-                            cmd.Parameters.AddWithValue("@sn", t.sn)
-                            cmd.Parameters.AddWithValue("@oprState", CInt(t.oprState))
-                            cmd.ExecuteNonQuery()
-                        End Using
-                    Next
+                    DeleteReadRows(sqlConn, "delete from dbo.taxiCallMsgTmp where sn=@p0 and oprState=@p1", tmpList.Select(Function(t) New Object() {t.sn, CInt(t.oprState)}))
                     My.Application.Log.WriteEntry(String.Format("删除TaxiCallMsgTableTmp,count:{0}", tmpList.Count))
                 End If
             End If
@@ -148,13 +142,7 @@ Public Class ClassMonitorTableTaxiChange
                     ' Deletion comes after the loop, so every zone is raised before its temp rows
                     ' are removed. An empty or Nothing list deletes nothing. Only the rows read
                     ' are deleted; rows written meanwhile stay for the next notification.
-                    For Each zone As Mapx.MMLine In zoneList
-                        Using cmd As New SqlCommand("delete from dbo.ZoneTmp where ZoneSN=@ZoneSN and oprState=@oprState", sqlConn)
-                            cmd.Parameters.AddWithValue("@ZoneSN", zone.sn)
-                            cmd.Parameters.AddWithValue("@oprState", CInt(zone.DbOprState))
-                            i += cmd.ExecuteNonQuery()
-                        End Using
-                    Next
+                    i = DeleteReadRows(sqlConn, "delete from dbo.ZoneTmp where ZoneSN=@p0 and oprState=@p1", zoneList.Select(Function(zone) New Object() {zone.sn, CInt(zone.DbOprState)}))
                 End If
             End If
             If isWriteLog Then

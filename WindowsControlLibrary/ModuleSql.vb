@@ -113,4 +113,21 @@ Public Module ModuleSql
         Return -1
     End Function
 
+    ''' <summary>
+    ''' Deletes from a monitored staging table only the rows that were read: sqlStr runs once for
+    ''' each key, with the key's values as @p0, @p1 and so on. Returns the number of rows deleted.
+    ''' </summary>
+    Friend Function DeleteReadRows(ByVal sqlConn As SqlConnection, ByVal sqlStr As String, ByVal keys As IEnumerable(Of Object())) As Integer
+        Dim count As Integer = 0
+        For Each key As Object() In keys
+            Using cmd As New SqlCommand(sqlStr, sqlConn)
+                For i As Integer = 0 To key.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, key(i))
+                Next
+                count += cmd.ExecuteNonQuery()
+            End Using
+        Next
+        Return count
+    End Function
+
 End Module

@@ -78,13 +78,7 @@ Namespace MelmeMex
                     ' nothing. Only the rows read are deleted; rows written meanwhile stay for the
                     ' next notification.
                     If commandsList.Count > 0 Then
-                        For Each item In commandsList
-                            Using cmd As New SqlCommand("delete from dbo.MelmeMexCommandsTmp where sn=@sn and oprState=@oprState", sqlConn)
-                                cmd.Parameters.AddWithValue("@sn", item.sn)
-                                cmd.Parameters.AddWithValue("@oprState", CInt(item.OprState))
-                                n += cmd.ExecuteNonQuery()
-                            End Using
-                        Next
+                        n = DeleteReadRows(sqlConn, "delete from dbo.MelmeMexCommandsTmp where sn=@p0 and oprState=@p1", commandsList.Select(Function(item) New Object() {item.sn, CInt(item.OprState)}))
                     End If
                     ' The log line holds every command's ToString, five spaces apart, so its
                     ' length grows with the batch.
