@@ -121,6 +121,8 @@ Public Class ClassTaxiVoiceUserID
 
     Private WithEvents delaySendTimer As New Timers.Timer(3000)
     Private sendQueue As New Queue(Of ClassDelaySendPara)
+    ' sendQueue is replaced when a call is awarded, so every use of it locks this object instead.
+    Private sendQueueLock As New Object
 
     ''' <summary>
     ''' Captures every BatchFirstVoice argument so that a queued call can be started later. sendDate
@@ -175,60 +177,62 @@ Public Class ClassTaxiVoiceUserID
             ' True is returned only here, when the queue was empty. This method does not call
             ' BatchFirstVoice. The entry stays at the head until a timer path or the ack path
             ' dequeues it.
-            If sendQueue.Count = 0 Then
-                sendQueue.Enqueue(csp)
-                Return True
-            End If
-            Dim ContainsPhoneNum As ClassDelaySendPara = IsContainsPhoneNum(phoneNum)
-            ' A request from a phone number that is already queued is not added. Only the timer is
-            ' restarted and False is returned, so the repeat request is dropped.
-            If Not ContainsPhoneNum Is Nothing Then
+            SyncLock sendQueueLock
+                If sendQueue.Count = 0 Then
+                    sendQueue.Enqueue(csp)
+                    Return True
+                End If
+                Dim ContainsPhoneNum As ClassDelaySendPara = IsContainsPhoneNum(phoneNum)
+                ' A request from a phone number that is already queued is not added. Only the timer is
+                ' restarted and False is returned, so the repeat request is dropped.
+                If Not ContainsPhoneNum Is Nothing Then
 
-                delaySendTimer.Start()
-            Else
+                    delaySendTimer.Start()
+                Else
 
-                ' The new entry's send time is chained off the last queued entry: that entry's
-                ' sendDate plus an allowance based on its segment count. Example: with 16 segments
-                ' the allowance is 16 \ 8 + 5 = 7 seconds when that entry came from 车载台, 正式热线,
-                ' 网络电话 or 微信叫车. For other sources it is 16 * 3 + 5 = 53 seconds.
-                Dim tmpArr As ClassDelaySendPara() = sendQueue.ToArray
-                If tmpArr.Length > 0 Then
-                    Dim pre As ClassDelaySendPara = tmpArr(tmpArr.Length - 1)
+                    ' The new entry's send time is chained off the last queued entry: that entry's
+                    ' sendDate plus an allowance based on its segment count. Example: with 16 segments
+                    ' the allowance is 16 \ 8 + 5 = 7 seconds when that entry came from 车载台, 正式热线,
+                    ' 网络电话 or 微信叫车. For other sources it is 16 * 3 + 5 = 53 seconds.
+                    Dim tmpArr As ClassDelaySendPara() = sendQueue.ToArray
+                    If tmpArr.Length > 0 Then
+                        Dim pre As ClassDelaySendPara = tmpArr(tmpArr.Length - 1)
 
-                    Dim cvc As ClassTaxiCallVoiceChannel = Me.GetCallVoice(pre.srcIndex)
-                    Select Case cvc.CallSrc
+                        Dim cvc As ClassTaxiCallVoiceChannel = Me.GetCallVoice(pre.srcIndex)
+                        Select Case cvc.CallSrc
 
-                        Case EnumAccessDeviceType.车载台, EnumAccessDeviceType.正式热线, EnumAccessDeviceType.网络电话, EnumAccessDeviceType.微信叫车
-                            If Not cvc Is Nothing Then
-                                csp.sendDate = DateAdd(DateInterval.Second, (cvc.CallVoiceData.Count \ 8) + 5, pre.sendDate)
-                            Else
-                                My.Application.Log.WriteEntry(String.Format("文本叫车cvc is nothing "))
-                            End If
-                        Case Else
-
-                            If Not cvc Is Nothing Then
-                                If Not cvc.CallVoiceData Is Nothing Then
-                                    csp.sendDate = DateAdd(DateInterval.Second, (cvc.CallVoiceData.Count * 3) + 5, pre.sendDate)
+                            Case EnumAccessDeviceType.车载台, EnumAccessDeviceType.正式热线, EnumAccessDeviceType.网络电话, EnumAccessDeviceType.微信叫车
+                                If Not cvc Is Nothing Then
+                                    csp.sendDate = DateAdd(DateInterval.Second, (cvc.CallVoiceData.Count \ 8) + 5, pre.sendDate)
                                 Else
-                                    My.Application.Log.WriteEntry(String.Format("cvc.CallVoiceData is nothing"))
+                                    My.Application.Log.WriteEntry(String.Format("文本叫车cvc is nothing "))
+                                End If
+                            Case Else
+
+                                If Not cvc Is Nothing Then
+                                    If Not cvc.CallVoiceData Is Nothing Then
+                                        csp.sendDate = DateAdd(DateInterval.Second, (cvc.CallVoiceData.Count * 3) + 5, pre.sendDate)
+                                    Else
+                                        My.Application.Log.WriteEntry(String.Format("cvc.CallVoiceData is nothing"))
+                                    End If
+
+                                Else
+                                    My.Application.Log.WriteEntry(String.Format("cvc is nothing "))
                                 End If
 
-                            Else
-                                My.Application.Log.WriteEntry(String.Format("cvc is nothing "))
-                            End If
+                        End Select
 
-                    End Select
+                    Else
+                        My.Application.Log.WriteEntry(String.Format("tmpArr.len=0 "))
+                    End If
 
-                Else
-                    My.Application.Log.WriteEntry(String.Format("tmpArr.len=0 "))
+                    ' False here means the entry was queued behind others. delaySendTimer starts it
+                    ' when the entries ahead have been released.
+                    sendQueue.Enqueue(csp)
+                    delaySendTimer.Start()
+                    Return False
                 End If
-
-                ' False here means the entry was queued behind others. delaySendTimer starts it
-                ' when the entries ahead have been released.
-                sendQueue.Enqueue(csp)
-                delaySendTimer.Start()
-                Return False
-            End If
+            End SyncLock
 
             Return False
         Catch ex As Exception
@@ -259,19 +263,41 @@ Public Class ClassTaxiVoiceUserID
     ''' </summary>
     Private Sub delaySendTimer_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles delaySendTimer.Elapsed
         Try
-            If sendQueue.Count > 0 Then
-                Dim csp As ClassDelaySendPara = sendQueue.Peek
+            SyncLock sendQueueLock
+                If sendQueue.Count > 0 Then
+                    Dim csp As ClassDelaySendPara = sendQueue.Peek
 
-                Select Case csp.callSrc
+                    Select Case csp.callSrc
 
-                    Case EnumAccessDeviceType.文本叫车终端, EnumAccessDeviceType.普通热线
-                        Dim cvc As ClassTaxiCallVoiceChannel = Me.GetCallVoice(csp.srcIndex)
-                        If Not cvc Is Nothing Then
-                            ' For these sources the head's window is three seconds per voice
-                            ' segment plus five, counted from its sendDate. Example: with 4
-                            ' segments the head is dropped once more than 17 seconds have passed.
-                            If DateDiff(DateInterval.Second, csp.sendDate, Now) > cvc.CallVoiceData.Count * 3 + 5 Then
+                        Case EnumAccessDeviceType.文本叫车终端, EnumAccessDeviceType.普通热线
+                            Dim cvc As ClassTaxiCallVoiceChannel = Me.GetCallVoice(csp.srcIndex)
+                            If Not cvc Is Nothing Then
+                                ' For these sources the head's window is three seconds per voice
+                                ' segment plus five, counted from its sendDate. Example: with 4
+                                ' segments the head is dropped once more than 17 seconds have passed.
+                                If DateDiff(DateInterval.Second, csp.sendDate, Now) > cvc.CallVoiceData.Count * 3 + 5 Then
 
+                                    sendQueue.Dequeue()
+
+                                    If sendQueue.Count > 0 Then
+                                        Dim pcsp = sendQueue.Peek
+                                        If Not pcsp Is Nothing Then
+                                            With pcsp
+                                                BatchFirstVoice(.writeFile, .srcIndex, .tid, .channelID, .data, .isSingleTest, .emptyData, .itcp, .gbSendCache, .phoneNum, .callSrc, .callChannel, .dbsn, .depLng, .depLat, .companyInfoManager)
+                                            End With
+
+                                        Else
+                                            sendQueue.Dequeue()
+                                        End If
+                                    Else
+                                    End If
+                                Else
+                                End If
+                            End If
+                        Case EnumAccessDeviceType.车载台, EnumAccessDeviceType.正式热线, EnumAccessDeviceType.网络电话, EnumAccessDeviceType.微信叫车
+                            ' These sources hold the head for a fixed 60 seconds regardless of segment
+                            ' count.
+                            If DateDiff(DateInterval.Second, csp.sendDate, Now) > 60 Then
                                 sendQueue.Dequeue()
 
                                 If sendQueue.Count > 0 Then
@@ -288,34 +314,14 @@ Public Class ClassTaxiVoiceUserID
                                 End If
                             Else
                             End If
-                        End If
-                    Case EnumAccessDeviceType.车载台, EnumAccessDeviceType.正式热线, EnumAccessDeviceType.网络电话, EnumAccessDeviceType.微信叫车
-                        ' These sources hold the head for a fixed 60 seconds regardless of segment
-                        ' count.
-                        If DateDiff(DateInterval.Second, csp.sendDate, Now) > 60 Then
-                            sendQueue.Dequeue()
+                        Case Else
+                            '不可能搜索到
+                    End Select
 
-                            If sendQueue.Count > 0 Then
-                                Dim pcsp = sendQueue.Peek
-                                If Not pcsp Is Nothing Then
-                                    With pcsp
-                                        BatchFirstVoice(.writeFile, .srcIndex, .tid, .channelID, .data, .isSingleTest, .emptyData, .itcp, .gbSendCache, .phoneNum, .callSrc, .callChannel, .dbsn, .depLng, .depLat, .companyInfoManager)
-                                    End With
-
-                                Else
-                                    sendQueue.Dequeue()
-                                End If
-                            Else
-                            End If
-                        Else
-                        End If
-                    Case Else
-                        '不可能搜索到
-                End Select
-
-            Else
-                delaySendTimer.Stop()
-            End If
+                Else
+                    delaySendTimer.Stop()
+                End If
+            End SyncLock
 
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "delaySendTimer_Elapsed " + ex.StackTrace)
@@ -338,35 +344,37 @@ Public Class ClassTaxiVoiceUserID
     Public Sub BatchSendQueueOnAckTimer()
         Try
             ackQueueTimer.Stop()
-            If sendQueue.Count > 0 Then
-                Dim csp As ClassDelaySendPara = sendQueue.Peek
-                ' The head is dequeued only if its call is still in callVoiceHash. A head whose
-                ' call was removed stays at the head.
-                Dim cvc As ClassTaxiCallVoiceChannel = Me.GetCallVoice(csp.srcIndex)
-                If Not cvc Is Nothing Then
+            SyncLock sendQueueLock
+                If sendQueue.Count > 0 Then
+                    Dim csp As ClassDelaySendPara = sendQueue.Peek
+                    ' The head is dequeued only if its call is still in callVoiceHash. A head whose
+                    ' call was removed stays at the head.
+                    Dim cvc As ClassTaxiCallVoiceChannel = Me.GetCallVoice(csp.srcIndex)
+                    If Not cvc Is Nothing Then
 
-                    sendQueue.Dequeue()
-                    If sendQueue.Count > 0 Then
-                        Dim pcsp As ClassDelaySendPara = sendQueue.Peek
-                        If Not pcsp Is Nothing Then
-                            With pcsp
-                                BatchFirstVoice(.writeFile, .srcIndex, .tid, .channelID, .data, .isSingleTest, .emptyData, .itcp, .gbSendCache, .phoneNum, .callSrc, .callChannel, .dbsn, .depLng, .depLat, .companyInfoManager)
-                            End With
+                        sendQueue.Dequeue()
+                        If sendQueue.Count > 0 Then
+                            Dim pcsp As ClassDelaySendPara = sendQueue.Peek
+                            If Not pcsp Is Nothing Then
+                                With pcsp
+                                    BatchFirstVoice(.writeFile, .srcIndex, .tid, .channelID, .data, .isSingleTest, .emptyData, .itcp, .gbSendCache, .phoneNum, .callSrc, .callChannel, .dbsn, .depLng, .depLat, .companyInfoManager)
+                                End With
 
+                            Else
+                                sendQueue.Dequeue()
+                            End If
                         Else
-                            sendQueue.Dequeue()
+                            My.Application.Log.WriteEntry("sendQueue 为空：")
                         End If
-                    Else
-                        My.Application.Log.WriteEntry("sendQueue 为空：")
+
+
                     End If
 
-
+                Else
+                    ' With nothing queued, the periodic delaySendTimer is stopped as well.
+                    delaySendTimer.Stop()
                 End If
-
-            Else
-                ' With nothing queued, the periodic delaySendTimer is stopped as well.
-                delaySendTimer.Stop()
-            End If
+            End SyncLock
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "BatchSendQueueOnAck " + ex.StackTrace)
         End Try
@@ -452,15 +460,17 @@ Public Class ClassTaxiVoiceUserID
                         ' These sources send a single message, so this call's queue entry is
                         ' removed here if it is at the head. Entries from text sources stay at the
                         ' head until delaySendTimer or BatchSendQueueOnAckTimer dequeues them.
-                        Dim csp As ClassDelaySendPara = sendQueue.Peek
+                        SyncLock sendQueueLock
+                            Dim csp As ClassDelaySendPara = sendQueue.Peek
 
-                        If Not csp Is Nothing Then
-                            If csp.srcIndex = srcIndex Then
+                            If Not csp Is Nothing Then
+                                If csp.srcIndex = srcIndex Then
 
-                                sendQueue.Dequeue()
+                                    sendQueue.Dequeue()
+                                End If
+
                             End If
-
-                        End If
+                        End SyncLock
 
                 End Select
             Else
@@ -821,7 +831,7 @@ Public Class ClassTaxiVoiceUserID
 
                 ' Every queued entry with this index is dropped, not just the head. The queue is
                 ' rebuilt because Queue(Of T) cannot remove an item from the middle.
-                SyncLock sendQueue
+                SyncLock sendQueueLock
                     Dim csp As ClassDelaySendPara = GetSendQueueByCallIndex(callIndex)
                     If Not csp Is Nothing Then
 
