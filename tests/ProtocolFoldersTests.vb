@@ -147,6 +147,29 @@ Public Class ProtocolFoldersTests
     End Sub
 
     <Fact>
+    Public Sub TaxiVoiceUserID_QueuedCallsGoOutPastARemovedCall()
+        Dim u As New Voice.ClassTaxiVoiceUserID("u", "t0", 1, Nothing, False)
+        Dim started As New Collections.Concurrent.ConcurrentQueue(Of UShort)
+        AddHandler u.TaxiCallVoiceRcvEnd, Sub(o, phone, src, ch, r, id, cid, d, sn) started.Enqueue(id)
+        Dim up = Function(phone As String) As UShort
+                     Dim ci = u.AddCallVoice(phone, EnumAccessDeviceType.普通热线, 1, "u", 0)
+                     u.BatchEndUpLoadVoice(False, ci, "t0", 255, {}, False, {}, Nothing, Nothing, phone, EnumAccessDeviceType.普通热线, 0, -1, 0, 0, Nothing)
+                     Return ci
+                 End Function
+        Dim a = up("131")
+        Dim b = up("132")
+        Dim c = up("133")
+        u.RemoveCallVoice(b)
+        ' The ack drops a and starts b, whose call is gone; the queue timer then drops b and starts c.
+        u.BatchSendQueueOnAckTimer()
+        Dim deadline = Now.AddSeconds(10)
+        While Not started.Contains(c) AndAlso Now < deadline
+            Thread.Sleep(100)
+        End While
+        Assert.Contains(c, started)
+    End Sub
+
+    <Fact>
     Public Sub TaxiCompanyInfo_TextRoundTripUnderACommaCulture()
         Dim saved = Thread.CurrentThread.CurrentCulture
         Try

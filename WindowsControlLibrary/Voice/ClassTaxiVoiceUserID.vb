@@ -271,28 +271,27 @@ Public Class ClassTaxiVoiceUserID
 
                         Case EnumAccessDeviceType.文本叫车终端, EnumAccessDeviceType.普通热线
                             Dim cvc As ClassTaxiCallVoiceChannel = Me.GetCallVoice(csp.srcIndex)
-                            If Not cvc Is Nothing Then
-                                ' For these sources the head's window is three seconds per voice
-                                ' segment plus five, counted from its sendDate. Example: with 4
-                                ' segments the head is dropped once more than 17 seconds have passed.
-                                If DateDiff(DateInterval.Second, csp.sendDate, Now) > cvc.CallVoiceData.Count * 3 + 5 Then
+                            ' For these sources the head's window is three seconds per voice
+                            ' segment plus five, counted from its sendDate. Example: with 4
+                            ' segments the head is dropped once more than 17 seconds have passed. A head
+                            ' whose call was removed is dropped at once.
+                            If cvc Is Nothing OrElse DateDiff(DateInterval.Second, csp.sendDate, Now) > cvc.CallVoiceData.Count * 3 + 5 Then
 
-                                    sendQueue.Dequeue()
+                                sendQueue.Dequeue()
 
-                                    If sendQueue.Count > 0 Then
-                                        Dim pcsp = sendQueue.Peek
-                                        If Not pcsp Is Nothing Then
-                                            With pcsp
-                                                BatchFirstVoice(.writeFile, .srcIndex, .tid, .channelID, .data, .isSingleTest, .emptyData, .itcp, .gbSendCache, .phoneNum, .callSrc, .callChannel, .dbsn, .depLng, .depLat, .companyInfoManager)
-                                            End With
+                                If sendQueue.Count > 0 Then
+                                    Dim pcsp = sendQueue.Peek
+                                    If Not pcsp Is Nothing Then
+                                        With pcsp
+                                            BatchFirstVoice(.writeFile, .srcIndex, .tid, .channelID, .data, .isSingleTest, .emptyData, .itcp, .gbSendCache, .phoneNum, .callSrc, .callChannel, .dbsn, .depLng, .depLat, .companyInfoManager)
+                                        End With
 
-                                        Else
-                                            sendQueue.Dequeue()
-                                        End If
                                     Else
+                                        sendQueue.Dequeue()
                                     End If
                                 Else
                                 End If
+                            Else
                             End If
                         Case EnumAccessDeviceType.车载台, EnumAccessDeviceType.正式热线, EnumAccessDeviceType.网络电话, EnumAccessDeviceType.微信叫车
                             ' These sources hold the head for a fixed 60 seconds regardless of segment
