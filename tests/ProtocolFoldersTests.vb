@@ -158,8 +158,8 @@ Public Class ProtocolFoldersTests
                  End Function
         Dim a = up("131")
         Dim b = up("132")
-        Dim c = up("133")
         u.RemoveCallVoice(b)
+        Dim c = up("133")
         ' The ack drops a and starts b, whose call is gone; the queue timer then drops b and starts c.
         u.BatchSendQueueOnAckTimer()
         Dim deadline = Now.AddSeconds(10)

@@ -199,7 +199,7 @@ Public Class ClassTaxiVoiceUserID
                         Dim pre As ClassDelaySendPara = tmpArr(tmpArr.Length - 1)
 
                         Dim cvc As ClassTaxiCallVoiceChannel = Me.GetCallVoice(pre.srcIndex)
-                        Select Case cvc.CallSrc
+                        Select Case pre.callSrc
 
                             Case EnumAccessDeviceType.车载台, EnumAccessDeviceType.正式热线, EnumAccessDeviceType.网络电话, EnumAccessDeviceType.微信叫车
                                 If Not cvc Is Nothing Then
