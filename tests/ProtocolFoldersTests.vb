@@ -144,6 +144,23 @@ Public Class ProtocolFoldersTests
         u.BatchDoCallDelaySubForceAck("t2", Nothing, 1, "A2", "", New Voice.ClassCallAckVehicle With {.tid = "t2", .callIndex = second})
         Assert.Equal("t2", u.GetCallVoice(second).AckTid)
         Assert.False(u.GetCallVoice(third).IsAcked)
+        ' Of two first-time drivers the earlier acceptor gets the call; of two drivers with
+        ' earlier awards, the one whose last award is older gets it.
+        Dim fourth = u.AddCallVoice("136", EnumAccessDeviceType.安卓, 1, "u", 0)
+        u.SetCallVoiceAcked(fourth, "t4", "A4", Nothing, 1, 0, 0, Nothing, {}, "136", "", "u", False)
+        Thread.Sleep(20)
+        u.SetCallVoiceAcked(fourth, "t3", "A3", Nothing, 1, 0, 0, Nothing, {}, "136", "", "u", False)
+        Dim v As New Voice.ClassTaxiVoiceUserID("v", "t0", 1, Nothing, False)
+        v.SetdriverAckRecordHash(New SortedDictionary(Of String, Date) From {{"t1", Now}, {"t2", Now.AddHours(-1)}})
+        Dim call5 = v.AddCallVoice("135", EnumAccessDeviceType.安卓, 1, "v", 0)
+        v.SetCallVoiceAcked(call5, "t1", "A1", Nothing, 1, 0, 0, Nothing, {}, "135", "", "v", False)
+        v.SetCallVoiceAcked(call5, "t2", "A2", Nothing, 1, 0, 0, Nothing, {}, "135", "", "v", False)
+        Dim deadline = Now.AddSeconds(10)
+        While Not (u.GetCallVoice(fourth).IsAcked AndAlso v.GetCallVoice(call5).IsAcked) AndAlso Now < deadline
+            Thread.Sleep(100)
+        End While
+        Assert.Equal("t4", u.GetCallVoice(fourth).AckTid)
+        Assert.Equal("t2", v.GetCallVoice(call5).AckTid)
     End Sub
 
     <Fact>

@@ -680,8 +680,9 @@ Public Class ClassTaxiVoiceUserID
             End Try
             ' tidList maps each terminal that accepted this call during the collection window to
             ' its ack record. The winner is chosen in tiers. Drivers with no entry in
-            ' driverAckRecordHash come first. Only when every bidder already has a recorded award
-            ' are their last award times compared.
+            ' driverAckRecordHash come first, and of them the earliest acceptor wins. Only when
+            ' every bidder already has a recorded award are their last award times compared, and
+            ' the oldest award wins.
             Dim tidList As SortedList(Of String, ClassCallAckVehicle) = CType(callAckVehicleTmpHash(callIndex), SortedList(Of String, ClassCallAckVehicle))
             If Not tidList Is Nothing Then
                 Dim aHash As New List(Of ClassCallAckVehicle)
@@ -963,11 +964,11 @@ Public Class ClassTaxiVoiceUserID
     End Function
 
     Private Shared Function Comparison(ByVal a As ClassCallAckVehicle, ByVal b As ClassCallAckVehicle) As Integer
-        Return a.ackDate > b.ackDate
+        Return a.ackDate.CompareTo(b.ackDate)
     End Function
 
     Private Shared Function Comparison(ByVal a As KeyValuePair(Of String, Date), ByVal b As KeyValuePair(Of String, Date)) As Integer
-        Return a.Value < b.Value
+        Return a.Value.CompareTo(b.Value)
     End Function
 
     ''' <summary>
