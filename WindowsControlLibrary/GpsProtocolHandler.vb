@@ -530,14 +530,6 @@ Public Class GpsProtocolHandler
                     .IsValideGpsInfo = EnumIsValideGps.无效
                 End If
 
-                '紧急报警
-                If ((statusByte >> 1) And 1) <> 0 Then
-                    ' Alerts are raised while the With block is still filling sMsg. At this
-                    ' point only altitude, distance and GPS validity are set, so alert
-                    ' handlers cannot rely on time, position or speed.
-                    RaiseEvent recAlert(o, itcp, sMsg, EnumAlertBit.紧急报警信息)
-                End If
-
                 '震动状态
                 Select Case (statusByte >> 2) And 3
                     Case 0
@@ -557,21 +549,6 @@ Public Class GpsProtocolHandler
                     .IsPowerOn = EnumIsPowerOn.点火
                 Else
                     .IsPowerOn = EnumIsPowerOn.熄火
-                End If
-
-                '超速报警
-                If ((statusByte >> 4) And 1) <> 0 Then
-                    RaiseEvent recAlert(o, itcp, sMsg, EnumAlertBit.超速报警)
-                End If
-
-                '欠压报警
-                If (statusByte And 1) <> 0 Then
-                    RaiseEvent recAlert(o, itcp, sMsg, EnumAlertBit.欠压报警)
-                End If
-
-                '断电报警
-                If ((statusByte >> 1) And 1) <> 0 Then
-                    RaiseEvent recAlert(o, itcp, sMsg, EnumAlertBit.断电报警)
                 End If
 
                 statusByte = ArrayStatus(2)
@@ -604,6 +581,28 @@ Public Class GpsProtocolHandler
                 .SystemTime = Now()
 
             End With
+
+            ' Alerts are raised once sMsg is filled, so they carry the time, position, speed,
+            ' heading and terminal id of this report.
+            '紧急报警
+            If ((ArrayStatus(0) >> 1) And 1) <> 0 Then
+                RaiseEvent recAlert(o, itcp, sMsg, EnumAlertBit.紧急报警信息)
+            End If
+
+            '超速报警
+            If ((ArrayStatus(1) >> 4) And 1) <> 0 Then
+                RaiseEvent recAlert(o, itcp, sMsg, EnumAlertBit.超速报警)
+            End If
+
+            '欠压报警
+            If (ArrayStatus(1) And 1) <> 0 Then
+                RaiseEvent recAlert(o, itcp, sMsg, EnumAlertBit.欠压报警)
+            End If
+
+            '断电报警
+            If ((ArrayStatus(1) >> 1) And 1) <> 0 Then
+                RaiseEvent recAlert(o, itcp, sMsg, EnumAlertBit.断电报警)
+            End If
 
             '触发实时数据事件
             RaiseEvent recNormalPos(o, para, itcp, sMsg)

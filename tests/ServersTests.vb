@@ -679,6 +679,25 @@ Public Class ServersTests
                      End Sub)
     End Sub
 
+    <Fact>
+    Public Sub XwrjPositionReport_AlertsCarryTheReportsTimePositionAndTerminal()
+        ' Para: status (byte 0 bit 1 emergency, byte 1 bit 4 overspeed), time, longitude, latitude,
+        ' speed in knots, half the heading, then 11 bytes up to and with the mileage.
+        Dim para = Cat(New Byte() {&H3, &H10, &H1, 0}, New Byte() {26, 1, 2, 3, 4, 5}, New Byte() {113, 30, 0, 0},
+                       New Byte() {22, 15, 0, 0}, New Byte() {10, 45}, New Byte(10) {})
+        Dim body = Cat(New Byte() {&H26, &H26, &H1, &H39, &H12, &H34, &H56, &H78, EnumXWRJOprAckCode.明文, 0, 0, 0, 1,
+                                   EnumXWRJCmdType.定位监控, EnumXWRJCmdSubPos.定时上传应答}, para, New Byte() {0, 0})
+        Dim handler As New GpsProtocolHandler
+        Dim alerts As New List(Of String)
+        ' Each alert's message is read as the handler gets it.
+        AddHandler handler.recAlert, Sub(o, itcp, sm, alert) alerts.Add(String.Join("|", alert, sm.MyTerminalID, sm.MyRecDate.ToString("yyyy-MM-dd HH:mm:ss"),
+                                                                                   sm.MyRecLongtitude, sm.MyRecLatitude, sm.MyRecSpeed, sm.MyRecAngel))
+        handler.BatchRec(Cat(New Byte() {&H7E, EnumXWRJMsgDefine.消息, 0, 0, 0, CByte(body.Length)}, body), Nothing)
+        ' Device time plus 8 hours; 10 knots is 19 km/h; the heading byte is doubled.
+        Assert.Equal({"紧急报警信息|01391234567|2026-01-02 11:04:05|113.5|22.25|19|90",
+                      "超速报警|01391234567|2026-01-02 11:04:05|113.5|22.25|19|90"}, alerts)
+    End Sub
+
     ''' <summary>A terminal connected to a ClassTcpServer on 127.0.0.1; body gets its socket and the server's TITCP for it.</summary>
     Private Shared Sub WithTerminal(body As Action(Of TcpClient, TITCP))
         Dim port = FreeTcpPort()
