@@ -219,10 +219,10 @@ Public Class ClassIxveVioGpsTrans
         With sm
             Dim result As UInteger
             result = 0
-            ' Bit values are 128 for valid GPS, 64 for load 正转, 32 for power on, then 8, 4, 2 and
-            ' 1 from GetAlertState. GetAlertState depends only on sm, so the low four bits are set
-            ' or clear together. Valid, loaded, powered and alerting gives 128+64+32+15 = 239;
-            ' without an alert it is 224. The value 16 is never set.
+            ' Bit values are 128 for valid GPS, 64 for load 正转, 32 for power on, then 8 for an
+            ' overspeed alert, 4 for 入界, 2 for an emergency alert and 1 for 越界. Valid, loaded,
+            ' powered and in an overspeed alert gives 128+64+32+8 = 232; without an alert it is 224.
+            ' The value 16 is never set.
             If .IsValideGpsInfo = EnumIsValideGps.高精度 Then
                 result += 128
             End If
@@ -232,38 +232,38 @@ Public Class ClassIxveVioGpsTrans
             If .IsPowerOn = EnumIsPowerOn.点火 Then
                 result += 32
             End If
-            Dim alerton As Byte = GetAlertState(sm)
+            Dim alerton As Byte = GetAlertState(sm, EnumAlertBit.超速报警)
             '超速点火
             If alerton = 1 Then
                 result += 8
             End If
             '超速为3
-            alerton = GetAlertState(sm)
+            alerton = GetAlertState(sm, EnumAlertBit.入界报警)
             If alerton = 1 Then
                 result += 4
             End If
             '紧急报警
-            alerton = GetAlertState(sm)
+            alerton = GetAlertState(sm, EnumAlertBit.紧急报警信息)
             If alerton = 1 Then
                 result += 2
             End If
-            alerton = GetAlertState(sm)
+            alerton = GetAlertState(sm, EnumAlertBit.越界报警)
             If alerton = 1 Then
                 result += 1
             End If
             Return result
         End With
     End Function
-    Private Function GetAlertState(sm As ClassSendMsg) As Byte
+    Private Function GetAlertState(sm As ClassSendMsg, alertType As EnumAlertBit) As Byte
         Try
             With sm
                 Dim result As Byte
                 result = 0
-                ' Only alert messages can set the alert bits. For those, the totals 2, 12, 10 and
-                ' 0 count as alerting.
+                ' Only alert messages can set the alert bits. For those, the alert type in the
+                ' total must be the one asked for.
                 If .MyProtocolNo = AckInfo.RecAlert Then
                     Select Case CType(.MyRecBytesTotal, EnumAlertBit)
-                        Case 2, 12, 10, 0
+                        Case alertType
                             result = 1
                         Case Else
                             result = 0

@@ -370,6 +370,14 @@ Public Class ServersTests
             Assert.Equal(New DateTime(2026, 1, 2, 3, 4, 5), got.MyRecDate)
             Assert.Equal(EnumIsValideGps.高精度, got.IsValideGpsInfo)
             Assert.Equal(EnumIsPowerOn.点火, got.IsPowerOn)
+            ' An overspeed alert does not read back as an emergency; an emergency alert does.
+            Dim emergencies As New List(Of Boolean)
+            AddHandler reader.recPosition, Sub(o, r, overSpeed, emergency) emergencies.Add(emergency)
+            ModuleFuctions.SetAlertType(sm, EnumAlertBit.超速报警)
+            reader.BatchRecPacket(CType(sender.GetPositionEscapePacket(sm), Byte()), Nothing)
+            ModuleFuctions.SetAlertType(sm, EnumAlertBit.紧急报警信息)
+            reader.BatchRecPacket(CType(sender.GetPositionEscapePacket(sm), Byte()), Nothing)
+            Assert.Equal({False, True}, emergencies)
         Finally
             conn.Dispose()
             server.Close()
