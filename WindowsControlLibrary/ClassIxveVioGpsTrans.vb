@@ -155,9 +155,9 @@ Public Class ClassIxveVioGpsTrans
             ' are appended only for received messages, and OL and WK are fixed.
             extend.Append(":OL:1:WK:0:")
             If sm.IsLoadOn = EnumLoadOnState.正转 Then
-                extend.Append("UL:0")
-            Else
                 extend.Append("UL:1")
+            Else
+                extend.Append("UL:0")
             End If
             If sm.MyProtocolNo = AckInfo.RecMessage Then
                 extend.Append(":SM:" + sm.MyRemoteHostIP)

@@ -370,6 +370,10 @@ Public Class ServersTests
             Assert.Equal(New DateTime(2026, 1, 2, 3, 4, 5), got.MyRecDate)
             Assert.Equal(EnumIsValideGps.高精度, got.IsValideGpsInfo)
             Assert.Equal(EnumIsPowerOn.点火, got.IsPowerOn)
+            ' The extension field after the terminal ID reads back with GetStatus: load 正转 stays 正转.
+            Dim ext As New ClassSendMsg With {.IsLoadOn = EnumLoadOnState.反转}
+            reader.GetStatus(ext, Encoding.ASCII.GetString(packet, 8, packet(7)).Split(","c)(9))
+            Assert.Equal(EnumLoadOnState.正转, ext.IsLoadOn)
             ' An overspeed alert does not read back as an emergency; an emergency alert does.
             Dim emergencies As New List(Of Boolean)
             AddHandler reader.recPosition, Sub(o, r, overSpeed, emergency) emergencies.Add(emergency)
