@@ -268,9 +268,10 @@ Public Class ProtocolFoldersTests
         Dim photos As New List(Of Byte())
         AddHandler mm.recEntireTerminalPhoto, Sub(s, tid, photo) photos.Add(photo)
         Const pass As UInteger = 123456
+        Dim msgId As Byte = &H20
         ' upload: 7E, escaped(pass(4) + encrypted(19-byte header + body) + xor), 7E
         Dim upload = Function(body As Byte()) As Byte()
-                         Dim head = Cat({1}, ShortBytes(1), CType(ModulePacket.GetBCDArray("1380000000100000", 16, ""), Byte()), {0, 86, 0, 0, 1, 0, 2}, {&H20})
+                         Dim head = Cat({1}, ShortBytes(1), CType(ModulePacket.GetBCDArray("1380000000100000", 16, ""), Byte()), {0, 86, 0, 0, 1, 0, 2}, {msgId})
                          Dim inner = Cat(Int32Bytes(CInt(pass)), mm.encrype(pass, Cat(head, body)))
                          Dim escaped = Cat(inner, {XorOf(inner)})
                          mm.Escap(escaped, 0, &H7E, &H7D)
@@ -297,6 +298,14 @@ Public Class ProtocolFoldersTests
         Assert.True(WaitFor(Function() photos.Count >= 2))
         Assert.Equal(2, photos.Count)
         Assert.Equal(New Byte() {7, 8, 9}, photos(1))
+
+        ' A state upload: time(6), controller id 7, work mode 5, device state, alert(2), reserved 9, reason.
+        Dim states As New List(Of String)
+        AddHandler mm.StateUploadEvent, Sub(s, m, t, d, work, dev, alert, ctrl, reason, raw) states.Add(work & "|" & ctrl)
+        msgId = MelmeMex.EnumMelmeMexUploadMsgID.状态上报消息
+        mm.BatchRecData(upload(Cat(ModulePacket.ConvertDateToBytes(New Date(2024, 5, 6, 7, 8, 9)), {7, 5, 0, 0, 0, 9, 1})), itcp, Nothing, track)
+        Assert.True(WaitFor(Function() states.Count = 1))
+        Assert.Equal("5|7", states(0))
     End Sub
 
     <Fact>

@@ -149,7 +149,7 @@ Public Class ClassMelmeMexManager
                         Dim resState As Byte = .MsgBody(pos) : pos += 1
                         Dim stateUploadReason As EnumMelmeMexUploadReason = CType(.MsgBody(pos), EnumMelmeMexUploadReason) : pos += 1
 
-                        RaiseEvent StateUploadEvent(Me, mc, itcp, deviceDate, controlID, deviceSt, alertSt, resState, stateUploadReason, recBytes)
+                        RaiseEvent StateUploadEvent(Me, mc, itcp, deviceDate, workModeState, deviceSt, alertSt, controlID, stateUploadReason, recBytes)
                         Exit Select
                     Case EnumMelmeMexUploadMsgID.分服务器发送心跳
                         RaiseEvent RecServerClientHeart(Me, itcp, mc.TerminalID, BitConverter.ToInt32(BitConverter.GetBytes(CType(mc.pass, UInt32)), 0))
