@@ -437,6 +437,15 @@ Public Class ProtocolFoldersTests
         Assert.Equal(350, CInt(positions.Last().MyRecAngel))
         jet.BatchRec(terminal.GetEmptyPacket(TordaTor.EnumCommand.同步包), itcp)
         Assert.Equal(New Byte() {&HAA, &H75, CByte(TordaTor.EnumCommand.同步包)}, Received(peer).Take(3).ToArray())
+        ' The reply to 取消报警 comes under the alert command; its result marks it as a reply, not a position.
+        Dim results As New List(Of String)
+        AddHandler jet.RecCancelAlertCutOilResult, Sub(s, cmd, r, data, tid) results.Add(r.ToString() & "|" & tid)
+        Dim ack = terminal.EscapBasicPakcet(TordaTor.EnumCommand.报警包, {&H10, 0})
+        ack(5) = TordaTor.EnumResult.取消报警成功
+        ack(ack.Length - 1) = ModuleFuctions.GetXorCrcLastIsCrc(ack)
+        jet.BatchRec(ack, itcp)
+        Assert.Equal({"取消报警成功|T1234567890123456789"}, results)
+        Assert.Equal(2, positions.Count)
         l.Stop()
     End Sub
 #End Region

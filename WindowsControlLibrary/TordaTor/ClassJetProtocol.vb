@@ -367,6 +367,11 @@ Public Class ClassJetProtocol
 
                     terminalManager.UpDateVehicle(terminalID, con.RemoteIp, con.RemotePort, con, EnumIsValideGps.高精度, EnumTerminalLoginMode.Tcp, "", 0, 0)
                 Case EnumCommand.报警包, EnumCommand.经纬度包, EnumCommand.定位点名
+                    If cmd = EnumCommand.报警包 AndAlso result <> EnumResult.成功 Then
+                        '取消报警、断油电、恢复油电的应答与报警包同一命令号，以结果区分
+                        RaiseEvent RecCancelAlertCutOilResult(sender, cmd, result, body, terminalManager.GetTID(con))
+                        Return
+                    End If
                     '定位数据返回
                     Dim sm As New ClassSendMsg
                     With sm
