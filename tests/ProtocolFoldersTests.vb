@@ -333,6 +333,8 @@ Public Class ProtocolFoldersTests
         Dim body = Function(f As Byte()) mm.encrype(1, f.Skip(5).Take(f.Length - 7).ToArray()).Skip(9).Take(8).ToArray()
         Assert.Equal(New Byte() {1, 0, 0, 0, 0, 0, 0, 0}, body(allow))
         Assert.Equal(Cat({2, 127, 0, 0, 1}, ShortBytes(9000), {1}), body(change))
+        ' The upgrade command carries the server's ip(4) and port(2), then the serial number.
+        Assert.Equal(Cat({127, 0, 0, 1}, ShortBytes(9000), ShortBytes(5)), body(mm.GetUpgradeData("1380000000100000", 1, "127.0.0.1", 9000, 5)))
         ' Heartbeats go on past serial 32767, each with the XOR of its unescaped bytes.
         For i As Integer = 1 To 33000
             Dim hb = mm.GetServerHeart("1380000000100000", 1)

@@ -355,7 +355,7 @@ Public Class ClassMelmeMexManager
     Public Function GetUpgradeData(ByVal tid As String, ByVal pass As UInt32, ByVal ip As String, ByVal port As Integer, ByVal serialNo As UInt16) As Byte()
         Dim body(5) As Byte
         Dim pos As Integer = 0
-        Dim ipArr() As Byte = CType(ConvertStringToArray(ip), Byte())
+        Dim ipArr() As Byte = ConvertIPStrToArr(ip)
         Array.Copy(ipArr, 0, body, pos, ipArr.Length)
         pos += ipArr.Length
         ipArr = CType(ConvertShortToArray(CType(port, UInt16)), Byte())
@@ -365,7 +365,7 @@ Public Class ClassMelmeMexManager
     Public Function GetUpgradeDataBody(ByVal ip As String, ByVal port As Integer) As Byte()
         Dim body(5) As Byte
         Dim pos As Integer = 0
-        Dim ipArr() As Byte = CType(ConvertStringToArray(ip), Byte())
+        Dim ipArr() As Byte = ConvertIPStrToArr(ip)
         Array.Copy(ipArr, 0, body, pos, ipArr.Length)
         pos += ipArr.Length
         ipArr = CType(ConvertShortToArray(CType(port, UInt16)), Byte())
