@@ -440,6 +440,13 @@ Public Class GBPlatformTests
             upf.Batch_Send_UP_Connect_Req(&H5B5AUI, "pw", "127.0.0.1", 9000, link.Itcp)
             reader.BatchRecEntirePacket(link.ReadUntil(&H5D, 1).ToArray(), remain, link.Itcp)
             Assert.Equal(CUShort(9), got(4).SerialNo)
+
+            ' The info reply goes out as UP_PLATFORM_MSG: sub type 0x1302, length 4, then the info id.
+            upf.Batch_Send_Up_PlatForm_Msg_Info_Ack(link.Itcp, 77)
+            reader.BatchRecEntirePacket(link.ReadUntil(&H5D, 1).ToArray(), remain, link.Itcp)
+            Assert.Equal(6, got.Count)
+            Assert.Equal(ClassGBMsgDefineUpPlatForm.DataType.UP_PLATFORM_MSG, got(5).MsgID)
+            Assert.Equal(Cat(BE(&H1302, 2), BE(4, 4), BE(77, 4)), CType(got(5).Msgbody, Byte()))
         End Using
     End Sub
 

@@ -1241,6 +1241,7 @@ Public Class ClassUPFLinkManager
             tmparray = tmpinfocontent
             Array.Copy(tmparray, 0, msgPlatFormBody, idx, tmparray.Length)
             idx += tmparray.Length
+            Batch_Send_Up_PlatForm_Msg(SubDataType.UP_PLATFORM_MSG_POST_QUERY_ACK, msgPlatFormBody, itcp)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "Batch_Send_Up_PlatForm_Msg_Post_Query_Ack")
         End Try
@@ -1257,6 +1258,7 @@ Public Class ClassUPFLinkManager
             tmparray = ConvertInt32ToArray(infoID)
             Array.Copy(tmparray, 0, msgPlatFormBody, idx, tmparray.Length)
             idx += tmparray.Length
+            Batch_Send_Up_PlatForm_Msg(SubDataType.UP_PLATFORM_MSG_INFO_ACK, msgPlatFormBody, itcp)
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "Batch_Send_Up_PlatForm_Msg_Info_Ack")
         End Try
