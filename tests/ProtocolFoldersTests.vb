@@ -502,6 +502,15 @@ Public Class ProtocolFoldersTests
         Assert.Equal("270", doc2.Root.Element("MsgContent").Element("FX").Value)
         Assert.Equal("0303", doc2.Root.Element("MsgContent").Element("CLZT").Value)
         Assert.Equal("粤A1", doc2.Root.Element("MsgContent").Element("CPH").Value)
+        ' A command file with no whitespace between sub-commands reads back every one of them.
+        Dim fn = IO.Path.Combine(IO.Path.GetTempPath(), "xf_" & Guid.NewGuid().ToString("N") & ".xml")
+        IO.File.WriteAllText(fn, "<MainMsg><MsgContent><SJHM>1</SJHM><CPH>粤A1</CPH><FX>90</FX></MsgContent></MainMsg>")
+        Try
+            Dim back = New XFGPSConvert.ClassXFXMLOpr().ReadFromFile(fn)
+            Assert.Equal({"1", "粤A1", "90"}, back.Single().SubCmdList.Select(Function(c) c.CmdValue))
+        Finally
+            IO.File.Delete(fn)
+        End Try
     End Sub
 
     <Fact>
