@@ -402,14 +402,17 @@ Public Class ClassPLZManager
 
     ''' <summary>
     ''' Reads the whole file, replaces the entry with the same sn or appends it, then writes
-    ''' everything back. If the read gives Nothing, the file is rewritten holding only t.
+    ''' everything back. If there is no file yet, it is written holding only t. A file that cannot be
+    ''' read ends in the Catch, so it is not overwritten and no event is raised.
     ''' </summary>
     Public Sub SaveLineToXmlFile(ByVal t As MMLine, ByRef lineNme As String, showType As EnumMapxObjectType)
         Try
 
             Select Case showType
                 Case EnumMapxObjectType.Line
-                    Dim lns As List(Of MMLine) = ReadLines()
+                    ' Read through the util itself: only a missing file gives Nothing, and a read
+                    ' error throws instead of being taken for an empty file.
+                    Dim lns As List(Of MMLine) = lineXmlUit.DeserializeFromXml(GetType(List(Of MMLine)))
                     If Not lns Is Nothing Then
                         Dim pp As Integer = IsContainsLine(lns, t.sn)
                         If pp = -1 Then
@@ -425,7 +428,7 @@ Public Class ClassPLZManager
                     End If
 
                 Case EnumMapxObjectType.Region
-                    Dim lns As List(Of MMLine) = ReadZones()
+                    Dim lns As List(Of MMLine) = zoneXmlUit.DeserializeFromXml(GetType(List(Of MMLine)))
                     If Not lns Is Nothing Then
                         Dim pp As Integer = IsContainsLine(lns, t.sn)
                         If pp = -1 Then
@@ -478,7 +481,7 @@ Public Class ClassPLZManager
         Try
             Select Case showType
                 Case EnumMapxObjectType.Line
-                    Dim lns As List(Of MMLine) = ReadLines()
+                    Dim lns As List(Of MMLine) = lineXmlUit.DeserializeFromXml(GetType(List(Of MMLine)))
                     If Not lns Is Nothing Then
                         For Each mLine As MMLine In t
                             Dim pp As Integer = IsContainsLine(lns, mLine.sn)
@@ -490,13 +493,13 @@ Public Class ClassPLZManager
                         Next
                         SaveLines(lns)
                     Else
-                        ' When the file could not be read, t itself becomes the saved list.
+                        ' When there is no file yet, t itself becomes the saved list.
                         lns = t
                         SaveLines(lns)
                     End If
 
                 Case EnumMapxObjectType.Region
-                    Dim lns As List(Of MMLine) = ReadZones()
+                    Dim lns As List(Of MMLine) = zoneXmlUit.DeserializeFromXml(GetType(List(Of MMLine)))
                     If Not lns Is Nothing Then
                         For Each mLine As MMLine In t
                             Dim pp As Integer = IsContainsLine(lns, mLine.sn)
@@ -619,7 +622,7 @@ Public Class ClassPLZManager
     Public Sub SavePointToXmlFile(ByVal t As MMapPoint)
         Try
 
-            Dim pntl As List(Of MMapPoint) = ReadPointList()
+            Dim pntl As List(Of MMapPoint) = ptXmlUit.DeserializeFromXml(GetType(List(Of MMapPoint)))
             If Not pntl Is Nothing Then
                 ' Replaces the stored point that has the same LineSn, otherwise appends. The file
                 ' is written in either case.
@@ -651,7 +654,7 @@ Public Class ClassPLZManager
             ' An empty list leaves the file untouched but still raises savePntListOk.
             If t.Count > 0 Then
 
-                Dim pntl As List(Of MMapPoint) = ReadPointList()
+                Dim pntl As List(Of MMapPoint) = ptXmlUit.DeserializeFromXml(GetType(List(Of MMapPoint)))
                 If Not pntl Is Nothing Then
                     If Not pntl Is Nothing Then
                         For Each p As Mapx.MMapPoint In t
@@ -666,7 +669,7 @@ Public Class ClassPLZManager
                         RaiseEvent savePntListOk(t)
                     End If
                 Else
-                    ' When the file could not be read, t itself becomes the saved list.
+                    ' When there is no file yet, t itself becomes the saved list.
                     pntl = t
                     SavePointList(pntl)
                     RaiseEvent savePntListOk(t)

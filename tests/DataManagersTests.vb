@@ -112,6 +112,28 @@ Public Class DataManagersTests
     End Sub
 
     <Fact>
+    Public Sub PLZManagerDoesNotOverwriteALineFileItCannotRead()
+        Dim plz As New ClassPLZManager
+        Dim xml As String = plz.GetxmlFile(Mapx.EnumMapxObjectType.Line)
+        Dim before As String = If(File.Exists(xml), File.ReadAllText(xml), Nothing)
+        Try
+            File.Delete(xml)
+            plz.SaveLineToXmlFile(New Mapx.MMLine With {.sn = 1, .infoName = "L1"}, "", Mapx.EnumMapxObjectType.Line)
+            ' The file as another save leaves it half written: it cannot be read now.
+            Dim half As String = File.ReadAllText(xml)
+            half = half.Substring(0, half.Length \ 2)
+            File.WriteAllText(xml, half)
+            Dim saved As Integer = 0
+            AddHandler plz.SaveLineToXmlFileOK, Sub(s, t) saved += 1
+            plz.SaveLineToXmlFile(New Mapx.MMLine With {.sn = 2, .infoName = "L2"}, "", Mapx.EnumMapxObjectType.Line)
+            Assert.Equal(half, File.ReadAllText(xml))
+            Assert.Equal(0, saved)
+        Finally
+            If before Is Nothing Then File.Delete(xml) Else File.WriteAllText(xml, before)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub GateParsesTheCommandStringsTheCommandBuilderWritesAndAcksThem()
         Dim gate As New ClassNormalGate
         Dim cut As New List(Of EnumCmdCutMode)
