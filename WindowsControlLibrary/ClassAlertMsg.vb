@@ -58,10 +58,18 @@ Public Class ClassAlertMsg
     ''' <summary>
     ''' With batch rights this writes 18 fields, and username goes in the slot that FromStr reads
     ''' back as BatchCsnName. Without rights it writes 6 fields, in the same order that FromStr
-    ''' reads them when hasBatchRight is False.
+    ''' reads them when hasBatchRight is False. As in ToString, "," and ";" in the text fields are
+    ''' written full-width so they cannot split the line, and the properties keep that text.
     ''' </summary>
     Public Function ConvertToStr(ByVal hasBatchRight As Boolean, Optional username As String = "") As String
+        ReplaceStrWithCaps(WhyAlert)
+        ReplaceStrWithCaps(MsgContent)
         If hasBatchRight Then
+            ReplaceStrWithCaps(username)
+            ReplaceStrWithCaps(BatchDetails)
+            ReplaceStrWithCaps(WhoBatch)
+            ReplaceStrWithCaps(GroupName)
+            ReplaceStrWithCaps(Owner)
             With Me
                 Return .Vsn & "," & .AlertTime & "," & .WhyAlert & "," & .IsBatched & "," &
                 username & "," & .BatchDate & "," & .BatchDetails & "," &

@@ -631,6 +631,19 @@ Public Class ServersTests
     End Sub
 
     <Fact>
+    Public Sub AlertMsg_ConvertedTextWithCommas_IsReadBackFieldForField()
+        Dim a As New ClassAlertMsg With {.Vsn = 7, .MsgContent = "超速,120", .Longtitude = 113.5F, .WhyAlert = "路段,限速"}
+        Dim back As New ClassAlertMsg
+        Assert.True(back.FromStr(a.ConvertToStr(False).Split(","c), False, "粤A1", 0))
+        Assert.Equal("超速，120", back.MsgContent)
+        Assert.Equal(113.5F, back.Longtitude)
+        Assert.Equal("路段，限速", back.WhyAlert)
+        Assert.True(back.FromStr(a.ConvertToStr(True, "王,五").Split(","c), True, "粤A1", 0))
+        Assert.Equal("王，五", back.BatchCsnName)
+        Assert.Equal(113.5F, back.Longtitude)
+    End Sub
+
+    <Fact>
     Public Sub StateReport_NoDataAlertKeepsTheStoredDate_AndALateMessageChangesNoUsage()
         Dim mgr As New ClassStateReportManager("", 0.01, False)
         Dim noData As Integer = 0, usage As Integer = 0
