@@ -196,6 +196,12 @@ Public Class ProtocolFoldersTests
             Assert.True(back.FromStr(ci.ToString()))
             Assert.Equal(12.5, back.fei)
             Assert.True(back.isSendSms)
+            ' A comma in the address is written as "，" and moves no later field.
+            ci.addr = "中山路1号,2栋"
+            Assert.True(back.FromStr(ci.ToString()))
+            Assert.Equal("中山路1号，2栋", back.addr)
+            Assert.Equal("C1", back.companyID)
+            Assert.Equal(12.5, back.fei)
         Finally
             Thread.CurrentThread.CurrentCulture = saved
         End Try

@@ -95,20 +95,21 @@ Public Class ClassTaxiCompanyInfo
             ' This field order is the layout FromStr reads back, so change both together.
             ' isEnableLoadOffAccept, isLoadOnReverse, taxiCallMode, payMode, microMsgLink and
             ' aliPayLink are not written, so FromStr leaves them unchanged. A Nothing
-            ' servicePhone2 joins as an empty string, so the line still has 15 fields.
-            ToString = .addr & "," &
+            ' servicePhone2 joins as an empty string, so the line still has 15 fields. A comma in a
+            ' text field is written as "，", so it cannot split the line, and it reads back as "，".
+            ToString = Replace(.addr, ",", "，") & "," &
                 ConvertDateToUtcMs(.beginDate) & "," &
-                .companyID & "," &
-                .companyName & "," &
-                .contactMan & "," &
-                .contactManPhone & "," &
+                Replace(.companyID, ",", "，") & "," &
+                Replace(.companyName, ",", "，") & "," &
+                Replace(.contactMan, ",", "，") & "," &
+                Replace(.contactManPhone, ",", "，") & "," &
                 ConvertDateToUtcMs(.createDate) & "," &
                 ConvertDateToUtcMs(.endDate) & "," &
                 .fei.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," &
                 ConvertBooleanToByte(.isEnable) & "," &
-                .servicePhone & "," &
-                .servicePhone2 & "," &
-                .shortName & "," &
+                Replace(.servicePhone, ",", "，") & "," &
+                Replace(.servicePhone2, ",", "，") & "," &
+                Replace(.shortName, ",", "，") & "," &
                 ConvertDateToUtcMs(.updateDate) & "," &
                 ConvertBooleanToByte(.isSendSms)
         End With
@@ -119,8 +120,8 @@ Public Class ClassTaxiCompanyInfo
     ''' </summary>
     ''' <param name="recStr"></param>
     Public Function FromStr(ByVal recStr As String) As Boolean
-        ' Nothing escapes commas, so a comma inside any text field splits it and shifts every
-        ' later field. An empty string gives one element and fails the length check, and a Nothing
+        ' ToString writes commas inside text fields as "，", so only the separators between the
+        ' fields split the line. An empty string gives one element and fails the length check, and a Nothing
         ' string throws.
         Dim tmpArr As String() = recStr.Split(",")
         Return FromStr(tmpArr)
