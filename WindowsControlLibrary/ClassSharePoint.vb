@@ -28,8 +28,11 @@ Public Class ClassSharePoint
     Public Overrides Function ToString() As String
 
         ' The field order here must match the read order in FromStr. A comma inside tidList, memo
-        ' or groupName would shift every later field when the line is read back.
-        Return shareMan & "," & sn & "," & lat & "," & lng & "," & tidList & "," & memo & "," & groupName
+        ' or groupName is written as "，" so it cannot shift the later fields, and the coordinates
+        ' are written with "." whatever the culture.
+        Return shareMan & "," & sn & "," & lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," &
+            lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & Replace(tidList, ",", "，") & "," &
+            Replace(memo, ",", "，") & "," & Replace(groupName, ",", "，")
 
     End Function
 
@@ -44,18 +47,19 @@ Public Class ClassSharePoint
             If aryStr.Length() < 6 Then Return False
             readIndex = 0
             With Me
-                ' The string is converted implicitly to Integer or Double. Non-numeric text throws
-                ' and ends in the Catch below. Properties assigned before the failure keep their
-                ' new values.
+                ' The string is converted implicitly to Integer, and to Double under the invariant
+                ' culture. Non-numeric text throws and ends in the Catch below. Properties assigned
+                ' before the failure keep their new values. The terminal list gets its commas back;
+                ' memo and groupName keep the "，" that ToString wrote.
                 .shareMan = aryStr(readIndex)
                 readIndex = readIndex + 1
                 .sn = aryStr(readIndex)
                 readIndex = readIndex + 1
-                .lat = aryStr(readIndex)
+                .lat = Double.Parse(aryStr(readIndex), System.Globalization.CultureInfo.InvariantCulture)
                 readIndex = readIndex + 1
-                .lng = aryStr(readIndex)
+                .lng = Double.Parse(aryStr(readIndex), System.Globalization.CultureInfo.InvariantCulture)
                 readIndex = readIndex + 1
-                .tidList = aryStr(readIndex)
+                .tidList = aryStr(readIndex).Replace("，", ",")
                 readIndex = readIndex + 1
                 .memo = aryStr(readIndex)
                 readIndex = readIndex + 1

@@ -185,6 +185,25 @@ Public Class DataManagersTests
     End Sub
 
     <Fact>
+    Public Sub SharePointTextKeepsItsFieldsWhenTheMemoAndTerminalListHoldCommas()
+        Dim p As New ClassSharePoint With {.shareMan = 3, .sn = 9, .lat = 22.5, .lng = 113.25,
+            .tidList = "13800001111,13800002222", .memo = "东门,北侧", .groupName = "一队"}
+        Dim back As New ClassSharePoint
+        Dim saved = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            ' A culture whose decimal mark is a comma, too.
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Assert.True(back.FromStr(p.ToString()))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = saved
+        End Try
+        Assert.Equal(113.25, back.lng)
+        Assert.Equal("13800001111,13800002222", back.tidList)
+        Assert.Equal("东门，北侧", back.memo)
+        Assert.Equal("一队", back.groupName)
+    End Sub
+
+    <Fact>
     Public Sub PhotoManagerStartsOnlyOnFfD8AndForgetsACompletedPhoto()
         Dim pm As New ClassPhotoManager
         Dim done As Integer = 0
