@@ -355,8 +355,9 @@ Public Class ClassCAR_APPLY_FLOWManager
     End Function
 
     ''' <summary>
-    ''' FLOW_ID is only the match key and is never changed. All other columns are overwritten from
-    ''' t, including empty strings for Nothing fields. The result is 0 when no row has the id.
+    ''' FLOW_ID is only the match key and is never changed. The other columns but CREATE_TIME are
+    ''' overwritten from t, including empty strings for Nothing fields. The result is 0 when no row
+    ''' has the id.
     ''' </summary>
     Public Function Update(ByVal sqlConn As SqlClient.SqlConnection, _
                            ByVal t As ClassCAR_APPLY_FLOW) As Integer Implements InterfaceSqlCommon(Of ClassCAR_APPLY_FLOW).Update
@@ -368,7 +369,7 @@ Public Class ClassCAR_APPLY_FLOWManager
                              ", LEADER_ORG_CODE =@LEADER_ORG_CODE" & _
                              ", LEADER_ORG_NAME =@LEADER_ORG_NAME" & _
                              ", LIMIT_DAYS =@LIMIT_DAYS" & _
-                             ", CREATE_TIME =@CREATE_TIME" & _
+                             ", CREATE_TIME =ISNULL(CREATE_TIME, @CREATE_TIME)" & _
                              ", DESCRIPTION =@DESCRIPTION" & _
               " WHERE     (FLOW_ID = @FLOW_ID)"
                 Using cmd As New SqlCommand(strSql, sqlConn)
@@ -376,8 +377,7 @@ Public Class ClassCAR_APPLY_FLOWManager
                     cmd.Parameters.AddWithValue("@LEADER_ORG_CODE", Trim(.LEADER_ORG_CODE))
                     cmd.Parameters.AddWithValue("@LEADER_ORG_NAME", Trim(.LEADER_ORG_NAME))
                     cmd.Parameters.AddWithValue("@LIMIT_DAYS", .LIMIT_DAYS)
-                    ' CREATE_TIME is reset on every update, so after any edit it holds the last
-                    ' write time, not the creation time.
+                    ' A stored CREATE_TIME is kept; only a row without one gets the current time.
                     cmd.Parameters.AddWithValue("@CREATE_TIME", Now)
                     cmd.Parameters.AddWithValue("@DESCRIPTION", Trim(.DESCRIPTION))
                     ' SqlClient binds parameters by name, so adding FLOW_ID last does not matter.
