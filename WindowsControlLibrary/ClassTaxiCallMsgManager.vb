@@ -176,6 +176,7 @@ Public Class ClassTaxiCallMsgManager
         Catch ex As Exception
             My.Application.Log.WriteException(ex, TraceEventType.Critical, "ClassTaxiCallMsgManager_ TruncateTmpTable")
         End Try
+        Return -1
     End Function
 
     Public Function Delete(ByVal dbStr As String, ByVal t As ClassTaxiCallMsg) As Integer Implements InterfaceSqlCommon(Of ClassTaxiCallMsg).Delete
