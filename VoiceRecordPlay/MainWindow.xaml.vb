@@ -341,15 +341,15 @@ Partial Public Class MainWindow
     Public Delegate Sub WriteLogStr(ByVal o As Object)
     ''' <summary>
     ''' DataReceived runs on a worker thread, so log text is marshalled to the UI dispatcher, and
-    ''' Invoke blocks the caller until the text is appended. The string and bytes travel as one
-    ''' Object array because the delegate takes a single argument.
+    ''' BeginInvoke queues it without waiting, as closing the port waits for this thread. The
+    ''' string and bytes travel as one Object array because the delegate takes a single argument.
     ''' </summary>
     Public Sub WriteLog(ByVal t As String, ByVal b As Byte())
         Dim o As Object = New Object() {t, b}
         If rtLog.Dispatcher.Thread Is System.Threading.Thread.CurrentThread Then
             WriteLogInvoke(o)
         Else
-            rtLog.Dispatcher.Invoke(New WriteLogStr(AddressOf WriteLogInvoke), o)
+            rtLog.Dispatcher.BeginInvoke(New WriteLogStr(AddressOf WriteLogInvoke), o)
         End If
     End Sub
     Public Sub WriteLogInvoke(ByVal o As Object)
@@ -374,7 +374,7 @@ Partial Public Class MainWindow
             If dgSpkVoiceList.Dispatcher.Thread Is System.Threading.Thread.CurrentThread Then
                 SelectNextItemInvoke()
             Else
-                dgSpkVoiceList.Dispatcher.Invoke(New DelSelectNextItem(AddressOf SelectNextItemInvoke))
+                dgSpkVoiceList.Dispatcher.BeginInvoke(New DelSelectNextItem(AddressOf SelectNextItemInvoke))
             End If
         Catch ex As Exception
             My.Log.WriteException(ex, TraceEventType.Critical, "SelectNextItem" + ex.StackTrace)
