@@ -9,6 +9,9 @@ Partial Class UserControlComList
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            If disposing Then
+                portValue.Dispose()
+            End If
         Finally
             MyBase.Dispose(disposing)
         End Try
