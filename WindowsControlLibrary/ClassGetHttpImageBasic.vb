@@ -5,6 +5,7 @@
     Private img As Image
     Public Function GetTips(ByVal httpReqStr As String) As Image
         Try
+            hasRecResult = False
             imgReq.GetHttpImage(httpReqStr)
             sp.WaitOne(10000)
             If hasRecResult Then

@@ -267,6 +267,14 @@ Public Class WebApiTests
     End Sub
 
     <Fact>
+    Public Sub HttpImage_EachCallGetsOnlyItsOwnImage()
+        Dim sync As New ClassGetHttpImageSync
+        ' A request that fails after one that succeeded gives no image, not the earlier one.
+        Assert.NotNull(sync.GetTips(stub.BaseUrl & "/image/tips.png?w=40&h=20"))
+        Assert.Null(sync.GetTips(stub.BaseUrl & "/missing.png"))
+    End Sub
+
+    <Fact>
     Public Sub ZJXL_LoginThenPosition_AndRefusedToken()
         Dim server = "127.0.0.1:" & stub.Port
         Dim zj As New ZJXL.ClassZJXLManager(server, "user", "pwd", "client")
