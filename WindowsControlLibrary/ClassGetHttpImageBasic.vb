@@ -6,6 +6,7 @@
     Public Function GetTips(ByVal httpReqStr As String) As Image
         Try
             hasRecResult = False
+            sp.Reset()
             imgReq.GetHttpImage(httpReqStr)
             sp.WaitOne(10000)
             If hasRecResult Then

@@ -272,6 +272,31 @@ Public Class WebApiTests
         ' A request that fails after one that succeeded gives no image, not the earlier one.
         Assert.NotNull(sync.GetTips(stub.BaseUrl & "/image/tips.png?w=40&h=20"))
         Assert.Null(sync.GetTips(stub.BaseUrl & "/missing.png"))
+        ' A reply that comes after its call has timed out is not taken as the next call's image.
+        Dim late = New WebClient().DownloadData(stub.BaseUrl & "/image/late.png?w=50&h=50")
+        Dim slow As New TcpListener(IPAddress.Loopback, 0)
+        slow.Start()
+        Dim sent As New ManualResetEventSlim
+        Dim server As New Thread(Sub()
+                                     Using c = slow.AcceptTcpClient(), s = c.GetStream(), r As New IO.StreamReader(s)
+                                         Do While r.ReadLine() <> ""
+                                         Loop
+                                         Thread.Sleep(11000)
+                                         Dim head = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Type: image/png" & vbCrLf &
+                                                                                 "Content-Length: " & late.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
+                                         s.Write(head, 0, head.Length)
+                                         s.Write(late, 0, late.Length)
+                                     End Using
+                                     sent.Set()
+                                 End Sub) With {.IsBackground = True}
+        server.Start()
+        Assert.Null(sync.GetTips("http://127.0.0.1:" & CType(slow.LocalEndpoint, IPEndPoint).Port & "/slow.png"))
+        Assert.True(sent.Wait(5000))
+        Thread.Sleep(2000)
+        slow.Stop()
+        Dim own = sync.GetTips(stub.BaseUrl & "/image/tips.png?w=30&h=10")
+        Assert.NotNull(own)
+        Assert.Equal(New Drawing.Size(30, 10), own.Size)
     End Sub
 
     <Fact>
