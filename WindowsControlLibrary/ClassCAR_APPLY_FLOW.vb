@@ -13,8 +13,8 @@ Public Class ClassCAR_APPLY_FLOW
     ''' </summary>
     Private LIMIT_DAYSValue As Int32
     ''' <summary>
-    ''' Kept as text in the form read back from the database. Insert and Update ignore it and write
-    ''' the current time.
+    ''' Kept as text in the form read back from the database. Insert ignores it and writes the current
+    ''' time; Update keeps a stored time and writes the current time only where none is stored.
     ''' </summary>
     Private CREATE_TIMEValue As String
     Private DESCRIPTIONValue As String
