@@ -1192,8 +1192,8 @@ Public Class ClassSendMsg
             bScrip(k) = (Me.MyRecSpeed And 255)
             k += 1
 
-            ' Only the parity of the angle is stored: 271 gives 1 and 270 gives 0.
-            bScrip(k) = Me.MyRecAngel Mod 2
+            ' The angle byte holds half the heading, so 0 to 359 degrees fit: 270 gives 135.
+            bScrip(k) = Me.MyRecAngel \ 2
 
             k += 1
 

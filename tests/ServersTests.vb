@@ -399,6 +399,15 @@ Public Class ServersTests
         Assert.Equal("a.jpg", Encoding.ASCII.GetString(b, 26, b(25)))
     End Sub
 
+    <Fact>
+    Public Sub PGIS_PacketKeepsTheHeadingInItsAngleByte()
+        ' Byte 27 follows the two header words, the 6 ID bytes, longitude, latitude and speed.
+        Dim sm As New ClassSendMsg With {.MyTerminalID = "13800138000", .MyRecAngel = 270, .MyRecSpeed = 60}
+        Dim b = sm.ToPGIS()
+        Assert.Equal(CByte(60), b(26))
+        Assert.Equal(CByte(135), b(27))
+    End Sub
+
 #End Region
 
 #Region "Packing: JSON as 002 reads it, dates, XML commands, address bytes"
