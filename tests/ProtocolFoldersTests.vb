@@ -155,12 +155,24 @@ Public Class ProtocolFoldersTests
         Dim call5 = v.AddCallVoice("135", EnumAccessDeviceType.安卓, 1, "v", 0)
         v.SetCallVoiceAcked(call5, "t1", "A1", Nothing, 1, 0, 0, Nothing, {}, "135", "", "v", False)
         v.SetCallVoiceAcked(call5, "t2", "A2", Nothing, 1, 0, 0, Nothing, {}, "135", "", "v", False)
+        ' A forced accept (t6) keeps the call when the window picks another driver (t5): t5 is
+        ' told it lost, t6 is not, and only t6's award is recorded.
+        Dim sixth = u.AddCallVoice("134", EnumAccessDeviceType.安卓, 1, "u", 0)
+        Dim failed As New Collections.Concurrent.ConcurrentQueue(Of String)
+        AddHandler u.SendQiangDanFailAckToDriverVoice, Sub(o, cav, vno, atid) If cav.callIndex = sixth Then failed.Enqueue(cav.tid)
+        u.SetCallVoiceAcked(sixth, "t5", "A5", Nothing, 1, 0, 0, Nothing, {}, "134", "", "u", False)
+        Thread.Sleep(20)
+        u.SetCallVoiceAcked(sixth, "t6", "A6", Nothing, 1, 0, 0, Nothing, {}, "134", "", "u", True)
+        Dim awarded = u.GetdriverAckRecordHash()
         Dim deadline = Now.AddSeconds(10)
-        While Not (u.GetCallVoice(fourth).IsAcked AndAlso v.GetCallVoice(call5).IsAcked) AndAlso Now < deadline
+        While Not (u.GetCallVoice(fourth).IsAcked AndAlso v.GetCallVoice(call5).IsAcked AndAlso (awarded.ContainsKey("t5") OrElse awarded.ContainsKey("t6"))) AndAlso Now < deadline
             Thread.Sleep(100)
         End While
         Assert.Equal("t4", u.GetCallVoice(fourth).AckTid)
         Assert.Equal("t2", v.GetCallVoice(call5).AckTid)
+        Assert.Equal({"t5"}, failed)
+        Assert.Equal("t6", u.GetCallVoice(sixth).AckTid)
+        Assert.False(awarded.ContainsKey("t5"))
     End Sub
 
     <Fact>

@@ -770,7 +770,7 @@ Public Class ClassTaxiVoiceUserID
             If Not cvc Is Nothing Then
                 ' Only the first award sets the winner and clears the stored voice segments. If
                 ' the call was already awarded, the Else branch keeps the stored AckTid and AckVno
-                ' and only sends failure notices carrying them.
+                ' and sends failure notices carrying them to every bidder but that winner.
                 If Not cvc.IsAcked Then
                     cvc.IsAcked = True
                     cvc.AckTid = tid
@@ -809,7 +809,7 @@ Public Class ClassTaxiVoiceUserID
 
                 Else
                     For Each itid As String In tidList.Keys
-                        If itid <> tid Then
+                        If itid <> cvc.AckTid Then
                             Dim cav As ClassCallAckVehicle = tidList(itid)
                             Select Case flag
                                 Case 1
@@ -846,13 +846,13 @@ Public Class ClassTaxiVoiceUserID
                     End If
                 End SyncLock
 
-                ' Records the time of this terminal's latest award, which DoCallDelay uses to rank
-                ' later bidders. This runs in both branches, so the chosen terminal's time is
-                ' refreshed even when the call had already been awarded.
-                If driverAckRecordHash.ContainsKey(tid) Then
-                    driverAckRecordHash(tid) = Now
+                ' Records the time of the winner's latest award, which DoCallDelay uses to rank
+                ' later bidders. This runs in both branches, so when the call had already been
+                ' awarded (a forced accept) it is that winner's time that is set, not the pick's.
+                If driverAckRecordHash.ContainsKey(cvc.AckTid) Then
+                    driverAckRecordHash(cvc.AckTid) = Now
                 Else
-                    driverAckRecordHash.Add(tid, Now)
+                    driverAckRecordHash.Add(cvc.AckTid, Now)
                 End If
             Else
                 My.Application.Log.WriteEntry(String.Format("单号{0}的叫车语音不存在", callIndex))
