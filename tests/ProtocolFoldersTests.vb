@@ -111,6 +111,12 @@ Public Class ProtocolFoldersTests
         rec(Voice.ModuleFunction.EscapeTerminalPack(Voice.EnumVoiceCmd.结束通话确认, "13800000001", "99999", 1, {}), a)
         Assert.Equal(New Byte() {126, &H84, CByte(Voice.EnumVoiceCmdResult.失败_用户不存在), 0, 0, 127}, VoiceFrames(Received(pa)).Single())
 
+        ' D barges into all channels, then into channel 2 alone: both are granted.
+        rec(pack(Voice.EnumVoiceCmd.强插通话确认, "13800000004", 0, {0}), d)
+        rec(pack(Voice.EnumVoiceCmd.强插通话确认, "13800000004", 0, {2}), d)
+        Dim granted = CByte(Voice.EnumVoiceCmdResult.成功)
+        Assert.Equal({granted, granted}, VoiceFrames(Received(pd)).Where(Function(f) f(1) = CByte(Voice.EnumVoiceCmd.强插通话确认)).Select(Function(f) f(2)))
+
         ' A packet that has its data but not yet its end byte is kept for the next read.
         Dim part = pack(Voice.EnumVoiceCmd.心跳包确认, "13800000001", 1, {1, 2})
         part = part.Take(part.Length - 1).ToArray()

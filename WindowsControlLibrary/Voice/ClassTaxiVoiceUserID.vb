@@ -1257,12 +1257,15 @@ Public Class ClassTaxiVoiceUserID
                 Return EnumVoiceCmdResult.失败_内存表未初始化
             Else
                 Dim chairMan As ClassTaxiChairman = CType(Me.chairManSpeakHash(forceTerminalID), ClassTaxiChairman)
-                ' A terminal already barging into another channel is ended there and removed
-                ' first, so it holds at most one barge-in. Asking again for the same channel is
-                ' refused.
+                ' A terminal already barging into another channel, or into all of them, is ended
+                ' there and removed first, so it holds at most one barge-in. Asking again for the
+                ' same channel is refused.
                 If Not chairMan Is Nothing Then
                     If chairMan.TargetChannel = targetChannel Then
                         Return EnumVoiceCmdResult.失败_您已在通话中
+                    ElseIf chairMan.TargetChannel = 0 Then
+                        ReqEndForceSpeak(forceTerminalID, writeFile, 0)
+                        RemoveForceSpeakMan(Me, forceTerminalID, 0)
                     Else
                         Dim tc As ClassTaxiVoiceChannel = CType(Me.ChannelHash(chairMan.TargetChannel), ClassTaxiVoiceChannel)
                         If Not tc Is Nothing Then
